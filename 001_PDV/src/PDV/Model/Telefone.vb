@@ -1,0 +1,13 @@
+Namespace Pdv.Model
+''' <summary>
+''' Phone record. Ramal and Contato are Nothing until assigned.
+''' </summary>
+Public Class Telefone
+    Public CodCli As Integer
+    Public Codigo As Integer
+    Public Descricao As String
+    Public p As String
+    Public Contato As String
+    Public Ramal As String
+End Class
+End Namespace
