@@ -604,7 +604,7 @@ Public Class Caixa
                 Exit Sub
             End If
         Else
-            Verfica_Pedido_Caixa()
+            If Not Verfica_Pedido_Caixa() Then TelaRecebimento.ShowDialog()
         End If
     End Sub
 

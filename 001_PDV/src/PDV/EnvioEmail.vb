@@ -52,9 +52,9 @@ Public Class EnvioEmail
 
         ' Only "S" picks the NFC-e subject. Any other value, empty included, gives the SAT one.
         If Trim(CaixaModulo.Fu_le_Meuini("PDV", "UtilizarNFCe", 10)) = "S" Then
-            txtAssunto.Text = "Cupom Fiscal - NFC-e  Nº " & TxtNúmeroOrçamento.Text & " Ref a sua compra em " & Empresas.DescrEmpresa
+            txtAssunto.Text = "Cupom Fiscal - NFC-e  Nº " & TxtNúmeroOrçamento.Text & " Ref a sua compra em " & Empresas.m
         Else
-            txtAssunto.Text = "Cupom Fiscal - SAT  Nº " & TxtNúmeroOrçamento.Text & " Ref a sua compra em " & Empresas.DescrEmpresa
+            txtAssunto.Text = "Cupom Fiscal - SAT  Nº " & TxtNúmeroOrçamento.Text & " Ref a sua compra em " & Empresas.m
         End If
         txtDestino.Text = txtemail.Text
 
@@ -68,7 +68,7 @@ Public Class EnvioEmail
         TxtMensagem.Text = TxtMensagem.Text + " <br/>" + vbCrLf
         TxtMensagem.Text = TxtMensagem.Text + " <br/>" + vbCrLf
         TxtMensagem.Text = TxtMensagem.Text + "Atenciosamente<br/>" + vbCrLf
-        TxtMensagem.Text = TxtMensagem.Text + Empresas.DescrEmpresa + "<br/>" + vbCrLf
+        TxtMensagem.Text = TxtMensagem.Text + Empresas.m + "<br/>" + vbCrLf
 
     End Sub
 

@@ -1,4 +1,5 @@
 Namespace Pdv
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class ExplorarClientes
     Inherits System.Windows.Forms.Form
 
@@ -20,7 +21,7 @@ Partial Class ExplorarClientes
         Me.Label3 = New System.Windows.Forms.Label()
         Me.CmbClassificar = New System.Windows.Forms.ComboBox()
         Me.Palavra = New System.Windows.Forms.TextBox()
-        Me.DataGridViewClientes = New System.Windows.Forms.DataGridView()
+        Me.DataGridViewClientes = New GradePdv()
         Me.Button1 = New System.Windows.Forms.Button()
         Me.Button2 = New System.Windows.Forms.Button()
         Me.Button3 = New System.Windows.Forms.Button()
@@ -164,7 +165,7 @@ Partial Class ExplorarClientes
     Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents CmbClassificar As System.Windows.Forms.ComboBox
     Friend WithEvents Palavra As System.Windows.Forms.TextBox
-    Friend WithEvents DataGridViewClientes As System.Windows.Forms.DataGridView
+    Friend WithEvents DataGridViewClientes As GradePdv
     Friend WithEvents Button1 As System.Windows.Forms.Button
     Friend WithEvents Button2 As System.Windows.Forms.Button
     Friend WithEvents Button3 As System.Windows.Forms.Button

@@ -39,7 +39,7 @@ Partial Public Class FrmPrincipal
         Sql = "Select número,lançamento as item,produto,Descrição, format(qte,'0.00') as Qtde,'x' as [x] ,format(valor,'0.00') as Unitário,'=' as [=],format(valor*qte,'0.00') as Total,descrição2 as complemento" _
               & " from pedidos where número =" & NúmeroDoPedido & " and lançamento >0 order by lançamento "
 
-        DataGridViewItens.DataSource = ""
+        DataGridViewItens.DataSource = Nothing
 
         Conexao = New OleDbConnection(ConnectionString)
         If Conexao.State = 0 Then
@@ -74,8 +74,8 @@ Partial Public Class FrmPrincipal
         DataGridViewItens.DefaultCellStyle.Font = New Font("Tahoma", 10)
         DataGridViewItens.AutoSizeRowsMode = DataGridViewAutoSizeRowsMode.AllCells
         DataGridViewItens.DefaultCellStyle.WrapMode = DataGridViewTriState.True
-        ' Width 0 hides the order number column; it stays in the grid for the code.
-        DataGridViewItens.Columns(0).Width = 0
+        ' The order number column is hidden; it stays in the grid for the code.
+        DataGridViewItens.Columns(0).Visible = False
         DataGridViewItens.Columns(0).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
 
         DataGridViewItens.Columns(1).Width = 30

@@ -344,7 +344,7 @@ Partial Public Class FrmPrincipal
         classificacao &= "> 150   ms" & vbTab & "= Ruim para SQL em tempo real" & vbCrLf
 
         ' -1 from MedirPing means no successful reply.
-        Dim ping As Long = MedirPing("203.0.113.10") ' IP ou domínio do servidor
+        Dim ping As Long = MedirPing(Fu_le_Meuini("Conexao", "HostPing", 100).Trim) ' IP ou domínio do servidor
         If ping = -1 Then
             MsgBox("Servidor inacessível, verificar internet")
             Exit Sub

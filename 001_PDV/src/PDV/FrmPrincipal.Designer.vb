@@ -1,4 +1,5 @@
 Namespace Pdv
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class FrmPrincipal
     Inherits System.Windows.Forms.Form
 

@@ -1,5 +1,4 @@
 Imports System.Drawing
-Imports ms = BarcodeLib
 Imports MessagingToolkit.QRCode.Codec
 Imports MessagingToolkit.QRCode.Codec.Data
 Imports System.Threading

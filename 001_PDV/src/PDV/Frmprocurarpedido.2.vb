@@ -8,17 +8,6 @@ Namespace Pdv
 Partial Public Class frmProcurarPedido
     Inherits System.Windows.Forms.Form
 
-    Private _Pedidos As List(Of Model.Pedidos)
-
-    Private Property Pedidos() As List(Of Model.Pedidos)
-        Get
-            Return _Pedidos
-        End Get
-        Set(ByVal value As List(Of Model.Pedidos))
-            _Pedidos = value
-        End Set
-    End Property
-
     Private Sub frmProcurarPedido_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
 
         If radioPedidos.Checked = True Then

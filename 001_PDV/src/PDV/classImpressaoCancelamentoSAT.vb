@@ -182,7 +182,7 @@ Public Class classImpressaoCancelamentoSAT
 
         ' If several elements match, the last one wins. If none match, the values stay empty, and
         ' the date, time and QR fields print empty.
-        For Each x In filedoc.Descendants("ide")
+        For Each x As XElement In filedoc.Descendants("ide")
             dEmi = x.<dEmi>.Value
             hEmi = x.<hEmi>.Value
             QRCode = x.<assinaturaQRCODE>.Value
@@ -192,7 +192,7 @@ Public Class classImpressaoCancelamentoSAT
 
         Dim VlrTotal As String
         VlrTotal = String.Empty
-        For Each x In filedoc.Descendants("total")
+        For Each x As XElement In filedoc.Descendants("total")
             ' Turns a decimal point into a comma for display, so 12.50 becomes 12,50. The same
             ' string is also used in the first QR code.
             VlrTotal = Replace(x.<vCFe>.Value, ".", ",")

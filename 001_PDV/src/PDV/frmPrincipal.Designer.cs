@@ -741,7 +741,7 @@ namespace PDV
             // colPROCOD
             // 
             this.colPROCOD.Caption = "Código";
-            this.colPROCOD.FieldName = "PROCOD";
+            this.colPROCOD.FieldName = "ID";
             this.colPROCOD.Name = "colPROCOD";
             this.colPROCOD.Visible = true;
             this.colPROCOD.VisibleIndex = 0;
@@ -750,7 +750,7 @@ namespace PDV
             // colPRONOM
             // 
             this.colPRONOM.Caption = "Produto";
-            this.colPRONOM.FieldName = "FpDescricaoProduto";
+            this.colPRONOM.FieldName = "Descricao";
             this.colPRONOM.Name = "colPRONOM";
             this.colPRONOM.Visible = true;
             this.colPRONOM.VisibleIndex = 1;

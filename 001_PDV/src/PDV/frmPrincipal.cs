@@ -15,6 +15,7 @@ namespace PDV
 	using MessageBox = System.Windows.Forms.MessageBox;
 	using Form = System.Windows.Forms.Form;
 	using System.Drawing;
+	using Dapper;
 
 	public partial class frmPrincipal : Form
 	{
@@ -32,19 +33,12 @@ namespace PDV
 		private Panel panel1;
 		private Label lblNomeFuncionario;
 		private Label label1;
-		private Panel panel2;
 		private Label lblHoraVenda;
 		private Label lblDatadaVenda;
-		private System.Windows.Forms.Timer timer1;
-		private Panel panel3;
 		private MetroButton metroButton1;
-		private Panel panel4;
 		private MetroButton metroButton2;
-		private Panel panel5;
 		private MetroButton metroButton3;
-		private Panel panel6;
 		private MetroButton metroButton4;
-		private Panel panel7;
 		private MetroButton metroButton5;
 		private Panel panel8;
 		private Panel panel9;
@@ -57,7 +51,6 @@ namespace PDV
 		private ButtonEdit tbxProduto;
 		private ButtonEdit txtBarra;
 		private Label label2;
-		private Label label3;
 		private Label label6;
 		private Label label7;
 		private Panel panel12;
@@ -99,17 +92,17 @@ namespace PDV
 		{
 			InitializeComponent();
 
-			lblNomeFuncionario.Text = AppInfo.Usuario.Nome.ToUpper();
+			lblOperador.Text = AppInfo.Usuario.Nome.ToUpper();
 			this.PreencherHorarioPagina();
 
 			// The product results grid is moved onto the form itself so it can float above the
 			// other panels at this position.
-			dgvProdutos.Parent = this;
-			dgvProdutos.Location = new Point(21, 189);
-			dgvProdutos.BringToFront();
+			gridControlItensVenda.Parent = this;
+			gridControlItensVenda.Location = new Point(21, 189);
+			gridControlItensVenda.BringToFront();
 
-			label5.Text = AppInfo.Servidor;
-			label4.Text = AppInfo.ModoTrabalho.ToString();
+			lblCaixa.Text = AppInfo.Servidor;
+			lblNumeroCaixa.Text = AppInfo.ModoTrabalho.ToString();
 
 			Util.ExecutarComSplash("Carregando...", this.CarregarUltimaVenda);
 		}
@@ -121,8 +114,8 @@ namespace PDV
 		#region Top Panel		  
 		private void PreencherHorarioPagina()
 		{
-			lblDatadaVenda.Text = DateTime.Today.ToShortDateString();
-			lblHoraVenda.Text = DateTime.Now.ToShortTimeString();
+			lblDataConteudo.Text = DateTime.Today.ToShortDateString();
+			lbl10.Text = DateTime.Now.ToShortTimeString();
 		}
 		#endregion
 
@@ -144,7 +137,7 @@ namespace PDV
 					// VenderItem.
 					AppInfo.Emissor.IniciarVenda(this.venda, null);
 
-					lblValorLiquido.Text = this.venda.ValorLiquido.ToString("0.#0");
+					label3.Text = this.venda.ValorLiquido.ToString("0.#0");
 
 					var itens = this.venda.CarregarListaItens();
 
@@ -187,10 +180,10 @@ namespace PDV
 		{
 			this.LimparCampos();
 			// Shows zero with the sale-total format, giving "0.00"; 12.5 would give "12.50".
-			lblValorLiquido.Text = 0m.ToString("0.#0");
-			lblItensCancelados.Text = "≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡";
+			label3.Text = 0m.ToString("0.#0");
+			lblTotal.Text = "≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡≡";
 			this.venda = null;
-			dataGridView1.Rows.Clear();
+			metroGridProdutos.Rows.Clear();
 		}
 
 		public decimal Utilitarios { get; private set; }
@@ -201,10 +194,10 @@ namespace PDV
 		{
 			if (this.venda != null)
 			{
-				lblCliente.Text = @"Cliente: " + this.venda.ClienteNome;
+				lblProdutos.Text = @"Cliente: " + this.venda.ClienteNome;
 			}
 			else
-				lblCliente.Text = @"Cliente: Não informado";
+				lblProdutos.Text = @"Cliente: Não informado";
 		}
 		#endregion
 
@@ -222,16 +215,16 @@ namespace PDV
 			// Totals are recalculated before the grid is rebuilt from the reloaded item list.
 			this.venda.RecarregarValoresVenda();
 
-			dataGridView1.Rows.Clear();
+			metroGridProdutos.Rows.Clear();
 
 			foreach (VendaItem item in this.venda.CarregarListaItens())
 			{
 				this.AdicionarVendaItemNoGridView(item);
 			}
 
-			lblItensCancelados.Text =
+			lblTotal.Text =
 				$@"{frmItems.ItensCancelados} iten(s) cancelado(s) com sucesso.";
-			lblValorLiquido.Text = this.venda.ValorLiquido.ToString("0.#0");
+			label3.Text = this.venda.ValorLiquido.ToString("0.#0");
 		}
 		#endregion
 		 
@@ -277,7 +270,7 @@ namespace PDV
 			// label.
 			if (this.venda.CarregarListaItens().Count == 0)
 			{
-				lblItensCancelados.Text = "Não existem itens para realizar o pagamento.";
+				lblTotal.Text = "Não existem itens para realizar o pagamento.";
 				return;
 			}
 
@@ -337,7 +330,7 @@ namespace PDV
 				}
 			}
 
-			txtBarra.Focus();
+			txtPROPR.Focus();
 		}
 		#endregion
 
@@ -351,7 +344,7 @@ namespace PDV
 				this.BuscarProdutosPorCodigo(frm.ProdutoSelecionado.ID.ToString());
 			}
 
-			txtBarra.Focus();
+			txtPROPR.Focus();
 		}
 		#endregion
 
@@ -409,11 +402,11 @@ namespace PDV
 		#region Limpar Campos
 		private void LimparCampos()
 		{
-			txtBarra.Text = string.Empty;
-			tbxValorUni.Text = string.Empty;
-			tbxQuantidade.Text = string.Empty;
+			txtPROPR.Text = string.Empty;
+			txtPROCOD.Text = string.Empty;
+			txtPRONOM.Text = string.Empty;
 			// The product field resets to 1.
-			tbxProduto.Text = @"1";
+			txtPROEM.Text = @"1";
 		}
 		#endregion
 
@@ -474,7 +467,7 @@ namespace PDV
 		/// </summary>
 		private void BuscarProdutosPorCodigo(char ClickBtn = '\0')
 		{
-			string txtbox = txtBarra.Text;
+			string txtbox = txtPROPR.Text;
 
 			if (ClickBtn != 0)
 			{
@@ -515,18 +508,18 @@ namespace PDV
 							produto.ValorVenda = Convert.ToDecimal(reader["valorvenda"]);
 							Produtos.Add(produto);
 						}
-						this.dgvProdutos.DataSource = Produtos;
+						this.gridControlItensVenda.DataSource = Produtos;
 					}
 					finally
 					{
 						if (reader != null) reader.Close();
 					}
 				}
-				dgvProdutos.Visible = true;
+				gridControlItensVenda.Visible = true;
 			}
 			else
 			{
-				dgvProdutos.Visible = false;
+				gridControlItensVenda.Visible = false;
 			}
 		}
 		#endregion
@@ -535,25 +528,25 @@ namespace PDV
 
 		private void frmPrincipal_Activated(object sender, EventArgs e)
 		{
-			txtBarra.Focus();
+			txtPROPR.Focus();
 
 			// Re-parented and raised on every activation so the results grid stays on top after
 			// other dialogs close.
-			dgvProdutos.Parent = this;
-			dgvProdutos.BringToFront();
+			gridControlItensVenda.Parent = this;
+			gridControlItensVenda.BringToFront();
 
 			DataGridViewCellStyle style = new DataGridViewCellStyle();
 			style.Alignment = DataGridViewContentAlignment.MiddleCenter;
-			CollumDgvQtd.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleRight;
-			CollumDgvValorUni.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleRight;
-			CollumDgvTotalVendaItem.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleRight;
-			CollumDgvValotTotalAcrscDesconto.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleRight;
+			cpfPROUN.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleRight;
+			cpfPROPR.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleRight;
+			cpfPROEM.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleRight;
+			cpfPROEAN.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleRight;
 
-			dataGridView1.Refresh();
-			dataGridView1.Update();
+			metroGridProdutos.Refresh();
+			metroGridProdutos.Update();
 
 			// Any environment other than production is shown as "Homologação".
-			lblModo.Text = AppInfo.Configuracao.TipoAmbiente == DFe.Classes.Flags.TipoAmbiente.Producao ? "Produção" : "Homologação";
+			lblHoraConteudo.Text = AppInfo.Configuracao.TipoAmbiente == DFe.Classes.Flags.TipoAmbiente.Producao ? "Produção" : "Homologação";
 		}
 
 		private void panel10_MouseClick(object sender, EventArgs e)
@@ -651,6 +644,291 @@ namespace PDV
 
 			return produto;
 		}
+
+		#region Venda de Itens
+		/// <summary>
+		/// Reopens the last sale of this movement and operator left with status ABERTO, so a sale
+		/// interrupted by a restart goes on where it stopped.
+		/// </summary>
+		private void CarregarUltimaVenda()
+		{
+			using (Conexao conn = Conexao.Inicializar(AppInfo.Local))
+			{
+				var vendaID = conn.Connection.ExecuteScalar<int?>(@"SELECT ID FROM venda WHERE Status = @status AND MovimentoID = @movimento AND UsuarioID = @usuario ORDER BY ID DESC LIMIT 1",
+					new { status = "ABERTO", movimento = AppInfo.MovimentoID, usuario = AppInfo.Usuario.ID });
+
+				if (vendaID.HasValue)
+				{
+					this.InicioVenda(vendaID.Value);
+				}
+			}
+		}
+
+		private void AdicionarVendaItemNoGridView(VendaItem item)
+		{
+			if (item.Cancelado) return;
+
+			metroGridProdutos.Rows.Add(item.Sequencia, item.Descricao, item.Unidade, item.ValorUnitario.ToString("0.#0"), item.Quantidade.ToString("0.000"), item.Codigo);
+			txtPROCOD.Text = item.Codigo;
+			txtPRONOM.Text = item.Descricao;
+			lblTotalFotter.Text = item.ValorLiquido.ToString("0.#0");
+			lblQuantidadeItensFotter.Text = $@"{item.Quantidade:0.000} x {item.ValorUnitario:0.#0}";
+		}
+
+		/// <summary>
+		/// Looks a code up as a scale label first, then as a barcode, then as a product ID or
+		/// reference, and sells the product found. "3*789..." sells 3 units.
+		/// </summary>
+		private void BuscarProdutosPorCodigo(string codigo)
+		{
+			decimal quantidade = 1;
+			int posicao = codigo.IndexOf('*');
+
+			if (posicao > 0)
+			{
+				decimal.TryParse(codigo.Substring(0, posicao), out quantidade);
+				codigo = codigo.Substring(posicao + 1).Trim();
+			}
+
+			if (string.IsNullOrEmpty(codigo)) return;
+
+			Produto produto;
+			if (this.ValidarCodigoBalanca(codigo))
+			{
+				produto = this.ObterProdutoBalanca(codigo);
+				// The last six digits of a scale label carry the weight in grams or the price
+				// in cents, as the scale is set to print.
+				decimal valorEtiqueta = Convert.ToDecimal(codigo.Substring(7, 6));
+				if (produto != null)
+					quantidade = AppInfo.Configuracao.BalancaTipoCaptura == "PESO" || produto.ValorVenda <= 0 ? valorEtiqueta / 1000m : Math.Round(valorEtiqueta / 100m / produto.ValorVenda, 3);
+			}
+			else
+			{
+				produto = Produto.LocalizarPorCodigoBarra(codigo) ?? Produto.LocalizarPorReferencia(codigo);
+			}
+
+			if (produto == null)
+			{
+				lblTotal.Text = $@"Produto {codigo} não encontrado.";
+				return;
+			}
+
+			this.VenderProduto(produto, quantidade);
+		}
+
+		/// <summary>
+		/// Adds a product to the sale: the emitter checks the item first, then its vendaitem row is
+		/// written and the sale totals are summed again from the items not cancelled.
+		/// </summary>
+		private void VenderProduto(Produto produto, decimal quantidade)
+		{
+			if (quantidade <= 0)
+			{
+				lblTotal.Text = "Quantidade inválida.";
+				return;
+			}
+
+			if (this.venda == null)
+			{
+				this.IniciarVenda();
+			}
+
+			decimal valorBruto = Util.Valor(quantidade * produto.ValorVenda, 2, false);
+			var item = new VendaItem
+			{
+				VendaID = this.venda.ID,
+				ProdutoID = produto.ID,
+				Codigo = string.IsNullOrEmpty(produto.CodigoBarra) ? produto.ID.ToString() : produto.CodigoBarra,
+				Descricao = produto.Descricao,
+				Unidade = produto.Unidade,
+				Quantidade = quantidade,
+				ValorUnitario = produto.ValorVenda,
+				ValorBruto = valorBruto,
+				ValorLiquido = valorBruto,
+				CST = produto.CST,
+				CFOP = produto.CFOP,
+				NCM = produto.NCM,
+				CEST = produto.CEST,
+				AliquotaECF = produto.AliquotaECF,
+				AliquotaICMS = produto.AliquotaICMS,
+				TribImportado = Util.Valor(valorBruto * produto.NCM_ImpostoExterior / 100m),
+				TribFederal = Util.Valor(valorBruto * produto.NCM_ImpostoFederal / 100m),
+				TribEstadual = Util.Valor(valorBruto * produto.NCM_ImpostoEstadual / 100m),
+				TribMunicipal = Util.Valor(valorBruto * produto.NCM_ImpostoMunicipal / 100m)
+			};
+			item.TotalTributos = item.TribImportado + item.TribFederal + item.TribEstadual + item.TribMunicipal;
+
+			using (Conexao conn = Conexao.Inicializar(AppInfo.Local))
+			{
+				item.Sequencia = conn.Connection.ExecuteScalar<int>("SELECT IFNULL(MAX(Sequencia), 0) + 1 FROM vendaitem WHERE VendaID = @VendaID", item);
+
+				if (!AppInfo.Emissor.VenderItem(item)) return;
+
+				conn.Connection.Execute(@"INSERT INTO vendaitem (VendaID, ProdutoID, Sequencia, Codigo, Descricao, Unidade, Quantidade, ValorUnitario, ValorBruto, ValorDesconto, DescontoVenda, AcrescimoVenda, ValorLiquido, Cancelado, BaseICMS, AliquotaICMS, ValorICMS, BasePIS, AliquotaPIS, ValorPIS, BaseCOFINS, AliquotaCOFINS, ValorCOFINS, CST, CFOP, NCM, CEST, TribImportado, TribFederal, TribEstadual, TribMunicipal, TotalTributos)
+					VALUES (@VendaID, @ProdutoID, @Sequencia, @Codigo, @Descricao, @Unidade, @Quantidade, @ValorUnitario, @ValorBruto, @ValorDesconto, @DescontoVenda, @AcrescimoVenda, @ValorLiquido, @Cancelado, @BaseICMS, @AliquotaICMS, @ValorICMS, @BasePIS, @AliquotaPIS, @ValorPIS, @BaseCOFINS, @AliquotaCOFINS, @ValorCOFINS, @CST, @CFOP, @NCM, @CEST, @TribImportado, @TribFederal, @TribEstadual, @TribMunicipal, @TotalTributos)", item);
+				item.ID = conn.Connection.ExecuteScalar<int>("SELECT LAST_INSERT_ID()");
+				frmCancelamentoItem.RecalcularTotais(conn, this.venda.ID);
+			}
+
+			this.venda.RecarregarValoresVenda();
+			this.AdicionarVendaItemNoGridView(item);
+			label3.Text = this.venda.ValorLiquido.ToString("0.#0");
+			lblTotal.Text = "Clique em F7 para fechar o cupom";
+			txtPROPR.Text = string.Empty;
+			txtPROEM.Text = @"1";
+			gridControlItensVenda.Visible = false;
+			txtPROPR.Focus();
+		}
+
+		private void VenderProdutoDaLista()
+		{
+			if (gridViewCPI.GetFocusedRow() is Produto produto)
+			{
+				decimal quantidade;
+				this.VenderProduto(produto, decimal.TryParse(txtPROEM.Text, out quantidade) ? quantidade : 1);
+			}
+		}
+
+		/// <summary>
+		/// Hands the update of program <paramref name="programa"/> to the updater beside the
+		/// executable and closes the PDV so its files can be replaced.
+		/// </summary>
+		private void AtualizarVersao(int programa)
+		{
+			string atualizador = System.IO.Path.Combine(Application.StartupPath, "Atualizador.exe");
+
+			if (!System.IO.File.Exists(atualizador))
+			{
+				Util.Mensagem("Atualizador não localizado. A atualização não foi realizada.");
+				return;
+			}
+
+			System.Diagnostics.Process.Start(atualizador, programa.ToString());
+			Application.Exit();
+		}
+		#endregion
+
+		#region Eventos da Tela
+		private void FrmPrincipal_Load(object sender, EventArgs e)
+		{
+			this.Activated += this.frmPrincipal_Activated;
+			timer1.Start();
+			this.AtualizarSistema();
+		}
+
+		private void timer1_Tick(object sender, EventArgs e)
+		{
+			this.PreencherHorarioPagina();
+		}
+
+		private void FrmPrincipal_KeyDown(object sender, KeyEventArgs e)
+		{
+			switch (e.KeyCode)
+			{
+				case Keys.F2: this.PesquisarCliente(); break;
+				case Keys.F3: this.CancelarVenda(); break;
+				case Keys.F4: this.CancelarItem(); break;
+				case Keys.F7: this.AbrirPagamento(); break;
+				case Keys.F8: this.PesquisarProduto(); break;
+				case Keys.F9: btnSuprimento_Click(sender, e); break;
+				case Keys.F10: btnSangria_Click(sender, e); break;
+				case Keys.F12: this.Menu(); break;
+				default: return;
+			}
+
+			e.Handled = true;
+		}
+
+		private void btnSair_Click(object sender, EventArgs e) => this.Menu();
+
+		private void btnInfo_Click(object sender, EventArgs e) => this.PesquisarProduto();
+
+		private void btnFechar_Click(object sender, EventArgs e) => this.AbrirPagamento();
+
+		private void btnSuprimento_Click(object sender, EventArgs e)
+		{
+			using (var frm = new frmSuprimentoSangria("Suprimento")) frm.ShowDialog();
+		}
+
+		private void btnSangria_Click(object sender, EventArgs e)
+		{
+			using (var frm = new frmSuprimentoSangria("Sangria")) frm.ShowDialog();
+		}
+
+		private void btnCancelarItem_Click(object sender, EventArgs e) => this.CancelarItem();
+
+		private void btnCancelarVenda_Click(object sender, EventArgs e) => this.CancelarVenda();
+
+		/// <summary>
+		/// The product column takes whatever width the other columns leave.
+		/// </summary>
+		private void MetroGridProdutos_Resize(object sender, EventArgs e)
+		{
+			int outras = cpfPROCOD.Width + cpfPROEM.Width + cpfPROPR.Width + cpfPROUN.Width + cpfPROEAN.Width;
+			cpfPRONOM.Width = Math.Max(100, metroGridProdutos.ClientSize.Width - outras);
+		}
+
+		private void GridViewCPI_DoubleClick(object sender, EventArgs e) => this.VenderProdutoDaLista();
+
+		private void GridViewCPI_KeyDown(object sender, KeyEventArgs e)
+		{
+			if (e.KeyCode == Keys.Enter)
+				this.VenderProdutoDaLista();
+			else if (e.KeyCode == Keys.Escape)
+			{
+				gridControlItensVenda.Visible = false;
+				txtPROPR.Focus();
+			}
+		}
+
+		private void TxtPRONOM_KeyDown(object sender, KeyEventArgs e)
+		{
+			if (e.KeyCode == Keys.Down && gridControlItensVenda.Visible)
+				gridControlItensVenda.Focus();
+		}
+
+		private void TxtProdutoQuantidade_KeyDown(object sender, KeyEventArgs e)
+		{
+			if (e.KeyCode == Keys.Down && gridControlItensVenda.Visible)
+			{
+				gridControlItensVenda.Focus();
+			}
+			else if (e.KeyCode == Keys.Enter)
+			{
+				e.SuppressKeyPress = true;
+				if (gridControlItensVenda.Visible)
+					this.VenderProdutoDaLista();
+				else
+					this.BuscarProdutosPorCodigo(txtPROPR.Text.Trim());
+			}
+			else if (e.KeyCode == Keys.Escape)
+			{
+				this.LimparCampos();
+				gridControlItensVenda.Visible = false;
+			}
+		}
+
+		/// <summary>
+		/// Letters search the products by description; a code of digits waits for Enter.
+		/// </summary>
+		private void TxtProdutoQuantidade_KeyPress(object sender, KeyPressEventArgs e)
+		{
+			if (char.IsLetter(e.KeyChar) || (e.KeyChar == 8 && gridControlItensVenda.Visible))
+				this.BuscarProdutosPorCodigo(e.KeyChar);
+		}
+
+		/// <summary>
+		/// "3*" typed before a code shows 3 as the quantity.
+		/// </summary>
+		private void TxtProdutoQuantidade_KeyUp(object sender, KeyEventArgs e)
+		{
+			int posicao = txtPROPR.Text.IndexOf('*');
+			txtPROEM.Text = posicao > 0 ? txtPROPR.Text.Substring(0, posicao) : @"1";
+
+			if (txtPROPR.Text.Length == 0)
+				gridControlItensVenda.Visible = false;
+		}
+		#endregion
 		#endregion
 		#endregion
 		#endregion

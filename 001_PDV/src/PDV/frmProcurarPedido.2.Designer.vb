@@ -2,7 +2,7 @@ Namespace Pdv
 Partial Class frmProcurarPedido
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents DataGridProcuraPed As System.Windows.Forms.DataGridView
+    Friend WithEvents DataGridProcuraPed As GradePdv
     Friend WithEvents cboxFiltroClass As System.Windows.Forms.ComboBox
     Friend WithEvents txtFiltroProcura As System.Windows.Forms.TextBox
     Friend WithEvents lblFiltro As System.Windows.Forms.Label
@@ -26,7 +26,7 @@ Partial Class frmProcurarPedido
     Friend WithEvents Label8 As System.Windows.Forms.Label
     Friend WithEvents Label9 As System.Windows.Forms.Label
     Friend WithEvents Button1 As System.Windows.Forms.Button
-    Friend WithEvents DataGridViewItens As System.Windows.Forms.DataGridView
+    Friend WithEvents DataGridViewItens As GradePdv
     Friend WithEvents RadioResumo As System.Windows.Forms.RadioButton
     Friend WithEvents RadioProdutos As System.Windows.Forms.RadioButton
     Friend WithEvents BtnImprimir As System.Windows.Forms.Button

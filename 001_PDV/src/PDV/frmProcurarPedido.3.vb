@@ -2,8 +2,6 @@ Namespace Pdv
 Partial Public Class frmProcurarPedido
     Inherits System.Windows.Forms.Form
 
-    Private Property Pedidos As List(Of Model.Pedidos)
-
     Sub chamaDataGridViewSAT() 'POSTAR OS PEDIDOS SAT
 
         If Conexao.State = ConnectionState.Closed Then
@@ -216,7 +214,7 @@ Partial Public Class frmProcurarPedido
 
         Sql = Sql & " order By LANÇAMENTO asc "
 
-        DataGridProcuraPed.DataSource = ""
+        DataGridProcuraPed.DataSource = Nothing
         da = New OleDb.OleDbDataAdapter(Sql, Conexao)
         ds = New DataSet
         da.Fill(ds, "caixa")
@@ -327,7 +325,7 @@ Partial Public Class frmProcurarPedido
 
         Sql = "select  descrição,sum(qte) as Qtde from pedidos where data >=#" & Mid((dtDataInicialFiltro.Text), 7, 4) & "/" & Mid((dtDataInicialFiltro.Text), 4, 2) & "/" & Mid((dtDataInicialFiltro.Text), 1, 2) & "# and data <=#" & Mid((dtDataFinalFiltro.Text), 7, 4) & "/" & Mid((dtDataFinalFiltro.Text), 4, 2) & "/" & Mid((dtDataFinalFiltro.Text), 1, 2) & "#  and lançamento >0 group by descrição,qte  "
 
-        DataGridProcuraPed.DataSource = ""
+        DataGridProcuraPed.DataSource = Nothing
         da = New OleDb.OleDbDataAdapter(Sql, Conexao)
         ds = New DataSet
         da.Fill(ds, "pedidos")

@@ -28,7 +28,7 @@ Partial Public Class frmProcurarPedido
 
 
         ' The source is cleared first so the previous order's items are not left in the grid.
-        Me.DataGridViewItens.DataSource = ""
+        Me.DataGridViewItens.DataSource = Nothing
         da = New OleDb.OleDbDataAdapter(Sql, Conexao)
         ds = New DataSet
         da.Fill(ds, "Pedido")

@@ -18,7 +18,7 @@ Partial Public Class frmProcurarPedido
         Dim Teste1 As Double = 0
 
         ' Clears the old binding before the new table is bound.
-        DataGridProcuraPed.DataSource = ""
+        DataGridProcuraPed.DataSource = Nothing
         da = New OleDbDataAdapter(Sql, Conexao)
         ds = New DataSet()
         da.Fill(ds, "Pedido")

@@ -49,7 +49,7 @@ Public Class CaixaOFF
             ' block closes the connection, which also ends the reader.
             MyDR = cmd.ExecuteReader(CommandBehavior.CloseConnection)
             If MyDR.HasRows Then
-                Dim lst As New List(Of Caixa)
+                Dim lst As New List(Of Model.Caixa)
                 Do While MyDR.Read
                     lst.Add(AtualizaCampos())
                 Loop
@@ -78,7 +78,7 @@ Public Class CaixaOFF
             cmd.Connection.Open()
             MyDR = cmd.ExecuteReader(CommandBehavior.CloseConnection)
             If MyDR.HasRows Then
-                Dim lst As New List(Of Caixa)
+                Dim lst As New List(Of Model.Caixa)
                 Do While MyDR.Read
                     lst.Add(AtualizaCamposLoteRecebimentos())
                 Loop
@@ -101,7 +101,7 @@ Public Class CaixaOFF
     ''' columns become "", null data or valor become Nothing, and a null operador becomes "0".
     ''' </summary>
     Private Function AtualizaCampos()
-        Dim obj As New Caixa
+        Dim obj As New Model.Caixa
 
         If IsDBNull(MyDR.Item("data")) Then
             obj.data = Nothing
@@ -165,7 +165,7 @@ Public Class CaixaOFF
     ''' Only recebimento and valor are filled in; no other field of the Caixa is set here.
     ''' </summary>
     Private Function AtualizaCamposLoteRecebimentos()
-        Dim obj As New Caixa
+        Dim obj As New Model.Caixa
 
 
         If IsDBNull(MyDR.Item("recebimento")) Then

@@ -6,7 +6,7 @@ Public Class Telefone
     Public CodCli As Integer
     Public Codigo As Integer
     Public Descricao As String
-    Public p As String
+    Public Telefone As String
     Public Contato As String
     Public Ramal As String
 End Class

@@ -1,0 +1,35 @@
+-- Empresa.mdb, the companies: SQLite schema read by the System.Data.OleDb stand-in (stubs/OleDb), which makes Empresa.mdb from it when the file is missing.
+CREATE TABLE "empresa" (
+  "código" INTEGER,
+  "empresa" TEXT(255),
+  "bancodedados" TEXT(255),
+  "ativo" TEXT(255),
+  "cgc" TEXT(255),
+  "IEstadual" TEXT(255),
+  "Endereço" TEXT(255),
+  "Numero" TEXT(255),
+  "Bairro" TEXT(255),
+  "Cidade" TEXT(255),
+  "Estado" TEXT(255),
+  "Cep" TEXT(255),
+  "Contato" TEXT(255),
+  "Fone" TEXT(255),
+  "Fax" TEXT(255),
+  "EndCobrança" TEXT(255),
+  "EndEntrega" TEXT(255),
+  "Atualiza_Pedido" TEXT(255),
+  "Ibge" TEXT(255),
+  "Fantasia" TEXT(255),
+  "CodMunicipio" TEXT(255),
+  "Regime" TEXT(255),
+  "NomeDoUsuario" TEXT(255),
+  "Servidor" TEXT(255),
+  "NomeDoBanco" TEXT(255),
+  "Usuario" TEXT(255),
+  "Senha" TEXT(255),
+  "TipoDataSQL" TEXT(255),
+  "TipoBcoDados" TEXT(255),
+  "Porta" TEXT(255)
+);
+-- The company's main database is emp01.mdb beside this file (@pasta is its folder).
+INSERT INTO empresa ("código", empresa, Fantasia, cgc, IEstadual, Estado, Cidade, Regime, bancodedados, TipoBcoDados, ativo) VALUES (1, 'EMPRESA', 'EMPRESA', '', 'ISENTO', 'SP', '', '1', @pasta || 'emp01.mdb', '', 'S');

@@ -1,0 +1,26 @@
+-- NFe01.mdb, the tax rules: SQLite schema read by the System.Data.OleDb stand-in (stubs/OleDb), which makes NFe01.mdb from it when the file is missing.
+CREATE TABLE "SitTributaria" (
+  "codigoNFE" INTEGER,
+  "estado" TEXT(255),
+  "sitTributaria" TEXT(255),
+  "sitTributariaNfe" TEXT(255),
+  "cfop" TEXT(255),
+  "compoeTotal" TEXT(255),
+  "permiteIcms" YESNO,
+  "operacaoPropria" YESNO,
+  "mensagem1" TEXT(255),
+  "mensagem2" TEXT(255),
+  "pis" TEXT(255),
+  "cofins" TEXT(255),
+  "opcao1" TEXT(255),
+  "opcao2" TEXT(255),
+  "cfopEntrada" TEXT(255),
+  "natureza" TEXT(255),
+  "pessoa" TEXT(255),
+  "tipoPis" TEXT(255),
+  "tipoCofins" TEXT(255),
+  "sitTribIpi" TEXT(255),
+  "classeEnqIpi" TEXT(255),
+  "codEnqIpi" TEXT(255),
+  "regime" TEXT(255)
+);

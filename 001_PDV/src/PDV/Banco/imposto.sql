@@ -1,0 +1,2 @@
+-- imposto.mdb, the IBPT tax table of each state: SQLite schema read by the System.Data.OleDb stand-in (stubs/OleDb), which makes imposto.mdb from it when the file is missing.
+CREATE TABLE IBPTSP (codigo TEXT(10), ex TEXT(5), tipo TEXT(5), descricao MEMO, NacionalFederal TEXT(10), ImportadosFederal TEXT(10), estadual TEXT(10), municipal TEXT(10), vigenciainicio TEXT(10), vigenciafim TEXT(10), chave TEXT(10), versao TEXT(10), fonte TEXT(50));

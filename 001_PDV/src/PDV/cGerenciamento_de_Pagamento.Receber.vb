@@ -1,0 +1,57 @@
+Imports System.Data.OleDb
+
+Namespace Pdv
+Partial Public Class cGerenciamento_de_Pagamento
+
+    ''' <summary>
+    ''' Receives the orders chosen in the Caixa grid (one customer) with the amounts given in
+    ''' TelaRecebimento (formapagto.Valor). Each order gets its stock out ([Caixa]BaixarEstoque)
+    ''' and status '1'; the payments go to caixa once, on the last order, which is also the one
+    ''' the fiscal coupon is made for.
+    ''' </summary>
+    Public Sub ReceberPedidos(Pedidos As List(Of String))
+        For Each Pedido As String In Pedidos
+            UltimoPedido = Pedido
+            If mVariaveisConfig.BaixaEstoqueCaixa = "S" Then
+                Dim Itens As New DataTable
+                Try
+                    Conexao = New OleDbConnection(ConnectionString)
+                    Conexao.Open()
+                    Dim daItens As New OleDbDataAdapter("select produto, qte from pedidos where número = ? and lançamento <> 0", Conexao)
+                    daItens.SelectCommand.Parameters.AddWithValue("@numero", Pedido)
+                    daItens.Fill(Itens)
+                    For Each Item As DataRow In Itens.Rows
+                        Baixa_De_Estoque("" & Item("produto"), "" & Item("qte"))
+                    Next
+                Catch ex As Exception
+                    MsgBox("Erro na baixa de estoque do pedido " & Pedido & ": " & ex.Message, vbCritical, "Erro")
+                End Try
+            End If
+            Mudando_Status()
+        Next
+
+        Dim Pagamentos As New DataTable
+        Try
+            Conexao = New OleDbConnection(ConnectionString)
+            Conexao.Open()
+            Dim daPagto As New OleDbDataAdapter("select DescriçãoPagto, Valor, Tipo from formapagto where Valor > 0", Conexao)
+            daPagto.Fill(Pagamentos)
+            For Each Pagto As DataRow In Pagamentos.Rows
+                DescriDePagtoTelaRecebimento = "" & Pagto("DescriçãoPagto")
+                ValorPagtoTelaRecebimento = Pagto("Valor")
+                TipoDoPagtoTelaRecebimento = Trim("" & Pagto("Tipo"))
+                InserePedidosNoCaixa()
+            Next
+            log(Now & " Caixa - Recebidos os pedidos: " & String.Join(",", Pedidos), App_Path() & "LOGPDV.dat")
+        Catch ex As Exception
+            MsgBox("Erro Ao Gravar No Caixa: " & ex.Message, vbCritical, "Erro")
+        Finally
+            Conexao.Close()
+        End Try
+
+        Metodo_de_Impressao_Fiscal()
+        Limpando_Dados()
+    End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,147 @@
+// Stand-in for ACBrFramework's ACBrECF (fiscal printer): keeps the coupon state the PDV drives, no device protocol.
+using System;
+using System.Collections.Generic;
+using System.Linq;
+
+namespace ACBrFramework
+{
+    /// <summary>Porta serial da impressora.</summary>
+    public class ACBrDevice
+    {
+        public string Porta { get; set; }
+        public int Baud { get; set; }
+    }
+}
+
+namespace ACBrFramework.ECF
+{
+    /// <summary>Modelos de ECF; o nome é o texto gravado em Configuracao.ImpressoraModelo.</summary>
+    public enum ModeloECF
+    {
+        Nenhum = 0,
+        NaoFiscal,
+        Bematech,
+        Sweda,
+        Daruma,
+        Schalter,
+        Mecaf,
+        Yanco,
+        DataRegis,
+        Urano,
+        ICash,
+        Quattro,
+        FiscNET,
+        Epson,
+        NCR,
+        SwedaSTX,
+        Elgin
+    }
+
+    public enum EstadoECF
+    {
+        NaoInicializada = 0,
+        Livre = 1,
+        Desconhecido = 2,
+        Venda = 3,
+        Pagamento = 4
+    }
+
+    public class FormaPagamento
+    {
+        public string Indice { get; set; }
+        public string Descricao { get; set; }
+    }
+
+    /// <summary>
+    /// Cupom fiscal em memória: Livre -> AbreCupom -> Venda (itens) -> SubtotalizaCupom -> Pagamento
+    /// (pagamentos) -> FechaCupom -> Livre, com as recusas que a impressora dá fora dessa ordem.
+    /// </summary>
+    public class ACBrECF
+    {
+        private bool _ativo;
+        private readonly List<(string Codigo, decimal Total, bool Cancelado)> _itens = new List<(string, decimal, bool)>();
+        private decimal _pago;
+        private FormaPagamento[] _formas;
+
+        public ModeloECF Modelo { get; set; }
+        public ACBrDevice Device { get; } = new ACBrDevice();
+        public EstadoECF Estado { get; private set; } = EstadoECF.NaoInicializada;
+        public FormaPagamento[] FormasPagamento => _formas;
+
+        public void Ativar()
+        {
+            if (Modelo == ModeloECF.Nenhum) throw new InvalidOperationException("Modelo de ECF não definido.");
+            if (string.IsNullOrEmpty(Device.Porta)) throw new InvalidOperationException("Porta do ECF não definida.");
+            if (Device.Baud <= 0) throw new InvalidOperationException("Velocidade da porta do ECF inválida.");
+            _ativo = true;
+            Estado = EstadoECF.Livre;
+        }
+
+        /// <summary>Lê a tabela de formas de pagamento programada na impressora (a programação de fábrica deste ECF).</summary>
+        public void CarregaFormasPagamento()
+        {
+            Exigir(true);
+            _formas = new[] { "DINHEIRO", "CHEQUE", "CARTAO" }.Select((d, i) => new FormaPagamento { Indice = (i + 1).ToString("00"), Descricao = d }).ToArray();
+        }
+
+        public void AbreCupom()
+        {
+            Exigir(Estado == EstadoECF.Livre, "Cupom já aberto.");
+            _itens.Clear();
+            _pago = 0;
+            Estado = EstadoECF.Venda;
+        }
+
+        public void VendeItem(string codigo, string descricao, string aliquotaICMS, decimal qtd, decimal valorUnitario, decimal descontoPorc, string unidade)
+        {
+            Exigir(Estado == EstadoECF.Venda, "Cupom não está em venda.");
+            if (qtd <= 0 || valorUnitario < 0) throw new ArgumentException("Quantidade ou valor inválido.");
+            _itens.Add((codigo, Math.Round(qtd * valorUnitario - descontoPorc, 2), false));
+        }
+
+        /// <summary>Cancela o item pela sua ordem no cupom (1 = primeiro).</summary>
+        public void CancelaItemVendido(int numItem)
+        {
+            Exigir(Estado == EstadoECF.Venda, "Cupom não está em venda.");
+            if (numItem < 1 || numItem > _itens.Count || _itens[numItem - 1].Cancelado)
+                throw new ArgumentException("Item " + numItem + " não pode ser cancelado.");
+            _itens[numItem - 1] = (_itens[numItem - 1].Codigo, _itens[numItem - 1].Total, true);
+        }
+
+        public void SubtotalizaCupom()
+        {
+            Exigir(Estado == EstadoECF.Venda, "Cupom não está em venda.");
+            if (!_itens.Any(i => !i.Cancelado)) throw new InvalidOperationException("Cupom sem itens.");
+            Estado = EstadoECF.Pagamento;
+        }
+
+        public void EfetuaPagamento(string codFormaPagto, decimal valor)
+        {
+            Exigir(Estado == EstadoECF.Pagamento, "Cupom não está em pagamento.");
+            if (_formas == null || !_formas.Any(f => f.Indice == codFormaPagto)) throw new ArgumentException("Forma de pagamento " + codFormaPagto + " não programada.");
+            if (valor <= 0) throw new ArgumentException("Valor de pagamento inválido.");
+            _pago += valor;
+        }
+
+        public void FechaCupom()
+        {
+            Exigir(Estado == EstadoECF.Pagamento, "Cupom não está em pagamento.");
+            if (_pago < _itens.Where(i => !i.Cancelado).Sum(i => i.Total)) throw new InvalidOperationException("Pagamento menor que o total do cupom.");
+            Estado = EstadoECF.Livre;
+        }
+
+        public void CancelaCupom()
+        {
+            Exigir(Estado == EstadoECF.Venda || Estado == EstadoECF.Pagamento, "Não há cupom aberto.");
+            _itens.Clear();
+            _pago = 0;
+            Estado = EstadoECF.Livre;
+        }
+
+        private void Exigir(bool condicao, string mensagem = null)
+        {
+            if (!_ativo) throw new InvalidOperationException("ECF não ativado.");
+            if (!condicao) throw new InvalidOperationException(mensagem);
+        }
+    }
+}
