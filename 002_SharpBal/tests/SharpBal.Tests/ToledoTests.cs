@@ -1,0 +1,65 @@
+using System.Threading.Tasks;
+using SharpBal;
+using SharpBal.Devices.Toledo;
+using Xunit;
+
+public class ToledoTests
+{
+    [Theory]
+    [InlineData("\u000201.500\u0003", 1.5)]
+    [InlineData("xx\u000201500\r", 1.5)]
+    [InlineData("\u0002015000\u0003", 0)]
+    [InlineData("\u0002IIIII\u0003", 0)]
+    public void DataReceivedTakesFiveDigitsAmongDotsAfterStx(string quadro, double esperado)
+    {
+        using (var par = new ParDePty())
+        {
+            // Under Mono, the handler's closing ReadExisting waits out Timeout when nothing is left to read.
+            var toledo = new ToledoDevice { Porta = par.Porta, Timeout = 300 };
+            toledo.Ativar();
+            par.Escala.Write(quadro);
+            toledo.OnDataReceived(toledo.GetSerialPort(), null);
+            Assert.Equal((decimal)esperado, toledo.UltimoPesoLido);
+            toledo.Desativar();
+        }
+    }
+
+    [Fact]
+    public async Task LerPesoSendsEnqAndReturnsTheWeightOfTheReply()
+    {
+        using (var par = new ParDePty())
+        {
+            var toledo = new ToledoDevice { Porta = par.Porta, Timeout = 1000 };
+            toledo.Ativar();
+            var leitura = Task.Run(() => toledo.LerPeso());
+            Assert.Equal(Const.ENQ, par.Escala.ReadByte());
+            par.Escala.Write("\u000201.500\u0003");
+            // Mono's SerialPort never raises DataReceived: call the handler it would run.
+            toledo.OnDataReceived(toledo.GetSerialPort(), null);
+            Assert.Equal(1.5m, await leitura);
+            toledo.Desativar();
+        }
+    }
+
+    [Fact]
+    public void LerPesoWithoutReplyTimesOut()
+    {
+        using (var par = new ParDePty())
+        {
+            var toledo = new ToledoDevice { Porta = par.Porta, Timeout = 300 };
+            toledo.Ativar();
+            Assert.Equal(-9m, toledo.LerPeso());
+            toledo.Desativar();
+        }
+    }
+
+    [Theory]
+    [InlineData("\u0002001500\r", 1.5)]
+    [InlineData("\u0002IIIII\u0003", -1)]
+    [InlineData("\u0002NNNNN\u0003", -2)]
+    [InlineData("\u0002SSSSS\u0003", -10)]
+    public void BalancaDeviceReplyGivesWeightOrStatusCode(string resposta, double esperado)
+    {
+        Assert.Equal((decimal)esperado, new BalancaDevice().InterpretarRespostaPeso(resposta));
+    }
+}
