@@ -4,7 +4,7 @@
 set -euo pipefail
 cd "$(dirname "$0")"
 
-PKGS="mono-devel xvfb socat mariadb-server openssl gcc libsqlite3-0"
+PKGS="mono-devel xvfb socat mariadb-server openssl gcc libsqlite3-0 cups printer-driver-cups-pdf"
 missing=""
 for p in $PKGS; do
   dpkg-query -W -f='${Status}' "$p" 2>/dev/null | grep -q "install ok installed" || missing="$missing $p"
@@ -35,7 +35,8 @@ GRANT ALL ON hangfire.* TO '<usuario>'@'127.0.0.1';
 SQL
 for ip in $(hostname -I); do
   case "$ip" in *:*) continue;; esac
-  mysql -e "CREATE USER IF NOT EXISTS root@'$ip' IDENTIFIED BY 'SENHA_AQUI'; GRANT ALL ON *.* TO root@'$ip';"
+  mysql -e "CREATE USER IF NOT EXISTS root@'$ip' IDENTIFIED BY 'SENHA_AQUI'; GRANT ALL ON *.* TO root@'$ip';
+    CREATE USER IF NOT EXISTS '<usuario>'@'$ip' IDENTIFIED BY '<senha>'; GRANT ALL ON hangfire.* TO '<usuario>'@'$ip';"
 done
 
 # NFC-e signing certificate in Mono's CurrentUser\My store; its subject is Configuracao.NFCeCertificado
@@ -53,3 +54,22 @@ esac
 # Util.RetornarNumeroSerieCertificado opens the store as "MY"; Mono's store folders are case-sensitive.
 s="${XDG_CONFIG_HOME:-$HOME/.config}/.mono/certs"
 [ -e "$s/MY" ] || ln -s My "$s/MY"
+
+# Printer "PDF" (cups-pdf, files in ~/PDF) as the default: the reports and the NFC-e DANFE print there.
+lpstat -r 2>/dev/null | grep -q "is running" || { cupsd; sleep 1; }
+lpstat -p PDF >/dev/null 2>&1 || lpadmin -p PDF -v cups-pdf:/ -E -P /usr/share/ppd/cups-pdf/CUPS-PDF_opt.ppd
+lpadmin -d PDF
+
+# Mail: the host Email.EnviaEmail names is this machine, where stubs/Smtp listens (port 587, STARTTLS with a
+# self-signed certificate for that name in /etc/pdv-smtp, which Mono trusts through cert-sync).
+grep -q "smtplw.com.br" /etc/hosts || echo "127.0.0.1 smtplw.com.br" >> /etc/hosts
+c=/etc/pdv-smtp
+if [ ! -f "$c/smtp.pfx" ]; then
+  mkdir -p "$c"
+  openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -keyout "$c/smtp.key" -out "$c/smtp.crt" \
+    -subj "/CN=smtplw.com.br" -addext "subjectAltName=DNS:smtplw.com.br" 2>/dev/null
+  openssl pkcs12 -export -in "$c/smtp.crt" -inkey "$c/smtp.key" -out "$c/smtp.pfx" -passout pass: \
+    -certpbe PBE-SHA1-3DES -keypbe PBE-SHA1-3DES -macalg sha1
+  cert-sync "$c/smtp.crt" >/dev/null
+fi
+certmgr -list -c -m Trust 2>/dev/null | grep -q "smtplw.com.br" || cert-sync "$c/smtp.crt" >/dev/null

@@ -92,11 +92,12 @@ namespace ACBrFramework.ECF
             Estado = EstadoECF.Venda;
         }
 
+        /// <summary>descontoPorc é o desconto em percentual sobre o total do item.</summary>
         public void VendeItem(string codigo, string descricao, string aliquotaICMS, decimal qtd, decimal valorUnitario, decimal descontoPorc, string unidade)
         {
             Exigir(Estado == EstadoECF.Venda, "Cupom não está em venda.");
             if (qtd <= 0 || valorUnitario < 0) throw new ArgumentException("Quantidade ou valor inválido.");
-            _itens.Add((codigo, Math.Round(qtd * valorUnitario - descontoPorc, 2), false));
+            _itens.Add((codigo, Math.Round(qtd * valorUnitario * (1 - descontoPorc / 100m), 2), false));
         }
 
         /// <summary>Cancela o item pela sua ordem no cupom (1 = primeiro).</summary>

@@ -124,7 +124,7 @@ namespace ACBrFramework.TEFD
                 NomeAdministradora = _gp.ToString().ToUpperInvariant(),
                 Rede = _gp.ToString(),
                 NSU = nsu,
-                CodigoAutorizacaoTransacao = (valor * 100 % 1000000).ToString("000000").Substring(0, 3) + nsu.Substring(3),
+                CodigoAutorizacaoTransacao = (decimal.Truncate(valor * 100) % 1000).ToString("000") + nsu.Substring(3),
                 Debito = _gp == TefTipo.SmartPos_PayGo
             });
             return true;
@@ -133,11 +133,9 @@ namespace ACBrFramework.TEFD
         public void ConfirmarTransacoesPendentes()
         {
             if (RespostasPendentes.Count == 0) return;
-            var via = new ComandaECFAbreVinculadoEventArgs();
-            OnComandaECFAbreVinculado?.Invoke(this, via);
+            OnComandaECFAbreVinculado?.Invoke(this, new ComandaECFAbreVinculadoEventArgs());
             OnComandaECFImprimeVia?.Invoke(this, new ComandaECFImprimeViaEventArgs());
-            var fecha = new ComandaECFEventArgs();
-            OnComandaECF?.Invoke(this, fecha);
+            OnComandaECF?.Invoke(this, new ComandaECFEventArgs());
             RespostasPendentes.Clear();
             OnDepoisConfirmarTransacoes?.Invoke(this, new DepoisConfirmarTransacoesEventArgs());
         }

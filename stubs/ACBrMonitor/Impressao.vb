@@ -13,8 +13,10 @@ Imports ZXing
 Public Class Documento
     Private Const Largura As Single = 216 ' points inside the 80 mm paper
     Private Const Margem As Single = 5
-    Private Shared ReadOnly Fonte As New Font(FontFamily.GenericMonospace, 7.2F, GraphicsUnit.Point)
-    Private Shared ReadOnly Negrita As New Font(FontFamily.GenericMonospace, 7.2F, FontStyle.Bold, GraphicsUnit.Point)
+    Private Shared ReadOnly Fonte As New Font(FontFamily.GenericMonospace, 7.2F, GraphicsUnit.Pixel)
+    Private Shared ReadOnly Negrita As New Font(FontFamily.GenericMonospace, 7.2F, FontStyle.Bold, GraphicsUnit.Pixel)
+    Private Shared ReadOnly FontePt As New Font(FontFamily.GenericMonospace, 7.2F, GraphicsUnit.Point)
+    Private Shared ReadOnly NegritaPt As New Font(FontFamily.GenericMonospace, 7.2F, FontStyle.Bold, GraphicsUnit.Point)
     Private Const Colunas As Integer = 48
     Private ReadOnly Itens As New List(Of Object())
 
@@ -66,7 +68,7 @@ Public Class Documento
     End Function
 
     Private Shared Function Altura(ByVal Item As Object()) As Single
-        If TypeOf Item(0) Is String Then Return Fonte.SizeInPoints * 1.25F
+        If TypeOf Item(0) Is String Then Return Fonte.Size * 1.25F
         Return CType(Item(1), SizeF).Height + 4
     End Function
 
@@ -76,15 +78,20 @@ Public Class Documento
         End Get
     End Property
 
-    ''' <summary>Draws items from Inicio on, in points, until Limite; returns the next item.</summary>
-    Private Function Desenhar(ByVal g As Graphics, ByVal x As Single, ByVal y As Single, ByVal Inicio As Integer, ByVal Limite As Single) As Integer
-        g.PageUnit = GraphicsUnit.Point
+    ''' <summary>Draws items from Inicio on, in points (Escala pixels a point on a picture; 0 on a printer's page), until Limite; returns the next item.</summary>
+    Private Function Desenhar(ByVal g As Graphics, ByVal Escala As Single, ByVal x As Single, ByVal y As Single, ByVal Inicio As Integer, ByVal Limite As Single) As Integer
+        If Escala = 0 Then
+            g.PageUnit = GraphicsUnit.Point
+        Else
+            g.PageUnit = GraphicsUnit.Pixel
+            g.ScaleTransform(Escala, Escala)
+        End If
         g.InterpolationMode = InterpolationMode.NearestNeighbor
         For i = Inicio To Itens.Count - 1
             Dim Item = Itens(i)
             If y + Altura(Item) > Limite AndAlso i > Inicio Then Return i
             If TypeOf Item(0) Is String Then
-                g.DrawString(CStr(Item(0)), If(CBool(Item(1)), Negrita, Fonte), Brushes.Black, x, y)
+                g.DrawString(CStr(Item(0)), If(Escala = 0, If(CBool(Item(1)), NegritaPt, FontePt), If(CBool(Item(1)), Negrita, Fonte)), Brushes.Black, x, y)
             Else
                 Dim s = CType(Item(1), SizeF)
                 g.DrawImage(CType(Item(0), Bitmap), x + (Largura - s.Width) / 2, y + 2, s.Width, s.Height)
@@ -106,7 +113,7 @@ Public Class Documento
             Dim Proximo = 0
             AddHandler pd.PrintPage, Sub(s, e)
                                          Dim Topo = e.MarginBounds.Top * 0.72F
-                                         Proximo = Desenhar(e.Graphics, e.MarginBounds.Left * 0.72F, Topo, Proximo, e.MarginBounds.Bottom * 0.72F)
+                                         Proximo = Desenhar(e.Graphics, 0, e.MarginBounds.Left * 0.72F, Topo, Proximo, e.MarginBounds.Bottom * 0.72F)
                                          e.HasMorePages = Proximo < Itens.Count
                                      End Sub
             pd.Print()
@@ -122,7 +129,7 @@ Public Class Documento
             Using g = Graphics.FromImage(bmp)
                 g.Clear(Color.White)
                 g.TextRenderingHint = Text.TextRenderingHint.AntiAlias
-                Desenhar(g, Margem, Margem, 0, Single.MaxValue)
+                Desenhar(g, 3, Margem, Margem, 0, Single.MaxValue)
             End Using
             Using ms As New MemoryStream
                 bmp.Save(ms, ImageFormat.Jpeg)

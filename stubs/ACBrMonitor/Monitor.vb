@@ -12,14 +12,21 @@ Public Module Monitor
     Public Config As Ini
 
     Sub Main()
-        Dim Ent = Path.Combine(Pasta, "ent.txt")
-        Using Unico As New Mutex(False, "ACBrMonitor-" & Pasta.GetHashCode().ToString("x"))
-            If Not Unico.WaitOne(0) Then Return
-            Do
-                If File.Exists(Ent) Then Atender(Ent)
-                Thread.Sleep(100)
-            Loop
-        End Using
+        ' One monitor a folder: the PDV starts one each time it finds none by name, and under mono
+        ' the process carries the runtime's name.
+        Dim Pid = Path.Combine(Pasta, "ACBrMonitor.pid")
+        Dim Outro As Integer
+        If File.Exists(Pid) AndAlso Integer.TryParse(File.ReadAllText(Pid).Trim, Outro) AndAlso Outro <> Process.GetCurrentProcess().Id Then
+            Dim Cmd = "/proc/" & Outro & "/cmdline"
+            If File.Exists(Cmd) AndAlso File.ReadAllText(Cmd).Contains("ACBrMonitor.exe") Then Return
+        End If
+        File.WriteAllText(Pid, Process.GetCurrentProcess().Id.ToString())
+        Config = New Ini(Path.Combine(Pasta, "ACBrMonitor.ini"))
+        Dim Ent = Path.Combine(Pasta, Config.Ler("ACBrMonitor", "TXT_Entrada", "ent.txt"))
+        Do
+            If File.Exists(Ent) Then Atender(Ent)
+            Thread.Sleep(100)
+        Loop
     End Sub
 
     Private Sub Atender(ByVal Ent As String)
@@ -79,9 +86,22 @@ Public Module Monitor
         End Try
     End Sub
 
-    ''' <summary>Windows paths from the PDV (backslashes) on this machine; relative ones from the working folder.</summary>
+    ''' <summary>
+    ''' Windows paths from the PDV (backslashes, any letter case: "nfe\" for the folder NFE) on this
+    ''' machine; relative ones from the working folder.
+    ''' </summary>
     Public Function Caminho(ByVal p As String) As String
-        Return Path.GetFullPath(p.Trim.Replace("\"c, Path.DirectorySeparatorChar))
+        Dim Completo = Path.GetFullPath(p.Trim.Replace("\"c, Path.DirectorySeparatorChar))
+        Dim Atual = Path.GetPathRoot(Completo)
+        For Each Parte In Completo.Substring(Atual.Length).Split({Path.DirectorySeparatorChar}, StringSplitOptions.RemoveEmptyEntries)
+            Dim Proximo = Path.Combine(Atual, Parte)
+            If Not File.Exists(Proximo) AndAlso Not Directory.Exists(Proximo) AndAlso Directory.Exists(Atual) Then
+                Dim Igual = Directory.EnumerateFileSystemEntries(Atual).FirstOrDefault(Function(e) String.Equals(Path.GetFileName(e), Parte, StringComparison.OrdinalIgnoreCase))
+                If Igual IsNot Nothing Then Proximo = Igual
+            End If
+            Atual = Proximo
+        Next
+        Return Atual
     End Function
 
     ''' <summary>A folder named in ACBrMonitor.ini, created when missing.</summary>

@@ -132,7 +132,7 @@ namespace DevExpress.LookAndFeel
         }
 
         /// <summary>The style in force: this one's, or the default's when UseDefaultLookAndFeel is on.</summary>
-        public LookAndFeelStyle ActiveStyle => useDefault && this != Default ? Default.Style : style;
+        internal LookAndFeelStyle ActiveStyle => useDefault && this != Default ? Default.Style : style;
     }
 }
 

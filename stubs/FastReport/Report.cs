@@ -122,16 +122,23 @@ namespace FastReport
             var fonte = new Font(FontFamily.GenericMonospace, 8f);
             doc.PrintPage += (s, e) =>
             {
+                // Texto por ponto, quebrado à mão na largura útil (fonte monoespaçada).
+                float largura = e.Graphics.MeasureString(new string('M', 20), fonte).Width / 20;
+                int colunas = Math.Max(10, (int)(e.MarginBounds.Width / largura));
+                float alturaLinha = fonte.GetHeight(e.Graphics);
                 float y = e.MarginBounds.Top;
                 while (proxima < linhas.Count)
                 {
                     var linha = linhas[proxima];
-                    float altura = linha is Image img ? Math.Min(img.Height, e.MarginBounds.Width) : fonte.GetHeight(e.Graphics);
+                    var partes = linha is string texto ? Enumerable.Range(0, Math.Max(1, (texto.Length + colunas - 1) / colunas))
+                        .Select(i => texto.Substring(i * colunas, Math.Min(colunas, texto.Length - i * colunas))).ToList() : null;
+                    float altura = linha is Image img ? Math.Min(img.Height, e.MarginBounds.Width) : alturaLinha * partes.Count;
                     if (y + altura > e.MarginBounds.Bottom && y > e.MarginBounds.Top) break;
                     if (linha is Image imagem)
                         e.Graphics.DrawImage(imagem, e.MarginBounds.Left, y, altura, altura);
                     else
-                        e.Graphics.DrawString((string)linha, fonte, Brushes.Black, new RectangleF(e.MarginBounds.Left, y, e.MarginBounds.Width, altura));
+                        for (int i = 0; i < partes.Count; i++)
+                            e.Graphics.DrawString(partes[i], fonte, Brushes.Black, e.MarginBounds.Left, y + i * alturaLinha);
                     y += altura;
                     proxima++;
                 }

@@ -22,7 +22,7 @@ Namespace System.Data.OleDb
             sqlServer = provedor <> "" AndAlso provedor.IndexOf("Jet", StringComparison.OrdinalIgnoreCase) < 0 AndAlso provedor.IndexOf("ACE", StringComparison.OrdinalIgnoreCase) < 0
             If sqlServer Then
                 Dim banco = If(chaves.ContainsKey("Initial Catalog"), chaves("Initial Catalog"), If(chaves.ContainsKey("Database"), chaves("Database"), ""))
-                Return Caminho(AppDomain.CurrentDomain.BaseDirectory & banco & ".mdb")
+                Return Caminho(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, banco & ".mdb"))
             End If
             Return Caminho(If(chaves.ContainsKey("Data Source"), chaves("Data Source"), ""))
         End Function
@@ -51,15 +51,17 @@ Namespace System.Data.OleDb
         Friend Shared Function Abrir(connectionString As String, ByRef sqlServer As Boolean) As SqliteConnection
             OleDbJet.Registrar()
             Dim nome = Arquivo(connectionString, sqlServer)
-            If File.Exists(nome) Then Return Conectar(nome)
-            If nome = "" OrElse Script(nome) Is Nothing OrElse Not Directory.Exists(Path.GetDirectoryName(nome)) Then
-                Throw New OleDbException("Could not find file '" & nome & "'.", Nothing)
-            End If
-            Return Criar(nome)
+            SyncLock GetType(OleDbBanco)
+                If File.Exists(nome) Then Return Conectar(nome)
+                If nome = "" OrElse Script(nome) Is Nothing OrElse Not Directory.Exists(Path.GetDirectoryName(nome)) Then
+                    Throw New OleDbException("Could not find file '" & nome & "'.", Nothing)
+                End If
+                Return Criar(nome)
+            End SyncLock
         End Function
 
         Private Shared Function Script(nome As String) As String
-            Dim s = Caminho(AppDomain.CurrentDomain.BaseDirectory & "Banco/" & Path.GetFileNameWithoutExtension(nome) & ".sql")
+            Dim s = Caminho(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Banco", Path.GetFileNameWithoutExtension(nome) & ".sql"))
             Return If(File.Exists(s), s, Nothing)
         End Function
 

@@ -14,7 +14,8 @@ namespace PDV
     public enum ModoTrabalho
     {
         Online,
-        Offline
+        Offline,
+        TelaDoCaixa
     }
 
     public enum TipoOperacaoEnum

@@ -31,7 +31,7 @@ Public Class LerLog
             Do While Not ler.EndOfStream
 
                 ' The first line alone sets ws_ok. Every later line is appended after a space.
-                If ws_função = "Status" Then
+                If ws_função = "Status" OrElse {"TesteECF", "AbreCupom", "VendeItem", "Totalizar", "Pagamento", "FechaCupom"}.Contains(ws_função) Then
                     x = ler.ReadLine()
 
                     If x.Contains("OK") Then

@@ -258,7 +258,7 @@ Module ModuloGeral
         Next
         If ws_erro = 1 Then
             If Dir(PathAcBrNfeMonitor & "\ACBrMonitor.exe", vbNormal) <> "" Then
-                Shell(PathAcBrNfeMonitor & "\ACBrMonitor.exe")
+                Shell(IO.Path.GetFullPath(Replace(PathAcBrNfeMonitor & "\ACBrMonitor.exe", "\", IO.Path.DirectorySeparatorChar)))
             Else
                 MsgBox("Atenção! Monitor de NFe Não Encontrado em : " & PathAcBrNfeMonitor & "\ACBrMonitor.exe, Entrar em Contato com o Suporte.")
             End If

@@ -41,6 +41,14 @@ namespace PDV
             set { _emissor = value; }
         }
 
+        /// <summary>
+        /// Work modes by name, as the synchronization compares them.
+        /// </summary>
+        public static class ModosTrabalho
+        {
+            public const ModoTrabalho TelaDoCaixa = PDV.ModoTrabalho.TelaDoCaixa;
+        }
+
         public static ModoTrabalho ModoTrabalho
         {
             get { return _modoTrabalho; }

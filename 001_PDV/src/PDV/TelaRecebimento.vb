@@ -36,13 +36,19 @@ Public Class TelaRecebimento
             Conexao.Close()
         End Try
         Dim Recebido As Double = 0
+        Dim Dinheiro As Double = 0
         For Each Linha As DataGridViewRow In DataGridViewTelaRecebimento.Rows
-            If Not IsDBNull(Linha.Cells(1).Value) Then Recebido += CDbl(Linha.Cells(1).Value)
+            If IsDBNull(Linha.Cells(1).Value) Then Continue For
+            Recebido += CDbl(Linha.Cells(1).Value)
+            If Trim("" & Linha.Cells(2).Value) = "DIN" Then Dinheiro += CDbl(Linha.Cells(1).Value)
         Next
         txtRecebido.Text = Format(Recebido, "###,##0.00")
         ValortextboxRecebimento = Recebido
         ValortextboxTotalFixo = ValorTotalPedidoTelaRecebimento
-        cmdConfirmarPagamento.Enabled = Recebido > 0 AndAlso Recebido >= ValorTotalPedidoTelaRecebimento
+        ' Change is given in cash only, so it cannot be more than the cash handed over.
+        troco = Math.Round(Recebido - ValorTotalPedidoTelaRecebimento, 2)
+        cmdConfirmarPagamento.Enabled = Recebido > 0 AndAlso troco >= 0 AndAlso troco <= Dinheiro
+        LabelTituloRecebido.Text = If(troco > 0, "Recebido (troco R$ " & Format(troco, "###,##0.00") & ")", "Recebido")
         txtRecebido.ForeColor = If(cmdConfirmarPagamento.Enabled, Color.Blue, Color.Red)
         LabelTituloRecebido.ForeColor = txtRecebido.ForeColor
     End Sub
@@ -104,14 +110,20 @@ Public Class TelaRecebimento
 
     Private Sub DataGridViewTelaRecebimento_KeyDown(sender As Object, e As KeyEventArgs) Handles DataGridViewTelaRecebimento.KeyDown
         If e.KeyCode = Keys.Enter Then
-            e.Handled = True
+            e.SuppressKeyPress = True
             InformarValor()
         End If
     End Sub
 
     Private Sub TelaRecebimento_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
-        If e.KeyCode = Keys.F5 Then cmdConfirmarPagamento.PerformClick()
-        If e.KeyCode = Keys.Escape Then cmdSair.PerformClick()
+        If e.KeyCode = Keys.F5 Then
+            e.Handled = True
+            cmdConfirmarPagamento.PerformClick()
+        End If
+        If e.KeyCode = Keys.Escape Then
+            e.Handled = True
+            cmdSair.PerformClick()
+        End If
     End Sub
 
     Private Sub cmdConfirmarPagamento_Click(sender As Object, e As EventArgs) Handles cmdConfirmarPagamento.Click

@@ -7,7 +7,8 @@ Partial Public Class cGerenciamento_de_Pagamento
     ''' Receives the orders chosen in the Caixa grid (one customer) with the amounts given in
     ''' TelaRecebimento (formapagto.Valor). Each order gets its stock out ([Caixa]BaixarEstoque)
     ''' and status '1'; the payments go to caixa once, on the last order, which is also the one
-    ''' the fiscal coupon is made for.
+    ''' the fiscal coupon is made for. The change (troco, worked out by TelaRecebimento) comes off
+    ''' the cash payment.
     ''' </summary>
     Public Sub ReceberPedidos(Pedidos As List(Of String))
         For Each Pedido As String In Pedidos
@@ -40,6 +41,12 @@ Partial Public Class cGerenciamento_de_Pagamento
                 DescriDePagtoTelaRecebimento = "" & Pagto("DescriçãoPagto")
                 ValorPagtoTelaRecebimento = Pagto("Valor")
                 TipoDoPagtoTelaRecebimento = Trim("" & Pagto("Tipo"))
+                If TipoDoPagtoTelaRecebimento = "DIN" AndAlso troco > 0 Then
+                    Dim Desconta As Double = Math.Min(troco, ValorPagtoTelaRecebimento)
+                    ValorPagtoTelaRecebimento -= Desconta
+                    troco -= Desconta
+                    If ValorPagtoTelaRecebimento <= 0 Then Continue For
+                End If
                 InserePedidosNoCaixa()
             Next
             log(Now & " Caixa - Recebidos os pedidos: " & String.Join(",", Pedidos), App_Path() & "LOGPDV.dat")

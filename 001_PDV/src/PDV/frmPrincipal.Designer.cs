@@ -132,7 +132,7 @@ namespace PDV
             // pictureLogoEmpresa
             // 
             this.pictureLogoEmpresa.BackColor = System.Drawing.Color.Transparent;
-            this.pictureLogoEmpresa.Image = global::PDV.Resources.Logo;
+            this.pictureLogoEmpresa.Image = global::PDV.Properties.Resources.Logo;
             this.pictureLogoEmpresa.Location = new System.Drawing.Point(28, 26);
             this.pictureLogoEmpresa.Margin = new System.Windows.Forms.Padding(4);
             this.pictureLogoEmpresa.Name = "pictureLogoEmpresa";
@@ -322,7 +322,7 @@ namespace PDV
             // pictureBox3
             // 
             this.pictureBox3.Dock = System.Windows.Forms.DockStyle.Right;
-            this.pictureBox3.Image = global::PDV.Resources.Info_24x24;
+            this.pictureBox3.Image = global::PDV.Properties.Resources.Info_24x24;
             this.pictureBox3.Location = new System.Drawing.Point(1263, 6);
             this.pictureBox3.Name = "pictureBox3";
             this.pictureBox3.Padding = new System.Windows.Forms.Padding(0, 30, 0, 0);

@@ -782,10 +782,14 @@ namespace PDV
 
 		private void VenderProdutoDaLista()
 		{
-			if (gridViewCPI.GetFocusedRow() is Produto produto)
+			// The search list holds only ID, description and price, so the product is loaded whole
+			// for the emitter's checks.
+			if (gridViewCPI.GetFocusedRow() is Produto encontrado)
 			{
 				decimal quantidade;
-				this.VenderProduto(produto, decimal.TryParse(txtPROEM.Text, out quantidade) ? quantidade : 1);
+				var produto = Produto.LocalizarPorID(encontrado.ID);
+				if (produto != null)
+					this.VenderProduto(produto, decimal.TryParse(txtPROEM.Text, out quantidade) ? quantidade : 1);
 			}
 		}
 

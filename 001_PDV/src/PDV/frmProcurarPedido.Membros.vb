@@ -93,8 +93,13 @@ Partial Public Class frmProcurarPedido
         frmProcurarPedido_KeyDown(Me, e)
     End Sub
 
+    ' Botão direito: o menu da grade age sobre a linha clicada.
     Private Sub DataGridProcuraPed_MouseClick(sender As Object, e As MouseEventArgs) Handles DataGridProcuraPed.MouseClick
-        If e.Button = MouseButtons.Right Then ContextMenuStrip1.Show(DataGridProcuraPed, e.Location)
+        If e.Button <> MouseButtons.Right Then Exit Sub
+        Dim linha = DataGridProcuraPed.HitTest(e.X, e.Y).RowIndex
+        If linha < 0 Then Exit Sub
+        DataGridProcuraPed.ClearSelection()
+        DataGridProcuraPed.Rows(linha).Selected = True
     End Sub
 
     ' O menu só abre com um pedido escolhido.
@@ -150,7 +155,7 @@ Partial Public Class frmProcurarPedido
         LimparLog.logEvento(PathSaiNfe)
     End Sub
 
-    ' Limpar dados da NFC-e: tira do pedido a chave e a nota que não foram autorizadas.
+    ' Limpar dados da NFC-e: tira do cabeçalho do pedido a chave, o número e o motivo da NFC-e.
     Private Sub LimparDadosDaNFCeToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles LimparDadosDaNFCeToolStripMenuItem.Click
         If DataGridProcuraPed.SelectedRows.Count = 0 Then MsgBox("Selecionar pedido.", MsgBoxStyle.Critical) : Exit Sub
         Dim número = DataGridProcuraPed.SelectedRows(0).Cells(0).Value

@@ -152,6 +152,14 @@ namespace PDV.Emissor
             return true;
         }
 
+        /// <summary>
+        /// Efetua um pagamento informado só pelo valor e pela forma (o tipo do título: DINHEIRO, CHEQUE, CARTAO...)
+        /// </summary>
+        public bool EfetuarPagamento(decimal valorPagamento, string codigoFormaPagamento = "")
+        {
+            return EfetuarPagamento(new VendaPag { ValorInformado = valorPagamento, ValorPago = valorPagamento, TituloTipo = codigoFormaPagamento });
+        }
+
         private int GerarCodigoNumerico()
         {
             // Each call builds a new Random seeded from the clock. The result falls in the range

@@ -155,7 +155,7 @@ namespace PDV.GerenciadorTEF
             Util.Mensagem("Mensagem da Administradora do Cartão de Crédito:" + e.Mensagem);
         }
 
-        public static DadosAutorizacao CRT(decimal valor, string indicePag)
+        public static DadosAutorizacao CRT(decimal valor, string indicePag = "")
         {
             if (_TEFD.CRT(valor, indicePag, "", 0))
             {

@@ -46,6 +46,10 @@ namespace PDV.Modelos
         public int BalancaTimeout { get; set; }
         public int BalancaVelocidade { get; set; }
         public bool BalancaCapturaAuto { get; set; }
+        /// <summary>
+        /// Scale library (a BibliotecaBalancaEnum name); not a Configuracao column, so it keeps SharpBal.
+        /// </summary>
+        public string BalancaBiblioteca { get; set; } = nameof(PDV.Enums.BibliotecaBalancaEnum.SharpBal);
         public string NFCeCertificado { get; set; }
         public string NFCeAmbiente { get; set; }
         public string NFCeIDCSC { get; set; }

@@ -18,3 +18,8 @@ namespace PDV.Modelos
 		}
 	}
 }
+
+namespace PDV.Funcoes.NFe
+{
+	// NF-e helper functions; NotaFiscal imports this namespace, nothing in it is used yet.
+}

@@ -1,0 +1,28 @@
+using System;
+using PDV.Emissor;
+using PDV.Modelos;
+using Xunit;
+
+namespace PDV.Tests
+{
+    // CS-06: a coupon on the fiscal printer stand-in, from the equipment check to its closing (Xvfb).
+    public class EmissorECFTests : IClassFixture<BancoPdv>
+    {
+        [Fact]
+        public void CupomAbertoVendidoPagoEFechado()
+        {
+            AppInfo.Configuracao = Configuracao.GetConfiguracao();
+            AppInfo.Configuracao.ImpressoraModelo = "Bematech";
+            AppInfo.Configuracao.ImpressoraPorta = "/dev/ttyS0";
+            var emissor = new EmissorECF();
+            using (var form = new frmInicializacao(emissor))
+                emissor.InicializarEquipamento(form);
+
+            emissor.IniciarVenda(new Venda());
+            emissor.VenderItem(new VendaItem { Codigo = "7891234567895", Descricao = "REFRIGERANTE", AliquotaECF = "FF", Quantidade = 2, ValorUnitario = 5, Unidade = "UN" });
+            Assert.Throws<Exception>(() => emissor.EfetuarPagamento(new VendaPag { TituloTipo = "CREDIARIO", ValorPago = 10 }));
+            emissor.EfetuarPagamento(new VendaPag { TituloTipo = "DINHEIRO", ValorPago = 10 });
+            Assert.True(emissor.FinalizarVenda());
+        }
+    }
+}
