@@ -1,6 +1,8 @@
-// Stand-in for ACBrFramework's ACBrECF (fiscal printer): keeps the coupon state the PDV drives, no device protocol.
+// Stand-in for ACBrFramework's ACBrECF (fiscal printer): keeps the coupon state the PDV drives and prints the closed coupon on the default printer.
 using System;
 using System.Collections.Generic;
+using System.Drawing;
+using System.Drawing.Printing;
 using System.Linq;
 
 namespace ACBrFramework
@@ -60,7 +62,9 @@ namespace ACBrFramework.ECF
     {
         private bool _ativo;
         private readonly List<(string Codigo, decimal Total, bool Cancelado)> _itens = new List<(string, decimal, bool)>();
+        private readonly List<string> _linhas = new List<string>();
         private decimal _pago;
+        private int _coo;
         private FormaPagamento[] _formas;
 
         public ModeloECF Modelo { get; set; }
@@ -88,6 +92,7 @@ namespace ACBrFramework.ECF
         {
             Exigir(Estado == EstadoECF.Livre, "Cupom já aberto.");
             _itens.Clear();
+            _linhas.Clear();
             _pago = 0;
             Estado = EstadoECF.Venda;
         }
@@ -98,6 +103,7 @@ namespace ACBrFramework.ECF
             Exigir(Estado == EstadoECF.Venda, "Cupom não está em venda.");
             if (qtd <= 0 || valorUnitario < 0) throw new ArgumentException("Quantidade ou valor inválido.");
             _itens.Add((codigo, Math.Round(qtd * valorUnitario * (1 - descontoPorc / 100m), 2), false));
+            _linhas.Add($"{_itens.Count:000} {codigo} {descricao} {qtd:0.###} {unidade} x {valorUnitario:N2} {aliquotaICMS} {_itens[_itens.Count - 1].Total:N2}");
         }
 
         /// <summary>Cancela o item pela sua ordem no cupom (1 = primeiro).</summary>
@@ -107,6 +113,7 @@ namespace ACBrFramework.ECF
             if (numItem < 1 || numItem > _itens.Count || _itens[numItem - 1].Cancelado)
                 throw new ArgumentException("Item " + numItem + " não pode ser cancelado.");
             _itens[numItem - 1] = (_itens[numItem - 1].Codigo, _itens[numItem - 1].Total, true);
+            _linhas.Add($"ITEM {numItem:000} CANCELADO -{_itens[numItem - 1].Total:N2}");
         }
 
         public void SubtotalizaCupom()
@@ -122,13 +129,28 @@ namespace ACBrFramework.ECF
             if (_formas == null || !_formas.Any(f => f.Indice == codFormaPagto)) throw new ArgumentException("Forma de pagamento " + codFormaPagto + " não programada.");
             if (valor <= 0) throw new ArgumentException("Valor de pagamento inválido.");
             _pago += valor;
+            _linhas.Add($"{_formas.First(f => f.Indice == codFormaPagto).Descricao} {valor:N2}");
         }
 
         public void FechaCupom()
         {
             Exigir(Estado == EstadoECF.Pagamento, "Cupom não está em pagamento.");
-            if (_pago < _itens.Where(i => !i.Cancelado).Sum(i => i.Total)) throw new InvalidOperationException("Pagamento menor que o total do cupom.");
+            var total = _itens.Where(i => !i.Cancelado).Sum(i => i.Total);
+            if (_pago < total) throw new InvalidOperationException("Pagamento menor que o total do cupom.");
+            _linhas.Insert(0, $"CUPOM FISCAL  COO {++_coo:000000}  {DateTime.Now:dd/MM/yyyy HH:mm:ss}");
+            _linhas.AddRange(new[] { $"TOTAL R$ {total:N2}", $"TROCO R$ {_pago - total:N2}", $"{Modelo} {Device.Porta}" });
+            Imprimir(_linhas.ToArray());
             Estado = EstadoECF.Livre;
+        }
+
+        private static void Imprimir(string[] linhas)
+        {
+            using (var doc = new PrintDocument { DocumentName = "Cupom fiscal" })
+            using (var fonte = new Font(FontFamily.GenericMonospace, 8))
+            {
+                doc.PrintPage += (s, e) => e.Graphics.DrawString(string.Join(Environment.NewLine, linhas), fonte, Brushes.Black, e.MarginBounds.Location);
+                doc.Print();
+            }
         }
 
         public void CancelaCupom()

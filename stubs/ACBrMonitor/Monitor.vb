@@ -11,6 +11,14 @@ Public Module Monitor
     Public Pasta As String = AppDomain.CurrentDomain.BaseDirectory
     Public Config As Ini
 
+    <Runtime.InteropServices.DllImport("libc")>
+    Private Function open(ByVal Caminho As String, ByVal Modo As Integer) As Integer
+    End Function
+
+    <Runtime.InteropServices.DllImport("libc")>
+    Private Function dup2(ByVal De As Integer, ByVal Para As Integer) As Integer
+    End Function
+
     Sub Main()
         ' One monitor a folder: the PDV starts one each time it finds none by name, and under mono
         ' the process carries the runtime's name.
@@ -21,6 +29,14 @@ Public Module Monitor
             If File.Exists(Cmd) AndAlso File.ReadAllText(Cmd).Contains("ACBrMonitor.exe") Then Return
         End If
         File.WriteAllText(Pid, Process.GetCurrentProcess().Id.ToString())
+        ' A host program in the background: it lets go of the console of the program that started
+        ' it (Shell passes its own), so that one's output ends when it does.
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            Dim Nulo = open("/dev/null", 2)
+            For Each Fd In {0, 1, 2}
+                dup2(Nulo, Fd)
+            Next
+        End If
         Config = New Ini(Path.Combine(Pasta, "ACBrMonitor.ini"))
         Dim Ent = Path.Combine(Pasta, Config.Ler("ACBrMonitor", "TXT_Entrada", "ent.txt"))
         Do

@@ -79,9 +79,10 @@ Public Module NFe
         Return If(x Is Nothing, "", x.Value)
     End Function
 
+    ' The PDV writes its dates as pt-BR text (Now & "").
     Private Function Data(ByVal Texto As String) As DateTimeOffset
         Dim d As DateTimeOffset
-        For Each c In {CultureInfo.CurrentCulture, New CultureInfo("pt-BR"), CultureInfo.InvariantCulture}
+        For Each c In {New CultureInfo("pt-BR"), CultureInfo.CurrentCulture, CultureInfo.InvariantCulture}
             If DateTimeOffset.TryParse(Texto, c, DateTimeStyles.AssumeLocal, d) Then Return d
         Next
         Return DateTimeOffset.Now

@@ -1,10 +1,16 @@
 /* Stands in for kernel32's profile API (Get/WritePrivateProfileString, GetSystemDirectory, GetWindowsDirectory) and user32's GetSystemMenu/RemoveMenu. */
 #include <ctype.h>
+#include <pthread.h>
 #include <dirent.h>
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
 #include <strings.h>
+#include <unistd.h>
+
+/* One call at a time, as Windows serialises the profile calls; a written file replaces the old
+   one whole (rename), so a reader never sees it half written. */
+static pthread_mutex_t trava = PTHREAD_MUTEX_INITIALIZER;
 
 /* Windows path -> this machine's path: "\" becomes "/", repeated separators fold, and a name that
    does not exist is looked up ignoring case, as Windows does. */
@@ -122,7 +128,9 @@ static long le_perfil(const char *secao, const char *chave, const char *padrao,
 
 long GetPrivateProfileString(char *secao, char *chave, char *padrao, char *retorno, long tamanho, char *arquivo)
 {
+    pthread_mutex_lock(&trava);
     long n = le_perfil(secao, chave, padrao, retorno, tamanho, arquivo);
+    pthread_mutex_unlock(&trava);
     um_byte_por_caractere(secao); um_byte_por_caractere(chave); um_byte_por_caractere(padrao); um_byte_por_caractere(arquivo);
     return n;
 }
@@ -180,17 +188,21 @@ static long grava_perfil(const char *secao, const char *chave, const char *valor
         if (!achouSecao) { PUT("["); PUT(secao); PUT("]\n"); }
         PUT(nova);
     }
-    f = fopen(nome, "w");
+    char novo[4200];
+    snprintf(novo, sizeof novo, "%s.%d.tmp", nome, (int)getpid());
+    f = fopen(novo, "w");
     if (!f) { free(saida); return 0; }
     fwrite(saida, 1, len, f);
     fclose(f);
     free(saida);
-    return 1;
+    return rename(novo, nome) == 0;
 }
 
 long WritePrivateProfileString(char *secao, char *chave, char *valor, char *arquivo)
 {
+    pthread_mutex_lock(&trava);
     long r = grava_perfil(secao, chave, valor, arquivo);
+    pthread_mutex_unlock(&trava);
     um_byte_por_caractere(secao); um_byte_por_caractere(chave); um_byte_por_caractere(valor); um_byte_por_caractere(arquivo);
     return r;
 }

@@ -5,7 +5,10 @@ Public Class BLLProdutos
     ''' </summary>
     Public Shared Function ConsultarProdutos(ByVal Codigo As String) As Model_Produtos
         Dim oProdutos As New BLL.Produtos
+        ' The SAT extract calls this while it reads the order's items through the shared MyDR.
+        Dim Leitor As OleDb.OleDbDataReader = MyDR
         Dim Produto As Model.Produtos = oProdutos.ConsultarProdutoPorCódigo(Codigo)
+        MyDR = Leitor
         If Produto Is Nothing Then Return Nothing
         Dim ModelProduto As New Model_Produtos
         With ModelProduto

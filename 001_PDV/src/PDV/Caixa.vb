@@ -27,6 +27,8 @@ Public Class Caixa
         Permissão()
         cmdSegundaVia.Enabled = False
         Utilidades.Carrega_Dados_do_EstoqueIni()
+        TempoDeAtualizacaoDePedidos = TempoAtualizaPedidos
+        Timer1.Enabled = Val(TempoDeAtualizacaoDePedidos) > 0
         Utilidades.VerificaCamposNoBancoSAT()
 
     End Sub

@@ -94,6 +94,8 @@ Public Class FrmCodCliente
     ''' limit.
     ''' </summary>
     Sub VerificarLimiteRetiradoCliente(ByVal codcli As String)
+        ' ExplorarClientes calls this too: the limit and the name are those of codcli.
+        Clientes = oClientes.ConsultarClientePorCódigo(codcli)
         MySql = " select sum(qte*valor) as total from retirada where flag<>'P' and  cliente= ?"
         MySql = MySql & ""
         Conexao = New System.Data.OleDb.OleDbConnection(ConnectionString)
@@ -105,8 +107,10 @@ Public Class FrmCodCliente
             MyDR = cmd.ExecuteReader(CommandBehavior.CloseConnection)
             If MyDR.Read Then
 
-                ' With no open withdrawals the sum is NULL and the label is left unchanged.
-                If Not IsDBNull(MyDR.Item("total")) Then
+                ' With no open withdrawals the sum is NULL: the whole limit is left.
+                If IsDBNull(MyDR.Item("total")) Then
+                    FrmPrincipal.Label10.Text = Clientes.RazaoSocial & " R$ " & Clientes.LimiteCredito
+                Else
                     ' Only a strictly greater total warns: with a limit of 500, a total of 320
                     ' shows R$ 180 and a total of 500 shows R$ 0.
                     If MyDR.Item("total") > Clientes.LimiteCredito Then

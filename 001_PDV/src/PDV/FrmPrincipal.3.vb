@@ -262,6 +262,7 @@ Partial Public Class FrmPrincipal
                     ExibirDatagrid()
                     Recalcular_QteItens()
                 End If
+                Exit For
             End If
         Next
     End Sub

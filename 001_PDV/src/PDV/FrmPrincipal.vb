@@ -447,12 +447,12 @@ Partial Public Class FrmPrincipal
 
                     If System.IO.File.Exists(PastaSistema + "imagens\" + Produtos.estoque_figura) Then
                         If Dir(PastaSistema + "imagens\" + Produtos.estoque_figura, FileAttribute.Normal) <> "" Then
-                            ' Image.FromFile keeps the file open while the image is in use.
-                            PictureBox1.Image = Image.FromFile(PastaSistema + "imagens\" + Produtos.estoque_figura)
+                            ' The file stays open while the image is in use (read as a stream, which also takes the Windows path under Mono).
+                            PictureBox1.Image = Image.FromStream(IO.File.OpenRead(PastaSistema + "imagens\" + Produtos.estoque_figura))
                         End If
                     Else
                         If Dir(PastaSistema + "imagens\logoempresa.jpg", FileAttribute.Normal) <> "" Then
-                            PictureBox1.Image = Image.FromFile(PastaSistema + "imagens\logoempresa.jpg")
+                            PictureBox1.Image = Image.FromStream(IO.File.OpenRead(PastaSistema + "imagens\logoempresa.jpg"))
                         Else
                             PictureBox1.Image = Nothing
                         End If

@@ -100,19 +100,23 @@ namespace PDV
             {
                 int x = area.Left, y = area.Top;
                 bool emNegrito = false;
-                foreach (var parte in (mensagem ?? "").Replace("<b>", "\u0001").Replace("</b>", "\u0002").Split(' '))
+                foreach (var linha in (mensagem ?? "").Replace("<b>", "\u0001").Replace("</b>", "\u0002").Replace("\r", "").Split('\n'))
                 {
-                    string palavra = parte;
-                    if (palavra.StartsWith("\u0001")) { emNegrito = true; palavra = palavra.Substring(1); }
-                    bool fecha = palavra.Contains("\u0002");
-                    palavra = palavra.Replace("\u0002", "").Replace("\u0001", "");
-                    var f = emNegrito ? negrito : fonte;
-                    int largura = TextRenderer.MeasureText(g, palavra, f, Size.Empty, TextFormatFlags.NoPadding).Width;
-                    int espaco = TextRenderer.MeasureText(g, "x x", f, Size.Empty, TextFormatFlags.NoPadding).Width - TextRenderer.MeasureText(g, "xx", f, Size.Empty, TextFormatFlags.NoPadding).Width;
-                    if (x + largura > area.Right && x > area.Left) { x = area.Left; y += f.Height + 2; }
-                    TextRenderer.DrawText(g, palavra, f, new Point(x, y), cor, TextFormatFlags.NoPadding);
-                    x += largura + espaco;
-                    if (fecha) emNegrito = false;
+                    foreach (var parte in linha.Split(' '))
+                    {
+                        string palavra = parte;
+                        if (palavra.StartsWith("\u0001")) { emNegrito = true; palavra = palavra.Substring(1); }
+                        bool fecha = palavra.Contains("\u0002");
+                        palavra = palavra.Replace("\u0002", "").Replace("\u0001", "");
+                        var f = emNegrito ? negrito : fonte;
+                        int largura = TextRenderer.MeasureText(g, palavra, f, Size.Empty, TextFormatFlags.NoPadding).Width;
+                        int espaco = TextRenderer.MeasureText(g, "x x", f, Size.Empty, TextFormatFlags.NoPadding).Width - TextRenderer.MeasureText(g, "xx", f, Size.Empty, TextFormatFlags.NoPadding).Width;
+                        if (x + largura > area.Right && x > area.Left) { x = area.Left; y += f.Height + 2; }
+                        TextRenderer.DrawText(g, palavra, f, new Point(x, y), cor, TextFormatFlags.NoPadding);
+                        x += largura + espaco;
+                        if (fecha) emNegrito = false;
+                    }
+                    x = area.Left; y += fonte.Height + 2;
                 }
             }
         }

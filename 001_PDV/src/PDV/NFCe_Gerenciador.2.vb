@@ -7,6 +7,7 @@ Partial Public Class NFCe_Gerenciador
     Public Sub Gerar_NFCe(ByVal NumPedido As String, ByVal cpf As String)
         MeuLog.log(String.Format(Now & " - PDV - gerando NFC-e do pedido: " & NumPedido), App_Path() & "LOGPDV.dat")
 
+        If Val(CódigoDaEmpresa) = 0 Then CódigoDaEmpresa = CodEmpresa
         Empresa = OEmpresa.ConsultarEmpresaPorCódigo(CódigoDaEmpresa)
 
         ListadePedidos = opedido.ConsultarPedido(NumPedido)

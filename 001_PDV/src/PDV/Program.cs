@@ -65,7 +65,7 @@ namespace PDV
 
             // Only the file's existence is tested here. The connection itself is tested later, and
             // the program exits if it fails.
-            if (!File.Exists(Path.Combine(Application.StartupPath, "pdv.ini")))
+            if (!File.Exists(Path.Combine(Application.StartupPath, "PDV.ini")))
             {
                 Util.Debug(@"Arquivo de configurações pdv.ini não encontrado, abrindo janela de configurações do banco de dados...");
                 using (var frmp = new frmParametrosDB())
@@ -317,10 +317,9 @@ namespace PDV
             }
 
             Util.Debug(string.Format("Tipo de trabalho: {0}", localSalvo));
-            // Enum.Parse is case-sensitive here, so the stored text must match a ModoTrabalho
-            // member name exactly or this throws. An empty or missing key falls back to "OFFLINE"
-            // just above.
-            AppInfo.ModoTrabalho = (ModoTrabalho)Enum.Parse(typeof(ModoTrabalho), localSalvo);
+            // The stored text must name a ModoTrabalho member, in any case, or this throws. An
+            // empty or missing key falls back to "OFFLINE" just above.
+            AppInfo.ModoTrabalho = (ModoTrabalho)Enum.Parse(typeof(ModoTrabalho), localSalvo, true);
 
             if (AppInfo.ModoTrabalho == ModoTrabalho.Offline)
             {

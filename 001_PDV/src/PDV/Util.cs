@@ -206,7 +206,7 @@ namespace PDV
 
                         return true;
                     }
-                    else if (erro.IndexOf("unable to connect to any of the specifiedmysql hosts") >= 0)
+                    else if (erro.IndexOf("unable to connect to any of the specified mysql hosts") >= 0)
                     {
                         erro = "Tempo de conexão expirado! Verifique o caminho do servidor";
                     }

@@ -22,6 +22,7 @@ Public Class cGeraXMLVenda_Manual
     Public Function Gerando_XML_VendaManual()
         ' The temporary file is rebuilt from scratch on every call, so nothing from the previous
         ' receipt survives.
+        IO.Directory.CreateDirectory(PastaSistema & "SAT")
         System.IO.File.Delete(PastaSistema & "SAT\xmlTempVenda.xml")
         objLogFile = System.IO.File.CreateText(PastaSistema & "SAT\xmlTempVenda.xml")
         XML = "<?xml version=" & Chr(34) & "1.0" & Chr(34) & "?>"

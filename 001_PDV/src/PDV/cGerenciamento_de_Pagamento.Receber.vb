@@ -56,7 +56,10 @@ Partial Public Class cGerenciamento_de_Pagamento
             Conexao.Close()
         End Try
 
+        ' The CF-e takes its payments from the caixa rows just written (classGeraVendaSAT.PAGAMENTO).
+        TipoEmissaoSAT = "Busca"
         Metodo_de_Impressao_Fiscal()
+        TipoEmissaoSAT = ""
         Limpando_Dados()
     End Sub
 

@@ -80,6 +80,7 @@ Public Class classGeraVendaSAT
         '################################################################
         'CODIGO NOVO GERADOR DE ARQUIVO PARA VALIDAnAO'
         '################################################################
+        IO.Directory.CreateDirectory(PastaSistema & "SAT")
         IO.File.Delete(PastaSistema & "SAT\xmlTempVenda.xml")
         ' objLogFile is the shared writer used by every section sub, so those subs may only run
         ' between this CreateText and the Close below.

@@ -60,8 +60,8 @@ namespace PDV
                     var frm = new frmConferenciaCaixa();
 
                     var resultConferencia = frm.ShowDialog();
-                    // This is read whatever the dialog returned. When the count check is off, null
-                    // is passed to FinalizarMovimento.
+                    if (resultConferencia != DialogResult.OK) return;
+                    // When the count check is off, null is passed to FinalizarMovimento.
                     listaConferencia = frm.ListaConferencia;
                 }
 

@@ -249,6 +249,9 @@ namespace PDV
 						command.CommandText = @"DELETE FROM tb_venda WHERE id = @id";
 						MySqlParameter idParameter = command.Parameters.AddWithValue("@id", this.venda.ID);
 						var result = command.ExecuteNonQuery();
+						command.CommandText = @"UPDATE venda SET Status = @status WHERE ID = @id";
+						command.Parameters.AddWithValue("@status", "CANCELADO");
+						command.ExecuteNonQuery();
 					}
 
 					this.LimparTela();
@@ -829,7 +832,6 @@ namespace PDV
 		{
 			switch (e.KeyCode)
 			{
-				case Keys.F2: this.PesquisarCliente(); break;
 				case Keys.F3: this.CancelarVenda(); break;
 				case Keys.F4: this.CancelarItem(); break;
 				case Keys.F7: this.AbrirPagamento(); break;

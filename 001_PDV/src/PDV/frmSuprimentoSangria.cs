@@ -52,7 +52,7 @@ namespace PDV
             decimal.TryParse(this.txtValor.Text, out this._Valor);
             if (this._Valor <= 0M)
             {
-                DialogResult dialogResult = XtraMessageBox.Show("O valor do suprimento deve ser maior que zero.", "Atenção!", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                DialogResult dialogResult = XtraMessageBox.Show(this.Tipo == "Sangria" ? "O valor da sangria deve ser maior que zero." : "O valor do suprimento deve ser maior que zero.", "Atenção!", MessageBoxButtons.OK, MessageBoxIcon.Hand);
                 bool flag = this.txtValor.Focus();
                 return;
             }
@@ -89,9 +89,11 @@ namespace PDV
                 MySqlParameter paramData = cmd.Parameters.AddWithValue("@Data", this._DataHoraEncontrada);
                 MySqlParameter paramHora = cmd.Parameters.AddWithValue("@Hora", this._HoraEncontrada);
                 MySqlParameter paramValor = cmd.Parameters.AddWithValue("@Valor", this._Valor);
-                MySqlParameter paramTipo = cmd.Parameters.AddWithValue("@Tipo", this.txtObservacao.Text);
+                MySqlParameter paramTipo = cmd.Parameters.AddWithValue("@Tipo", this.Tipo);
+                cmd.Parameters.AddWithValue("@Observacao", this.txtObservacao.Text);
 
                 int count = cmd.ExecuteNonQuery();
+                this._ResultadoID = (int)cmd.LastInsertedId;
 
                 // A printer error must not undo or hide the saved entry, so it is only reported
                 // and the success message still follows.
@@ -104,7 +106,7 @@ namespace PDV
                     XtraMessageBox.Show(string.Format("Não foi possível imprimir a Não Fiscal {0}", ex.Message), "Atenção!", MessageBoxButtons.OK, MessageBoxIcon.Hand);
                 }
 
-                DialogResult dialogResult = XtraMessageBox.Show("Suprimento efetuado com Sucesso!", "Atenção!", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+                DialogResult dialogResult = XtraMessageBox.Show(this.Tipo == "Sangria" ? "Sangria efetuada com Sucesso!" : "Suprimento efetuado com Sucesso!", "Atenção!", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
                 // Setting DialogResult closes the form when it is shown modally; the caller reads
                 // OK as "entry recorded".
                 this.DialogResult = System.Windows.Forms.DialogResult.OK;

@@ -152,9 +152,9 @@ Public Class procuraprodutos
         DataGridViewProcuraProduto.Columns(3).Width = 70
         DataGridViewProcuraProduto.Columns(4).Width = 60
         DataGridViewProcuraProduto.Columns(5).Width = 600
-        ' figura stays in the result because CellClick reads the image file name from it; width 0
-        ' only keeps it out of view.
-        DataGridViewProcuraProduto.Columns("figura").Width = 0
+        ' figura stays in the result because CellClick reads the image file name from it; it is
+        ' only kept out of view.
+        DataGridViewProcuraProduto.Columns("figura").Visible = False
 
         DataGridViewProcuraProduto.Columns(3).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
         DataGridViewProcuraProduto.Columns(4).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
@@ -258,8 +258,8 @@ Public Class procuraprodutos
         If Not IsDBNull(DataGridViewProcuraProduto.SelectedRows(0).Cells("figura").Value) Then
             If Trim(DataGridViewProcuraProduto.SelectedRows(0).Cells("figura").Value.ToString) <> "" Then
                 If File.Exists(App_Path() & "\imagens\" & DataGridViewProcuraProduto.SelectedRows(0).Cells("figura").Value.ToString) Then
-                    ' Image.FromFile keeps the file open until the image is disposed.
-                    PictureBox1.Image = Image.FromFile(App_Path() & "\imagens\" & DataGridViewProcuraProduto.SelectedRows(0).Cells("figura").Value)
+                    ' The file stays open until the image is disposed (read as a stream, which also takes the Windows path under Mono).
+                    PictureBox1.Image = Image.FromStream(File.OpenRead(App_Path() & "\imagens\" & DataGridViewProcuraProduto.SelectedRows(0).Cells("figura").Value))
                 End If
             End If
         End If

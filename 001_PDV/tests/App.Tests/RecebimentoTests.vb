@@ -3,7 +3,7 @@ Imports Pdv
 ' FrmRecebimento (F9 of the order explorer): F5 confirms the payment of the order in NúmeroDoPedido.
 Public Class RecebimentoTests
     Shared Sub New()
-        Call New Caixa().AbreBancodeDados("1")
+        AbrirBancos()
     End Sub
 
     Private Shared Function Executar(sql As String, ParamArray valores() As Object) As Object

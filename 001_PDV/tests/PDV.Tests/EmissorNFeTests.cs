@@ -12,8 +12,8 @@ namespace PDV.Tests
     // SEFAZ stand-in (MariaDB schema pdv with its seed, certificate and printer "PDF" from setup.sh; Xvfb).
     public class EmissorNFeTests : IClassFixture<BancoPdv>
     {
-        [Fact]
-        public void NFCeAssinadaEAutorizada()
+        // As frmPrincipal and frmPagamento drive the emitter: start, item, payment, finish; gives the vendanfce row.
+        static dynamic Emitir(string cnpj = null)
         {
             AppInfo.Local = "127.0.0.1";
             AppInfo.Configuracao = Configuracao.GetConfiguracao();
@@ -21,6 +21,7 @@ namespace PDV.Tests
             var emissor = new EmissorNFe();
             using (var form = new frmInicializacao(emissor))
                 emissor.InicializarEquipamento(form);
+            AppInfo.Configuracao.CNPJ = cnpj ?? AppInfo.Configuracao.CNPJ;
 
             var venda = Venda.NovaVenda(1, 0);
             Assert.True(emissor.IniciarVenda(venda));
@@ -33,19 +34,42 @@ namespace PDV.Tests
 
             emissor.EfetuarPagamento(new VendaPag { TituloTipo = "DINHEIRO", ValorInformado = 10, ValorPago = 10 });
             Assert.True(emissor.FinalizarVenda());
-
             using (var cn = Conexao.Inicializar(AppInfo.Local))
-            {
-                var nfce = cn.Connection.Query("SELECT Status, NumeroProtocolo, ChaveAcesso, Xml FROM vendanfce WHERE VendaID = @ID", new { venda.ID }).Single();
-                Assert.Equal("Autorizada", (string)nfce.Status);
-                Assert.Equal(15, ((string)nfce.NumeroProtocolo).Length);
-                var xml = new XmlDocument { PreserveWhitespace = true };
-                xml.LoadXml((string)nfce.Xml);
-                var assinatura = new SignedXml(xml);
-                assinatura.LoadXml((XmlElement)xml.GetElementsByTagName("Signature", SignedXml.XmlDsigNamespaceUrl)[0]);
-                Assert.True(assinatura.CheckSignature());
-                Assert.Equal("#NFe" + (string)nfce.ChaveAcesso, ((Reference)assinatura.SignedInfo.References[0]).Uri);
-            }
+                return cn.Connection.Query("SELECT Numero, Status, NumeroProtocolo, ChaveAcesso, MensagemSefaz, Xml FROM vendanfce WHERE VendaID = @ID", new { venda.ID }).Single();
+        }
+
+        static void AssinaturaConfere(dynamic nfce)
+        {
+            var xml = new XmlDocument { PreserveWhitespace = true };
+            xml.LoadXml((string)nfce.Xml);
+            var assinatura = new SignedXml(xml);
+            assinatura.LoadXml((XmlElement)xml.GetElementsByTagName("Signature", SignedXml.XmlDsigNamespaceUrl)[0]);
+            Assert.True(assinatura.CheckSignature());
+            Assert.Equal("#NFe" + (string)nfce.ChaveAcesso, ((Reference)assinatura.SignedInfo.References[0]).Uri);
+        }
+
+        [Fact]
+        public void NFCeAssinadaEAutorizada()
+        {
+            var nfce = Emitir();
+            Assert.Equal("Autorizada", (string)nfce.Status);
+            Assert.Equal(15, ((string)nfce.NumeroProtocolo).Length);
+            AssinaturaConfere(nfce);
+            // A CSOSN out of the NFC-e's list is refused when the item is sold (Simples Nacional: the last three digits).
+            Assert.Throws<System.Exception>(() => new EmissorNFe().VenderItem(new VendaItem { NCM = "22021000", CFOP = "5102", CST = "0101" }));
+            // The next note of the terminal's series takes the next number.
+            Assert.Equal((int)nfce.Numero + 1, (int)Emitir().Numero);
+        }
+
+        [Fact]
+        public void RecusadaPelaSefazFicaEmContingenciaAssinada()
+        {
+            // A company CNPJ the certificate does not carry: the SEFAZ refuses the note (213).
+            var nfce = Emitir("99888777000166");
+            Assert.Equal("Gerada em Contigencia", (string)nfce.Status);
+            Assert.StartsWith("Rejeição", (string)nfce.MensagemSefaz);
+            Assert.Equal('9', ((string)nfce.ChaveAcesso)[34]);
+            AssinaturaConfere(nfce);
         }
     }
 }

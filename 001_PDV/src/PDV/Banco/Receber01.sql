@@ -21,6 +21,7 @@ CREATE TABLE "Recebimento" (
   "flag" TEXT(255),
   "CCusto" TEXT(255),
   "Contábil" TEXT(255),
+  "contabil" TEXT(255),
   "comissRepres" CURRENCY,
   "comissVend" CURRENCY,
   "bordero" TEXT(255),

@@ -752,12 +752,13 @@ namespace PDV.Emissor
             else
             {
                 statusNfce = "Gerada em Contigencia";
-                // The emission type, justification and contingency time are changed only after
-                // signing and after the QR code was built. The XML saved here therefore carries
-                // values that differ from the ones that were signed.
+                // tpEmis is part of the access key: the note is signed again and its QR code rebuilt.
                 nfeEnvio.infNFe.ide.tpEmis = TipoEmissao.teOffLine;
                 nfeEnvio.infNFe.ide.xJust = "SEM CONEXAO COM SERVIDORES SEFAZ";
                 nfeEnvio.infNFe.ide.dhCont = DateTime.Now;
+                nfeEnvio.Assina(AppInfo.ConfigNFe);
+                nfeEnvio.infNFeSupl.qrCode = ExtinfNFeSupl.ObterUrlQrCode(nfeEnvio.infNFeSupl, nfeEnvio, VersaoQrCode.QrCodeVersao2, AppInfo.Configuracao.NFCeIDCSC, AppInfo.Configuracao.NFCeNumeroCSC);
+                chaveNFe = nfeEnvio.infNFe.Id.Substring(3);
                 xml = nfeEnvio.ObterXmlString();
             }
 
@@ -801,6 +802,8 @@ namespace PDV.Emissor
                     comm.Parameters.AddWithValue("@xml", xml);
                     comm.Parameters.AddWithValue("@statusNFCe", statusNfce);
                     comm.Parameters.AddWithValue("@codigoNFCe", ide.cNF);
+                    comm.CommandText += "UPDATE vendanfce SET TerminalID = @terminal WHERE ID = LAST_INSERT_ID();";
+                    comm.Parameters.AddWithValue("@terminal", AppInfo.Terminal.ID);
                     comm.ExecuteNonQuery();
                     return;
                 }

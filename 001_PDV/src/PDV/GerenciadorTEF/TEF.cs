@@ -27,14 +27,18 @@ namespace PDV.GerenciadorTEF
 
             if (_TEFD == null)
                 _TEFD = new ACBrTEFD();
+            else
+            {
+                _TEFD.Initializar(gp);
+                return;
+            }
 
             // Several cards may pay one sale, and paying and closing the receipt stay under this
             // class's control rather than the manager's.
             _TEFD.MultiplosCartoes = true;
             _TEFD.AutoEfetuarPagamento = false;
             _TEFD.AutoFinalizarCupom = false;
-            // Each call adds these handlers again on the same instance, so calling InicializarGP
-            // twice makes every event fire its handler twice.
+            // The handlers are attached once, when the instance is made.
             _TEFD.OnExibeMensagem += TEFD_OnExibeMensagem;
             _TEFD.OnAguardaResp += TEFD_OnAguardaResp;
             _TEFD.OnBloqueiaMouseTeclado += _TEFD_OnBloqueiaMouseTeclado;
@@ -188,6 +192,8 @@ namespace PDV.GerenciadorTEF
         {
             _TEFD.ConfirmarTransacoesPendentes();
             AutorizacoesPendentes = false;
+            // The sale is done: frmPagamento attaches the next one when none is attached.
+            Venda = null;
         }
 
         #endregion

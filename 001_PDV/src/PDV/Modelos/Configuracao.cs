@@ -156,6 +156,7 @@ namespace PDV.Modelos
                             c.Telefone = Convert.ToString(r["Telefone"]);
                             c.Celular = Convert.ToString(r["Celular"]);
                             c.RegimeTributario = Convert.ToString(r["RegimeTributario"]);
+                            c.ClientePadraoID = r["ClientePadraoID"] is DBNull ? 0 : Convert.ToInt32(r["ClientePadraoID"]);
                             c.ImpressoraModelo = Convert.ToString(r["ImpressoraModelo"]);
                             c.ImpressoraPorta = Convert.ToString(r["ImpressoraPorta"]);
                             c.ImpressoraTimeout = Convert.ToInt32(r["ImpressoraTimeout"]);
@@ -245,6 +246,9 @@ namespace PDV.Modelos
                     cmd.Parameters.AddWithValue("@ImpressoraModelo", ImpressoraModelo);
                     cmd.Parameters.AddWithValue("@ImpressoraPorta", ImpressoraPorta);
                     cmd.Parameters.AddWithValue("@ImpressoraTimeout", ImpressoraTimeout);
+                    cmd.Parameters.AddWithValue("@ImpressoraVelocidade", ImpressoraVelocidade);
+                    cmd.Parameters.AddWithValue("@ClientePadraoID", ClientePadraoID);
+                    cmd.Parameters.AddWithValue("@BalancaTipoCaptura", BalancaTipoCaptura);
                     cmd.Parameters.AddWithValue("@BalancaModelo", BalancaModelo);
                     cmd.Parameters.AddWithValue("@BalancaPorta", BalancaPorta);
                     cmd.Parameters.AddWithValue("@BalancaTimeout", BalancaTimeout);

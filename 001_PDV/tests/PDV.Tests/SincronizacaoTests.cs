@@ -1,0 +1,33 @@
+using System.Net;
+using Hangfire;
+using Hangfire.MySql;
+using Microsoft.Owin.Hosting;
+using PDV.Modelos;
+using Xunit;
+
+namespace PDV.Tests
+{
+    // CS-08: the jobs' dashboard of Program.Main (Hangfire on the hangfire database, Startup at /painel), and the
+    // start-up pulls, which must never stop the start.
+    public class SincronizacaoTests : IClassFixture<BancoPdv>
+    {
+        [Fact]
+        public void PainelDosJobsResponde()
+        {
+            GlobalConfiguration.Configuration.UseStorage(new MySqlStorage("Server=127.0.0.1;Database=hangfire;Uid=<usuario>;Pwd=<senha>;Allow User Variables=True",
+                new MySqlStorageOptions { TablesPrefix = "Hangfire" }));
+            using (WebApp.Start<Startup>("http://localhost:16009"))
+            using (var http = new WebClient())
+                Assert.Contains("Hangfire Dashboard", http.DownloadString("http://localhost:16009/painel"));
+        }
+
+        [Fact]
+        public void PuxadasDaPartidaNaoInterrompemOInicio()
+        {
+            AppInfo.Local = AppInfo.Servidor = "127.0.0.1";
+            Sincronizacao.SincronizarConfiguracao(false);
+            Sincronizacao.SincronizarProdutos(false);
+            Sincronizacao.SincronizarClientes(false);
+        }
+    }
+}
