@@ -205,7 +205,6 @@ Public Class Caixa
                     sColumns = sColumns & sColumn & ", "
                 Next
                 Conexao.Close()
-                Console.ReadLine()
                 Conexao.Open()
                 If InStr(sColumns, "Tipo", CompareMethod.Text) Then
                     MsgBox("Coluna - Tipo - Já Existe No Banco de Dados", MsgBoxStyle.Information, "GARMEVIO")

@@ -2,11 +2,13 @@ Namespace Pdv
 Public Class FrmCPF
 
     ''' <summary>
-    ''' Escape and Enter both close the dialog; only Enter can set EmitirSat to True.
+    ''' Escape and Enter both close the dialog; only Enter can set EmitirSat to True. Escape sets
+    ''' ws_erro, which stops the NFC-e that frmProcurarPedido would emit next.
     ''' </summary>
     Private Sub TextBox1_KeyDown(sender As Object, e As KeyEventArgs) Handles TxtCPF.KeyDown
         If e.KeyCode = Keys.Escape Then
             EmitirSat = False
+            ws_erro = 1
             Me.Close()
         End If
 

@@ -200,6 +200,7 @@ Partial Public Class FrmPrincipal
         If Fu_le_Meuini("PDV", "UtilizarOffLine", 3).Trim.ToUpper = "S" Then
             Try
                 MySql = " select max(número) as número from pedidos"
+                If Conexao.State = ConnectionState.Closed Then Conexao.Open()
                 cmd = New OleDbCommand(MySql, Conexao)
                 MyDR = cmd.ExecuteReader(CommandBehavior.CloseConnection)
                 If MyDR.Read() Then
@@ -227,6 +228,7 @@ Partial Public Class FrmPrincipal
         '--- EXIBIR MENSAGEM DO RETIRAS DO AGRUPAMENTO DE PEDIDOS.
         Try
             MySql = " Select count(*) as retiras From retirada Where Data >= #" & Today.ToShortDateString & "# And pedidoagrupado <> '' and flag <> 'P' "
+            If Conexao.State = ConnectionState.Closed Then Conexao.Open()
             cmd = New OleDbCommand(MySql, Conexao)
             MyDR = cmd.ExecuteReader(CommandBehavior.CloseConnection)
             If MyDR.Read Then

@@ -170,6 +170,10 @@ Public Class FrmTelaReceber
         Dim DaVenda As Boolean = WS_Opção <> "Receber"
         Cursor = Cursors.WaitCursor
         If DaVenda Then FrmPrincipal.GravarHeaderDoPedido(NúmeroDoPedido)
+        ' O pedido pago fica recebido (status '1'), como em FrmRecebimento.
+        Conexao = New OleDbConnection(ConnectionString) : Conexao.Open()
+        cmd = New OleDbCommand("update pedidos set status = '1' where número = ?", Conexao)
+        cmd.Parameters.AddWithValue("?", Val(NúmeroDoPedido)) : cmd.ExecuteNonQuery() : Conexao.Close()
         FrmRecebimento.BaixarEstoque(NúmeroDoPedido)
         Cursor = Cursors.Default
         If Fu_le_Meuini("PDV", "imprimirecfacbr", 3).Trim.ToUpper = "S" Then

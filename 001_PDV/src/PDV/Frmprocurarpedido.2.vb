@@ -124,11 +124,10 @@ Partial Public Class frmProcurarPedido
             ' reader does.
             MyDR = cmd.ExecuteReader(CommandBehavior.CloseConnection)
 
-            ' The SUMs always return one row. The zero messages cover the cases where no row is
-            ' read.
+            ' The SUMs always return one row, NULL when the period has no CF-e.
             If MyDR.HasRows = True Then
                 If MyDR.Read = True Then
-                    MsgBox("Vendas do período R$ " + FormatNumber(MyDR("vendas"), 2) + " Valor ICMS R$ " + FormatNumber(MyDR("valoricms"), 2), MsgBoxStyle.Information, "Catálogo de Produtos")
+                    MsgBox("Vendas do período R$ " + FormatNumber(If(IsDBNull(MyDR("vendas")), 0, MyDR("vendas")), 2) + " Valor ICMS R$ " + FormatNumber(If(IsDBNull(MyDR("valoricms")), 0, MyDR("valoricms")), 2), MsgBoxStyle.Information, "Catálogo de Produtos")
                 Else
                     MsgBox("Vendas do período R$ 0,00 Valor ICMS R$ 0,00", MsgBoxStyle.Information, "Catálogo de Produtos")
 

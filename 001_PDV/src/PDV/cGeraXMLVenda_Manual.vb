@@ -6,9 +6,9 @@ Public Class cGeraXMLVenda_Manual
     Private BuscaFormasPagtoTotais As New cTotais_e_FormasPagto
     Public Sub OrganizandoPedidos()
         For Each Linha As DataGridViewRow In Caixa.DataGridView1.SelectedRows
-            ' Only a row whose column 5 holds "1" counts as invoiced. One such row failing aborts
-            ' the whole selection, so a receipt never covers only part of it.
-            If Caixa.DataGridView1.Rows(Linha.Index).Cells(5).Value <> "1" Then
+            ' Only a row whose Status (column 6) holds "1" counts as invoiced. One such row failing
+            ' aborts the whole selection, so a receipt never covers only part of it.
+            If Caixa.DataGridView1.Rows(Linha.Index).Cells(6).Value <> "1" Then
                 MsgBox("Não é Possível Emitir Cupom Fiscal Para Pedidos Não Faturados!", vbCritical, "Atenção!")
                 ' ListaPedidos is a field, so orders gathered earlier in this loop are discarded
                 ' here rather than left for the next call.
@@ -422,41 +422,36 @@ Public Class cGeraXMLVenda_Manual
     Public Sub PAGAMENTO()
         XML = "<pgto>"
         objLogFile.WriteLine(XML)
-        XML = "<MP>"
-        objLogFile.WriteLine(XML)
         ' The amounts tested below are read only after this call has run for every selected order.
         For l As Integer = 0 To ListaPedidos.Count - 1
             BuscaFormasPagtoTotais.Relaciona_FormasPagto_e_Valores(ListaPedidos(l))
         Next
-        ' Each nonzero amount adds a cMP/vMP pair inside the single <MP>, in the order cash 01,
-        ' credit card 03, cheque 02, others 99. Zero amounts are omitted, and if all are zero <MP>
-        ' is empty.
+        ' Each nonzero amount adds an <MP> with its cMP/vMP pair, in the order cash 01, credit card
+        ' 03, cheque 02, others 99. Zero amounts are omitted.
         If Not Dinheiro_SAT = 0 Then
-            XML = "<cMP>" & Format(1D, "#00") & "</cMP>"
+            XML = "<MP><cMP>" & Format(1D, "#00") & "</cMP>"
             objLogFile.WriteLine(XML)
-            XML = "<vMP>" & Replace(Format(Dinheiro_SAT, "###0.00"), ",", ".") & "</vMP>"
+            XML = "<vMP>" & Replace(Format(Dinheiro_SAT, "###0.00"), ",", ".") & "</vMP></MP>"
             objLogFile.WriteLine(XML)
         End If
         If Not CartaoCredito_SAT = 0 Then
-            XML = "<cMP>" & Format(3D, "#00") & "</cMP>"
+            XML = "<MP><cMP>" & Format(3D, "#00") & "</cMP>"
             objLogFile.WriteLine(XML)
-            XML = "<vMP>" & Replace(Format(CartaoCredito_SAT, "###0.00"), ",", ".") & "</vMP>"
+            XML = "<vMP>" & Replace(Format(CartaoCredito_SAT, "###0.00"), ",", ".") & "</vMP></MP>"
             objLogFile.WriteLine(XML)
         End If
         If Not Cheque_SAT = 0 Then
-            XML = "<cMP>" & Format(2D, "#00") & "</cMP>"
+            XML = "<MP><cMP>" & Format(2D, "#00") & "</cMP>"
             objLogFile.WriteLine(XML)
-            XML = "<vMP>" & Replace(Format(Cheque_SAT, "###0.00"), ",", ".") & "</vMP>"
+            XML = "<vMP>" & Replace(Format(Cheque_SAT, "###0.00"), ",", ".") & "</vMP></MP>"
             objLogFile.WriteLine(XML)
         End If
         If Not Outros_SAT = 0 Then
-            XML = "<cMP>" & Format(99D, "#00") & "</cMP>"
+            XML = "<MP><cMP>" & Format(99D, "#00") & "</cMP>"
             objLogFile.WriteLine(XML)
-            XML = "<vMP>" & Replace(Format(Outros_SAT, "###0.00"), ",", ".") & "</vMP>"
+            XML = "<vMP>" & Replace(Format(Outros_SAT, "###0.00"), ",", ".") & "</vMP></MP>"
             objLogFile.WriteLine(XML)
         End If
-        XML = "</MP>"
-        objLogFile.WriteLine(XML)
         XML = "</pgto>"
         objLogFile.WriteLine(XML)
         ' Cleared so the next receipt does not inherit these payment amounts.

@@ -135,7 +135,7 @@ Public Class classGeraCancelamentoSAT
                 ' If cliente is "0", the document comes from the order's nome field. Otherwise it
                 ' comes from clientes.CgcCpf.
                 If CStr(MyDR("cliente")) = "0" Then
-                    If IsDBNull(MyDR("nome")) = True Then
+                    If IsDBNull(MyDR("nome")) OrElse Trim(MyDR("nome")) = "" Then
                         ' "Consumidor" means no document element is written. CpfCnpjCFeCan is
                         ' still passed on to the slip printout.
                         CpfCnpjCFeCan = "Consumidor"

@@ -31,6 +31,7 @@ Public Class frmRelatorioSAT
                 End Select
             Next
             DataGridViewResumo.DataSource = Resumo
+            DataGridViewResumo.Columns("Total").DefaultCellStyle.Format = "N2"
 
             Dim daCupons As New OleDbDataAdapter("select Pedido, Data, Flag, nCFe, Chave, Valor from PedidosSAT where Data >= ? and Data <= ? order by Data, Pedido", ConexaoSAT)
             daCupons.SelectCommand.Parameters.AddWithValue("@inicial", dtInicial.Value.Date)

@@ -109,7 +109,7 @@ Public Class frmSATExplore
         For Each row As DataGridViewRow In dgvPedidosSAT.Rows
             ' Valor arrives as text formatted by the query, and is converted back to Decimal under
             ' the current culture before it is added. Rows with an empty value are skipped.
-            If row.Cells(7).Value <> vbNullString Then
+            If Not IsDBNull(row.Cells(7).Value) AndAlso row.Cells(7).Value <> vbNullString Then
                 ValorTotal += row.Cells(7).Value
             End If
         Next
