@@ -26,14 +26,6 @@ namespace DevExpress.Utils
         HorzAlignment h; VertAlignment v;
         public HorzAlignment HAlignment { get => h; set { h = value; Changed?.Invoke(); } }
         public VertAlignment VAlignment { get => v; set { v = value; Changed?.Invoke(); } }
-
-        public StringFormat ToStringFormat()
-        {
-            var f = new StringFormat { Trimming = StringTrimming.EllipsisCharacter };
-            f.Alignment = h == HorzAlignment.Center ? StringAlignment.Center : h == HorzAlignment.Far ? StringAlignment.Far : StringAlignment.Near;
-            f.LineAlignment = v == VertAlignment.Top ? StringAlignment.Near : v == VertAlignment.Bottom ? StringAlignment.Far : StringAlignment.Center;
-            return f;
-        }
     }
 
     /// <summary>Colours and font of a control part; a value counts only when its Use* option is on.</summary>

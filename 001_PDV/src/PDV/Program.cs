@@ -67,7 +67,7 @@ namespace PDV
             // the program exits if it fails.
             if (!File.Exists(Path.Combine(Application.StartupPath, "PDV.ini")))
             {
-                Util.Debug(@"Arquivo de configurações pdv.ini não encontrado, abrindo janela de configurações do banco de dados...");
+                Util.Debug(@"Arquivo de configurações PDV.ini não encontrado, abrindo janela de configurações do banco de dados...");
                 using (var frmp = new frmParametrosDB())
                 {
                     var retParam = XtraMessageBox.Show(@"O sistema foi inicializado pela primeira vez, será necessário realizar a configuração do banco de dados", "Atenção", MessageBoxButtons.OK, MessageBoxIcon.Information);
@@ -246,7 +246,7 @@ namespace PDV
                 // because they need AppInfo.Usuario.
                 Util.ExecutarComSplash(ObterTitulosTEF);
 
-                // Debug mode comes from app.ini, which is a separate file from the pdv.ini checked
+                // Debug mode comes from app.ini, which is a separate file from the PDV.ini checked
                 // at startup.
                 AppInfo.DevMode = new ArquivoINI(Path.Combine(Application.StartupPath, "app.ini")).Ler("appinfo", "debug") == "true";
 

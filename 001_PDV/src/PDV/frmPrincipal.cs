@@ -239,8 +239,8 @@ namespace PDV
 			{
 				if (Util.VerificarPermissao(AppInfo.Usuario.ID, TipoOperacaoEnum.CancelarVenda, true))
 				{
-					// The emitter is cancelled first, then the stored row is deleted and the
-					// screen cleared.
+					// The emitter is cancelled first, then the stored row is deleted, the sale is
+					// marked CANCELADO (so it is not reloaded as open) and the screen cleared.
 					bool cancelado = AppInfo.Emissor.CancelarVenda();
 
 					// Apaga a venda do banco de dados
