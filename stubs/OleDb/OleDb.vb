@@ -427,6 +427,7 @@ Namespace System.Data.OleDb
                             linha(colunas(i)) = v
                         Next
                         dataTable.Rows.Add(linha)
+                        linha.AcceptChanges() ' AcceptChangesDuringFill: the rows come in Unchanged
                         linhas += 1
                     Loop
                     dataTable.EndLoadData()

@@ -17,7 +17,7 @@ Public Class Printer
     ''' One line with the values side by side; with no value, an empty line.
     ''' </summary>
     Public Sub Print(ByVal ParamArray Valores() As Object)
-        Linhas.Add(String.Join(" ", Valores.Select(Function(v) If(v Is Nothing, "", CStr(v)))))
+        Linhas.Add(If(Valores Is Nothing, "", String.Join(" ", Valores.Select(Function(v) If(v Is Nothing, "", CStr(v))))))
     End Sub
 
     Public Sub EndDoc()

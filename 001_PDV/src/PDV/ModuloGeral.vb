@@ -299,6 +299,7 @@ Module ModuloGeral
         MeuLog.log("NFE.ativo", PathEntNfe)
 
         ' Polls once a second for sai.txt and gives up after about 20 tries.
+        Contador = 0
         Do While Dir(PathSaiNfe) = ""
             Threading.Thread.Sleep(1000)
             Contador += 1

@@ -606,3 +606,5 @@ INSERT INTO formapagto ("CódigoPagto", "DescriçãoPagto", Valor, Tipo, Documen
 INSERT INTO clientes ("CodigoCliente", RazaoSocial, Pessoa) VALUES (0, 'Consumidor', 'F');
 INSERT INTO vendedores ("código", nome) VALUES (1, 'VENDEDOR');
 INSERT INTO Permissao (idusuario, idfuncao, alteracao, Exclusao, Consulta) VALUES (1, 5, -1, -1, -1);
+-- caixa.lançamento numbers itself (the AutoNumber of Access): a row written without it (the sangria) takes the next one.
+CREATE TRIGGER caixa_lancamento AFTER INSERT ON caixa WHEN NEW."lançamento" IS NULL BEGIN UPDATE caixa SET "lançamento" = (SELECT IFNULL(MAX("lançamento"), 0) + 1 FROM caixa) WHERE rowid = NEW.rowid; END;

@@ -1,0 +1,97 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports Pdv
+
+' Fiscal documents through ACBrMonitor (stubs/ACBrMonitor, built beside the program and started by
+' Verificar_ACBR as at the PDV's start): the NFC-e of NFCe_Gerenciador (VB-18), the CF-e SAT of FrmRecebimento (VB-19).
+Public Class ACBrMonitorTests
+    Shared Sub New()
+        AbrirBancos()
+        Dim programa = AppDomain.CurrentDomain.BaseDirectory.Replace(Path.Combine("tests", "App.Tests"), "src")
+        EscreveIni("NotaFiscal", "PathAcBrNfeMonitor", Path.Combine(programa, "ACBrMonitor"))
+        EscreveIni("PDV", "UtilizarNFCe", "S")
+        ' Company, tax rule, state and the consumer's address an NFC-e needs.
+        Executar(ConnectionStringEmpresa, "update empresa set cgc = ?, IEstadual = ?, Endereço = ?, Numero = ?, Bairro = ?, Cidade = ?, Estado = ?, Cep = ?, Ibge = ?, Regime = ? where código = ?",
+                 "11222333000181", "111222333444", "RUA A", "10", "CENTRO", "SAO PAULO", "SP", "01001000", "3550308", "1", 1)
+        Executar(ConnectionStringNFe, "delete from SitTributaria where natureza = ? and sitTributaria = ?", "SAT", "0102")
+        Executar(ConnectionStringNFe, "insert into SitTributaria (codigoNFE, estado, sitTributaria, sitTributariaNfe, cfop, natureza, pessoa, pis, cofins, compoeTotal, permiteIcms, operacaoPropria, regime, tipoPis, tipoCofins, sitTribIpi) values (?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?)",
+                 1, "SP", "0102", "102", "5102", "SAT", "F", "0", "0", "S", False, False, "1", "49", "49", "")
+        If Executar(ConnectionString, "select count(*) from Estados where Sigla = ?", "SP") = 0 Then
+            Executar(ConnectionString, "insert into Estados (Sigla, Estado, Icms, AliqInterna, FCP, IEST, SitTributária) values (?, ?, ?, ?, ?, ?, ?)", "SP", "SAO PAULO", 18, 18, 0, "", "000")
+        End If
+        If Executar(ConnectionString, "select count(*) from Enderecos where CodCli = ?", 0) = 0 Then
+            Executar(ConnectionString, "insert into Enderecos (CodCli, Codigo, Rua, Numero, Bairro, Cidade, CEP, Estado, CodMunicípio) values (?, ?, ?, ?, ?, ?, ?, ?, ?)", 0, 1, "RUA B", "1", "CENTRO", "SAO PAULO", "01001000", "SP", "3550308")
+        End If
+        CódigoDaEmpresa = "1"
+        ws_cpf = ""
+        Verificar_ACBR()
+    End Sub
+
+    Private Shared Function Executar(conexão As String, sql As String, ParamArray valores() As Object) As Object
+        Dim OleDb = Function(tipo As String, args As Object()) Activator.CreateInstance(GetType(Caixa).Assembly.GetType("System.Data.OleDb." & tipo), args)
+        Dim cmd As Object = OleDb("OleDbCommand", {sql, OleDb("OleDbConnection", {conexão})})
+        For Each v In valores
+            cmd.Parameters.AddWithValue("?", v)
+        Next
+        cmd.Connection.Open()
+        Dim resultado = cmd.ExecuteScalar()
+        cmd.Connection.Close()
+        Return resultado
+    End Function
+
+    ' An order of 2 x 12,50 and 1 x 4,90 for the consumer, paid 29,90 in cash; returns its number.
+    Private Shared Function NovoPedido() As String
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
+        Dim número = CStr(New Random().Next(100000, 999999))
+        For Each p In {("A", 12.5, 2), ("B", 4.9, 1)}
+            Executar(ConnectionString, "insert into produtos (estoque_codigo, estoque_referência, estoque_descrição, estoque_tabela, saídas, NCM, SitTributária, estoque_unidade) values (?, ?, ?, ?, ?, ?, ?, ?)", p.Item1 & número, p.Item1 & número, "PRODUTO " & p.Item1, p.Item2, 0, "09012100", "0102", "UN")
+            Executar(ConnectionString, "insert into pedidos (número, lançamento, produto, descrição, qte, valor, data, cliente) values (?, ?, ?, ?, ?, ?, ?, ?)", CInt(número), If(p.Item1 = "A", 1, 2), p.Item1 & número, "PRODUTO " & p.Item1, p.Item3, p.Item2, Today, 0)
+        Next
+        Call New FrmPrincipal().GravarHeaderDoPedido(número)
+        Executar(ConnectionString, "insert into caixa (documento, Recebimento, Valor, data) values (?, ?, ?, ?)", número, "Dinheiro", 29.9D, Today)
+        Return número
+    End Function
+
+    ' VB-18: the order gets an authorised NFC-e: key and protocol in fatura and pedidos, DANFE PDF kept.
+    <Fact>
+    Public Sub PedidoRecebeNFCeAutorizada()
+        Dim número = NovoPedido()
+        ' An earlier NFC-e with a number of its own, so the new key is one the monitor has not authorised yet.
+        Executar(ConnectionString, "insert into fatura (Natureza, Número) values (?, ?)", "NFC-e", New Random().Next(100000, 899999).ToString("00000000"))
+        Dim erro As Exception = Nothing
+        ' An error in the form's Load (where the emission runs) would leave the dialog open.
+        Dim falha As Threading.ThreadExceptionEventHandler = Sub(o, e)
+                                                                  erro = e.Exception
+                                                                  Application.OpenForms.Cast(Of Form).ToList().ForEach(Sub(f) f.Close())
+                                                              End Sub
+        AddHandler Application.ThreadException, falha
+        NúmeroDoPedido = número
+        Using tela As New NFCe_Gerenciador
+            Try
+                tela.ShowDialog()
+            Catch ex As ObjectDisposedException
+                ' Mono's ShowDialog meets the form its Load has already closed.
+            End Try
+        End Using
+        RemoveHandler Application.ThreadException, falha
+        If erro IsNot Nothing Then Throw erro
+        Dim chave = CStr(Executar(ConnectionString, "select chave from pedidos where número = ? and lançamento = ?", CInt(número), 0)).Trim
+        Assert.Matches("^35\d{4}11222333000181650010", chave)
+        Assert.Equal("100", CStr(Executar(ConnectionString, "select Status from fatura where chave = ?", chave)).Trim)
+        Assert.Matches("^\d{15}$", CStr(Executar(ConnectionString, "select Protocolo from fatura where chave = ?", chave)).Trim)
+        Assert.True(File.Exists(Path.Combine(PastaSistema, "NFC-e", "PDF", chave & "-nfe.pdf")))
+    End Sub
+
+    ' VB-19: the SAT device behind ACBrMonitor makes the order's CF-e; PedidosSAT and the order keep its key.
+    <Fact>
+    Public Sub PedidoRecebeCFeSAT()
+        Dim número = NovoPedido()
+        Using tela As New FrmRecebimento
+            tela.ImprimirSATACBR(número, "52998224725")
+        End Using
+        Dim chave = CStr(Executar(ConnectionString, "select chave from pedidos where número = ? and lançamento = ?", CInt(número), 0)).Trim
+        Assert.Matches("^\d{44}$", chave)
+        Assert.Equal(chave, CStr(Executar(ConnectionStringSAT, "select Chave from PedidosSAT where Pedido = ?", CInt(número))))
+        Assert.True(File.Exists(NomeArquivoSat))
+    End Sub
+End Class

@@ -1,0 +1,99 @@
+Imports System.Windows.Forms
+Imports Pdv
+
+' Closes the message boxes the program shows on the way (a MsgBox under a test run waits forever) and keeps their texts.
+Friend Class Avisos
+    Implements IDisposable
+    Public ReadOnly Textos As New List(Of String)
+    Private ReadOnly Relógio As New Timer With {.Interval = 200}
+
+    Sub New()
+        AddHandler Relógio.Tick, Sub()
+                                     For Each Caixa In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name.Contains("MessageBox")).ToList()
+                                         Dim Texto = Caixa.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                         Textos.Add(CStr(Texto?.GetValue(Caixa)))
+                                         Caixa.Close()
+                                     Next
+                                 End Sub
+        Relógio.Start()
+    End Sub
+
+    Sub Dispose() Implements IDisposable.Dispose
+        Relógio.Dispose()
+    End Sub
+End Class
+
+' VB-19: the Caixa program receives an order (TelaRecebimento -> cGerenciamento_de_Pagamento) and, with the SAT
+' on, classGeraVendaSAT sends its CF-e to the SAT device (stubs/SAT).
+Public Class CaixaSATTests
+    Shared Sub New()
+        AbrirBancos()
+        If CInt(Executar(ConnectionStringNFe, "select count(*) from SitTributaria where natureza = 'SAT' and sitTributaria = '0102'")) = 0 Then
+            Executar(ConnectionStringNFe, "insert into SitTributaria (codigoNFE, estado, sitTributaria, sitTributariaNfe, cfop, natureza, pessoa, pis, cofins, compoeTotal, permiteIcms, operacaoPropria, regime, tipoPis, tipoCofins, sitTribIpi) values (1, 'SP', '0102', '102', '5102', 'SAT', 'F', '0', '0', 'S', 0, 0, '1', '49', '49', '')")
+        End If
+    End Sub
+
+    Friend Shared Function Executar(conexão As String, sql As String, ParamArray valores() As Object) As Object
+        Dim OleDb = Function(tipo As String, args As Object()) Activator.CreateInstance(GetType(Caixa).Assembly.GetType("System.Data.OleDb." & tipo), args)
+        Dim cmd As Object = OleDb("OleDbCommand", {sql, OleDb("OleDbConnection", {conexão})})
+        For Each v In valores
+            cmd.Parameters.AddWithValue("?", v)
+        Next
+        cmd.Connection.Open()
+        Dim resultado = cmd.ExecuteScalar()
+        cmd.Connection.Close()
+        Return resultado
+    End Function
+
+    ' An order of 2 x 12,50 and 1 x 5,75 as the sale screen leaves it, not yet received; returns its number.
+    Friend Shared Function NovoPedido(Optional cliente As Integer = 0) As String
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
+        Dim número = CStr(New Random().Next(100000, 999999))
+        For Each p In {("C", 12.5D, 2D), ("L", 5.75D, 1D)}
+            Executar(ConnectionString, "insert into produtos (estoque_codigo, estoque_referência, estoque_descrição, estoque_tabela, saídas, estoque_anterior, entradas, NCM, SitTributária, estoque_unidade) values (?, ?, ?, ?, 0, 10, 0, '09012100', '0102', 'UN')", p.Item1 & número, p.Item1 & número, "PRODUTO " & p.Item1, p.Item2)
+            Executar(ConnectionString, "insert into pedidos (número, lançamento, produto, descrição, qte, valor, desconto, data, cliente) values (?, ?, ?, ?, ?, ?, 0, ?, ?)", CInt(número), If(p.Item1 = "C", 1, 2), p.Item1 & número, "PRODUTO " & p.Item1, p.Item3, p.Item2, Today, cliente)
+        Next
+        ws_codcli = cliente
+        Call New FrmPrincipal().GravarHeaderDoPedido(número)
+        ws_codcli = 0
+        Return número
+    End Function
+
+    ' F10 of the Caixa: 50,00 in cash for the 30,75 of the order, confirmed with the SAT on (estoque.ini [SAT]).
+    Private Shared Sub Receber(número As String, senhaSAT As String)
+        SATEcfAtivo = "S" : ImpressaoAutoSAT = "S" : PerguntarImprimirCFe = "N" : VisualizaCupomSAT = "" : BaixaEstoqueCaixa = "S"
+        modoSAT = "Homologacao" : ModuloSAT.SenhaSAT = senhaSAT : FuncaoSAT = New classFuncoesSAT_BemaSAT
+        ValorTotalPedidoTelaRecebimento = 30.75
+        Using New Avisos
+            ' The default instance (My.Forms) the program's classes read.
+            Dim Forms = GetType(Caixa).Assembly.GetType("My.MyProject").GetProperty("Forms", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+            Dim tela = CType(Forms.GetType().GetProperty("TelaRecebimento").GetValue(Forms), TelaRecebimento)
+            tela.Show()
+            Executar(ConnectionString, "update formapagto set Valor = 50 where Tipo = 'DIN'")
+            tela.GridPagamento()
+            Call New cGerenciamento_de_Pagamento().ReceberPedidos(New List(Of String) From {número})
+            tela.Close()
+            SATEcfAtivo = ""
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PedidoRecebidoNoCaixaTemCFe()
+        Dim número = NovoPedido()
+        Receber(número, "12345678")
+        Assert.Equal("0", CStr(Executar(ConnectionStringSAT, "select Flag from PedidosSAT where Pedido = ?", CInt(número))))
+        Assert.Matches("^\d{44}$", CStr(Executar(ConnectionStringSAT, "select Chave from PedidosSAT where Pedido = ?", CInt(número))))
+        ' The change (19,25) comes off the cash, and the stock goes out.
+        Assert.Equal(30.75D, CDec(Executar(ConnectionString, "select Valor from caixa where documento = ?", número)))
+        Assert.Equal(2.0, CDbl(Executar(ConnectionString, "select saídas from produtos where estoque_codigo = ?", "C" & número)))
+    End Sub
+
+    ' A wrong SAT activation code: the device refuses the sale and PedidosSAT keeps it as rejected (Flag 1).
+    <Fact>
+    Public Sub SenhaSATErradaÉRejeitada()
+        Dim número = NovoPedido()
+        Receber(número, "123")
+        Assert.Equal("1", CStr(Executar(ConnectionStringSAT, "select Flag from PedidosSAT where Pedido = ?", CInt(número))))
+        Assert.Contains("ativa", CStr(Executar(ConnectionStringSAT, "select Motivo from PedidosSAT where Pedido = ?", CInt(número))))
+    End Sub
+End Class

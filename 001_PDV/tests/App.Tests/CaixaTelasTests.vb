@@ -1,0 +1,121 @@
+Imports Pdv
+Imports System.Windows.Forms
+
+' The sale screen's cash keys (F4, F5, F7, F8, F12) behind the licence check, as FrmPrincipal opens them.
+Public Class CaixaTelasTests
+    Shared Sub New()
+        AbrirBancos()
+    End Sub
+
+    Public Sub New()
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
+    End Sub
+
+    Private Shared Function Executar(sql As String, ParamArray valores() As Object) As Object
+        Dim OleDb = Function(tipo As String, args As Object()) Activator.CreateInstance(GetType(Caixa).Assembly.GetType("System.Data.OleDb." & tipo), args)
+        Dim cmd As Object = OleDb("OleDbCommand", {sql, OleDb("OleDbConnection", {ConnectionString})})
+        For Each v In valores
+            cmd.Parameters.AddWithValue("?", v)
+        Next
+        cmd.Connection.Open()
+        Dim resultado = cmd.ExecuteScalar()
+        cmd.Connection.Close()
+        Return resultado
+    End Function
+
+    ' The form's default instance (My.Forms), the one FrmPrincipal opens and the forms' code reads.
+    Private Shared Function Padrão(nome As String) As Form
+        Dim forms = GetType(Caixa).Assembly.GetType("My.MyProject").GetProperty("Forms", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+        Return CType(forms.GetType.GetProperty(nome).GetValue(forms), Form)
+    End Function
+
+    ' VB-07 (F4): a sale with no customer (cliente 0, "Consumidor") is listed, and a click on it shows its two items.
+    <Fact>
+    Public Sub ExploradorListaVendaSemClienteEItens()
+        Dim número = New Random().Next(100000, 999999)
+        Executar("insert into pedidos (número, lançamento, produto, descrição, qte, valor, data, cliente) values (?, 1, 'P1', 'CANETA', 2, 10, ?, 0)", número, Today)
+        Executar("insert into pedidos (número, lançamento, produto, descrição, qte, valor, data, cliente) values (?, 2, 'P2', 'LAPIS', 4, 2.5, ?, 0)", número, Today)
+        ws_codcli = 0
+        Call New FrmPrincipal().GravarHeaderDoPedido(CStr(número))
+        ' A header written before its first item has no total yet (other tests leave such orders).
+        Executar("update pedidos set valor = 0 where lançamento = 0 and valor is null")
+        Dim tela = CType(Padrão("frmProcurarPedido"), frmProcurarPedido)
+        Try
+            tela.Show()
+            Dim linha = tela.DataGridProcuraPed.Rows.Cast(Of DataGridViewRow).Single(Function(r) CInt(r.Cells(0).Value) = número)
+            Assert.Equal("Consumidor", CStr(linha.Cells("Cliente").Value))
+            Assert.Equal(30D, CDec(linha.Cells("Valor").Value))
+            tela.DataGridProcuraPed.CurrentCell = linha.Cells(0)
+            tela.GetType.GetMethod("DataGridProcuraPed_CellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tela, {tela.DataGridProcuraPed, New DataGridViewCellEventArgs(0, linha.Index)})
+            Assert.Equal({"CANETA", "LAPIS"}, tela.DataGridViewItens.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("descrição").Value).Trim).ToArray)
+        Finally
+            tela.Close()
+        End Try
+    End Sub
+
+    ' VB-08 (F5): typing part of a name leaves only the customers whose name holds it.
+    <Fact>
+    Public Sub ClientesFiltradosPeloNome()
+        Dim código = New Random().Next(100000, 999999)
+        Executar("insert into clientes (codigoCliente, RazaoSocial, Pessoa) values (?, ?, 'F')", código, "ZULEICA " & código)
+        Dim tela = CType(Padrão("ExplorarClientes"), ExplorarClientes)
+        Try
+            tela.Show()
+            tela.Palavra.Text = "ZULEICA " & código
+            Assert.Equal(1, tela.DataGridViewClientes.Rows.Count)
+            Assert.Equal(código, CInt(tela.DataGridViewClientes.Rows(0).Cells("Código").Value))
+        Finally
+            tela.Close()
+        End Try
+    End Sub
+
+    ' VB-10 (F7): this machine, the host the shipped estoque.ini names ([Conexao] HostPing), answers the ping.
+    <Fact>
+    Public Sub LatênciaDoServidor()
+        Assert.InRange(New FrmPrincipal().MedirPing("127.0.0.1"), 0L, 3000L)
+    End Sub
+
+    ' VB-11 (F8): an entry (C) and an exit (D) of the day make the day's balance.
+    <Fact>
+    Public Sub LançamentosFazemOSaldoDoDia()
+        Using tela As New Lançamentos
+            tela.Show()
+            tela.dtData.Value = New Date(2001, 2, 3).AddDays(New Random().Next(0, 3000))
+            tela.txtDescrição.Text = "Suprimento" : tela.txtValor.Text = "50,00" : tela.cmdGravar.PerformClick()
+            tela.cboTipo.SelectedIndex = 1
+            tela.txtDescrição.Text = "Cafe" : tela.txtValor.Text = "7,50" : tela.cmdGravar.PerformClick()
+            Assert.Equal(2, tela.DataGridViewLançamentos.Rows.Count)
+            Assert.Equal("Saldo do dia R$ 42,50", tela.lblSaldo.Text)
+        End Using
+    End Sub
+
+    ' VB-13 (F12): the settings screen writes what is changed back to estoque.ini.
+    <Fact>
+    Public Sub ConfiguraçãoGravadaNoIni()
+        Dim ini = App_Path() & "estoque.ini"
+        Dim antes = IO.File.ReadAllBytes(ini)
+        Try
+            Using tela As New FrmConfigurarINI
+                tela.Show()
+                tela.txtNCMpadrão.Text = "21069090"
+                tela.Button1.PerformClick()
+            End Using
+            Assert.Equal("21069090", Fu_le_Meuini("PDV", "NCMPadrao", 20))
+        Finally
+            IO.File.WriteAllBytes(ini, antes)
+        End Try
+    End Sub
+
+    ' VB-17: an amount typed in "Outros" is counted at once: received and change follow it.
+    <Fact>
+    Public Sub OutrosRecalculaTroco()
+        Using tela As New FrmRecebimento
+            tela.Show()
+            tela.TxtTotal.Text = "11,00"
+            tela.TxtDinheiro.Text = "0,00"
+            tela.TxtOutros.Text = "15,00"
+            Assert.Equal(15D, CDec(tela.TxtRecebido.Text))
+            Assert.Equal(4D, CDec(tela.txtTroco.Text))
+        End Using
+    End Sub
+End Class

@@ -1,0 +1,280 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports Pdv
+
+' The sale screen FrmPrincipal (VB-01 to VB-06, VB-16) behind the licence check: its Load, which runs
+' VerificarLicença (that ends a run without a licence), is not raised; the tests call what Load does
+' around it (PrepararTela, then IniciarVenda) and type into the screen through its key handlers.
+Public Class VendaTests
+    Private Class Tela
+        Inherits FrmPrincipal
+        Protected Overrides Sub OnLoad(e As EventArgs)
+        End Sub
+    End Class
+
+    Shared Sub New()
+        AbrirBancos()
+    End Sub
+
+    Private Shared Function Executar(sql As String, ParamArray valores() As Object) As Object
+        Dim OleDb = Function(tipo As String, args As Object()) Activator.CreateInstance(GetType(Caixa).Assembly.GetType("System.Data.OleDb." & tipo), args)
+        Dim cmd As Object = OleDb("OleDbCommand", {sql, OleDb("OleDbConnection", {ConnectionString})})
+        For Each v In valores
+            cmd.Parameters.AddWithValue("?", v)
+        Next
+        cmd.Connection.Open()
+        Dim resultado = cmd.ExecuteScalar()
+        cmd.Connection.Close()
+        Return resultado
+    End Function
+
+    Private Shared Sub Tecla(controle As Control, tecla As Keys)
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(controle, {New KeyEventArgs(tecla)})
+    End Sub
+
+    ' Runs a step while the dialogs it opens are answered: a message box with `resposta`, any other
+    ' dialog by `dialogo`. Returns how many message boxes were shown.
+    Private Shared Function Responder(passo As Action, Optional resposta As DialogResult = DialogResult.OK, Optional dialogo As Action(Of Form) = Nothing) As Integer
+        Dim caixas = 0
+        Dim vistos As New HashSet(Of Form)
+        Dim relógio As New Timer With {.Interval = 100}
+        AddHandler relógio.Tick, Sub()
+                                     For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso x.Modal).ToList()
+                                         If f.GetType().Name = "MessageBoxForm" Then
+                                             If vistos.Add(f) Then caixas += 1
+                                             f.DialogResult = resposta
+                                         ElseIf dialogo IsNot Nothing AndAlso vistos.Add(f) Then
+                                             f.BeginInvoke(Sub() dialogo(f))
+                                         End If
+                                     Next
+                                 End Sub
+        relógio.Start()
+        passo()
+        relógio.Stop()
+        Return caixas
+    End Function
+
+    Private Shared Function NovaTela() As Tela
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
+        ' The [PDV] settings these sales rest on (other tests rewrite estoque.ini).
+        For Each chave In {"PermitirDigitarQuantidade=S", "quantidadeinteiro=N", "PermitirExcluirItens=S", "ResponsavelPedido=N", "PedirObservacao=N", "imprimirecfacbr=N"}
+            EscreveIni("PDV", chave.Split("="c)(0), chave.Split("="c)(1))
+        Next
+        Dim tela As New Tela
+        tela.PrepararTela()
+        tela.Show()
+        Return tela
+    End Function
+
+    ' The program's default FrmPrincipal (My.Forms), where FrmCodCliente shows the customer.
+    Private Shared Function Principal() As FrmPrincipal
+        Dim formulários = GetType(Caixa).Assembly.GetType("My.MyProject").GetProperty("Forms", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+        Return formulários.GetType().GetProperty("FrmPrincipal").GetValue(formulários)
+    End Function
+
+    Private Shared Sub Digitar(tela As Tela, texto As String)
+        tela.TxtCódigoProduto.Text = texto
+        Tecla(tela.TxtCódigoProduto, Keys.Enter)
+    End Sub
+
+    ' A product whose code (5 characters, not a number) the sale screen looks up by code.
+    Private Shared Function NovoProduto(preço As Decimal, Optional atalho As String = "") As String
+        Dim código = "T" & New Random().Next(1000, 9999)
+        Executar("insert into produtos (estoque_codigo, estoque_referência, estoque_descrição, estoque_DescrReduzida, estoque_tabela, estoque_ativo, saídas, entradas, Estoque_Anterior) values (?, ?, ?, ?, ?, -1, 0, 0, 10)",
+                 código, "R" & código, "PRODUTO " & código, atalho, preço)
+        Return código
+    End Function
+
+    Private Shared Function Pedido(coluna As String, número As Object, lançamento As Integer) As Object
+        Return Executar("select " & coluna & " from pedidos where número = ? and lançamento = ?", CInt(número), lançamento)
+    End Function
+
+    ' VB-01: after the licence check the start takes the company the databases opened, the ini flags and
+    ' the ACBrMonitor handshake, and leaves the terminal free.
+    <Fact>
+    Public Sub InícioDepoisDaLicença()
+        EscreveIni("NotaFiscal", "PathAcBrNfeMonitor", Path.Combine(AppDomain.CurrentDomain.BaseDirectory.Replace(Path.Combine("tests", "App.Tests"), "src"), "ACBrMonitor"))
+        EscreveIni("PDV", "UtilizarComanda", "S")
+        TipoTerminal = "TERMINAL"
+        Dim tela = NovaTela()
+        tela.IniciarVenda()
+        EscreveIni("PDV", "UtilizarComanda", "N")
+        Assert.True(UtilizarComanda)
+        Assert.Equal(CodEmpresa, CódigoDaEmpresa)
+        Assert.Equal(tela.Empresas.Fantasia, Empresa.Fantasia)
+        Assert.Equal("Terminal Livre", tela.TxtDescrição.Text)
+        tela.Hide()
+    End Sub
+
+    ' VB-02: quantity 2 and a code, then a second product by its shortcut, then a discount of 0,50 on
+    ' the last item (DV, typed in cents in FrmValor): one pedidos row each, the header holds the total.
+    <Fact>
+    Public Sub VendaPorCódigoAtalhoEDesconto()
+        UtilizarDescrição = False
+        UtilizarComanda = False
+        Dim tela = NovaTela()
+        Dim café = NovoProduto(5.5D)
+        Dim atalho = Chr(65 + New Random().Next(26)) & Chr(65 + New Random().Next(26))
+        Executar("delete from produtos where estoque_DescrReduzida = ?", atalho)
+        NovoProduto(4D, atalho)
+        If Executar("select count(*) from produtos where estoque_DescrReduzida = 'DV'") = 0 Then NovoProduto(0D, "DV")
+        Digitar(tela, "2")
+        Digitar(tela, café)
+        Dim número = NúmeroDoPedido
+        Digitar(tela, atalho)
+        Responder(Sub() Digitar(tela, "DV"), dialogo:=Sub(f)
+                                                         Dim valor = CType(f, FrmValor).txtValor
+                                                         valor.Text = "50"
+                                                         Tecla(valor, Keys.Enter)
+                                                     End Sub)
+        Assert.Equal(2.0, CDbl(Pedido("qte", número, 1)))
+        Assert.Equal(café, Pedido("produto", número, 1))
+        Assert.Equal(4D, CDec(Pedido("valor", número, 2)))
+        Assert.Equal(-0.5D, CDec(Pedido("valor", número, 3)))
+        Assert.Equal(14.5D, CDec(Pedido("valor", número, 0)))
+        Assert.Equal("14,50", tela.TxtTotalPedido.Text)
+        tela.Hide()
+    End Sub
+
+    ' An unknown code is refused with a message and writes nothing; a discount above the item's
+    ' value is refused too.
+    <Fact>
+    Public Sub CódigoDesconhecidoEDescontoMaiorQueOItem()
+        UtilizarDescrição = False
+        UtilizarComanda = False
+        Dim tela = NovaTela()
+        Assert.Equal(1, Responder(Sub() Digitar(tela, "Z9Z9Z")))
+        Assert.Equal("*** Produto Não Encontrado ***", tela.TxtDescrição1.Text)
+        Assert.Equal(0, NúmeroDoPedido)
+        Digitar(tela, NovoProduto(3D))
+        If Executar("select count(*) from produtos where estoque_DescrReduzida = 'DV'") = 0 Then NovoProduto(0D, "DV")
+        Dim caixas = Responder(Sub() Digitar(tela, "DV"), dialogo:=Sub(f)
+                                                                       Dim valor = CType(f, FrmValor).txtValor
+                                                                       valor.Text = "500"
+                                                                       Tecla(valor, Keys.Enter)
+                                                                   End Sub)
+        Assert.Equal(1, caixas)
+        Assert.Null(Pedido("valor", NúmeroDoPedido, 2))
+        tela.Hide()
+    End Sub
+
+    ' VB-03: an item deleted, a complement on another, then F10 clears the whole order.
+    <Fact>
+    Public Sub ExcluirItemComplementoELimpar()
+        UtilizarDescrição = False
+        UtilizarComanda = False
+        Dim tela = NovaTela()
+        Digitar(tela, NovoProduto(2D))
+        Digitar(tela, NovoProduto(3D))
+        Dim número = NúmeroDoPedido
+        Responder(Sub() tela.ExcluirItemNoPedido(1))
+        Assert.Null(Pedido("valor", número, 1))
+        Assert.Equal(3D, CDec(Pedido("valor", número, 0)))
+        tela.RegravarItemComplemento(número, 2, "SEM GELO")
+        Assert.Equal("SEM GELO", Pedido("descrição2", número, 2))
+        tela.ExibirDatagrid()
+        Responder(Sub() Tecla(tela, Keys.F10), DialogResult.Yes)
+        Assert.Equal(0, CInt(Executar("select count(*) from pedidos where número = ?", CInt(número))))
+        tela.Hide()
+    End Sub
+
+    ' VB-04: Enter on an empty code ends the sale; FrmTelaReceber takes 20,00 in cash for 9,00: one
+    ' caixa row of 9,00, the order received, the screen free for the next sale.
+    <Fact>
+    Public Sub FinalizarVendaEmDinheiro()
+        UtilizarDescrição = False
+        UtilizarComanda = False
+        Cantina = False
+        TipoTerminal = "CAIXA"
+        EscreveIni("PDV", "ResponsavelPedido", "N")
+        Dim tela = NovaTela()
+        Digitar(tela, "3")
+        Digitar(tela, NovoProduto(3D))
+        Dim número = NúmeroDoPedido
+        Responder(Sub() Digitar(tela, ""), DialogResult.Yes, Sub(f)
+                                                                 Dim receber = CType(f, FrmTelaReceber)
+                                                                 receber.txtValorRecebto.Text = "20,00"
+                                                                 receber.BtnConfirmar.PerformClick()
+                                                             End Sub)
+        Assert.Equal(9D, CDec(Executar("select valor from caixa where documento = ? and Recebimento = 'Dinheiro'", CStr(número))))
+        Assert.Equal("1", CStr(Pedido("status", número, 0)))
+        Assert.Equal(0, NúmeroDoPedido)
+        tela.Hide()
+    End Sub
+
+    ' VB-04 on a terminal: the sale gets the next comanda number; Enter on an empty code closes it and
+    ' FrmNúmeroComanda shows the number.
+    <Fact>
+    Public Sub FecharComandaNoTerminal()
+        UtilizarDescrição = False
+        UtilizarComanda = False
+        TipoTerminal = "TERMINAL"
+        Dim tela = NovaTela()
+        Digitar(tela, NovoProduto(2D))
+        Digitar(tela, NovoProduto(3D))
+        Dim número = NúmeroDoPedido, comanda = CStr(NúmeroComanda), mostrada = ""
+        Responder(Sub() Digitar(tela, ""), DialogResult.Yes, Sub(f)
+                                                                 mostrada = CType(f, FrmNúmeroComanda).TxtComandaGerada.Text
+                                                                 Tecla(CType(f, FrmNúmeroComanda).TxtComandaGerada, Keys.Enter)
+                                                             End Sub)
+        Assert.Equal(comanda, mostrada)
+        Assert.Equal(comanda, CStr(Pedido("comanda", número, 2)))
+        Assert.Equal(0, NúmeroDoPedido)
+        TipoTerminal = ""
+        tela.Hide()
+    End Sub
+
+    ' VB-05: the product search (F2) opens and finds a product by part of its description.
+    <Fact>
+    Public Sub ProcurarProduto()
+        Dim código = NovoProduto(7.25D)
+        Using procura As New procuraprodutos
+            procura.Show()
+            procura.txtProcurarPor.Text = código
+            procura.btProcurar.PerformClick()
+            Dim linhas = procura.DataGridViewProcuraProduto.Rows.Cast(Of DataGridViewRow).Where(Function(r) CStr(r.Cells(0).Value) = código).ToList()
+            Assert.Single(linhas)
+            Assert.Equal("7.25", CStr(linhas(0).Cells("Preço").Value).Replace(",", "."))
+        End Using
+    End Sub
+
+    ' VB-06: F3 with the credit check on: a known customer shows the credit left; one whose open
+    ' retiras pass the limit gets the warning; an unknown code is refused.
+    <Fact>
+    Public Sub ClientePorCódigoComLimite()
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
+        EscreveIni("PDV", "VerificarLimiteDeCredito", "S")
+        Dim código = New Random().Next(100000, 999999)
+        Executar("insert into clientes (codigoCliente, RazaoSocial, Pessoa, LimiteCredito) values (?, 'ANA', 'F', 100)", código)
+        Executar("insert into retirada (cliente, pedido, produto, qte, valor, flag, pedidoagrupado) values (?, '1', 'X', 2, 15, '0', '')", código)
+        Using dialogo As New FrmCodCliente
+            dialogo.Show()
+            Dim Enter = Sub(texto As String) Responder(Sub()
+                                                           dialogo.txtCodCli.Text = texto
+                                                           dialogo.txtCodCli_KeyDown(dialogo.txtCodCli, New KeyEventArgs(Keys.Enter))
+                                                       End Sub)
+            ws_codcli = 0
+            Assert.Equal(1, Responder(Sub()
+                                          dialogo.txtCodCli.Text = "999999999"
+                                          dialogo.txtCodCli_KeyDown(dialogo.txtCodCli, New KeyEventArgs(Keys.Enter))
+                                      End Sub))
+            Assert.Equal(0, ws_codcli)
+            Enter(CStr(código))
+            Assert.Equal("ANA R$ 70", Principal().Label10.Text)
+            Executar("insert into retirada (cliente, pedido, produto, qte, valor, flag, pedidoagrupado) values (?, '2', 'X', 1, 80, '0', '')", código)
+            Principal().Label10.Text = ""
+            Assert.Equal(1, Responder(Sub() dialogo.VerificarLimiteRetiradoCliente(CStr(código))))
+            Assert.Equal("", Principal().Label10.Text)
+        End Using
+        EscreveIni("PDV", "VerificarLimiteDeCredito", "N")
+    End Sub
+
+    ' VB-16: leaving the PDV warns of today's grouped retiras not yet paid.
+    <Fact>
+    Public Sub EncerrarAvisaRetirasAgrupadas()
+        Executar("insert into retirada (cliente, pedido, produto, qte, valor, flag, pedidoagrupado, data) values (1, '3', 'X', 1, 5, '0', '55', ?)", Today)
+        Dim tela = NovaTela()
+        Assert.Equal(1, Responder(Sub() tela.EncerrarTela()))
+        tela.Hide()
+    End Sub
+End Class
