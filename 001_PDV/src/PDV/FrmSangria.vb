@@ -68,6 +68,7 @@ Public Class FrmSangria
     End Sub
 
     Private Sub FrmSangria_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
+        Empresa = oEmpresa.ConsultarEmpresaPorCódigo(CódigoDaEmpresa) ' the slip's header
         txtDescrição.Focus()
     End Sub
     Private Sub txtSaldoinicial_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs) Handles txtSaldoInicial.KeyPress

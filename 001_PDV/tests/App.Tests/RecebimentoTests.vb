@@ -4,6 +4,8 @@ Imports Pdv
 Public Class RecebimentoTests
     Shared Sub New()
         AbrirBancos()
+        ' Other tests rewrite estoque.ini; the stock goes out unless [PDV]AtualizarEstoque=N.
+        EscreveIni("PDV", "AtualizarEstoque", "S")
     End Sub
 
     Private Shared Function Executar(sql As String, ParamArray valores() As Object) As Object

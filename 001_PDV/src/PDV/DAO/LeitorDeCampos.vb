@@ -4,7 +4,7 @@ Namespace Pdv.DAO
 ''' <summary>
 ''' Reads rows into models. PreencherModelo fills one from the row MyDR points at: each public field takes the column of the same name
 ''' (case and accents as the table has them, compared without case). A column that is missing or
-''' null leaves the field at its default.
+''' null leaves the field at its default, but a null text is "".
 ''' </summary>
 Friend Module LeitorDeCampos
     ''' <summary>
@@ -45,6 +45,7 @@ Friend Module LeitorDeCampos
             Dim i As Integer
             If Not Colunas.TryGetValue(Campo.Name, i) Then Continue For
             Dim Valor As Object = MyDR(i)
+            If IsDBNull(Valor) AndAlso Campo.FieldType Is GetType(String) Then Valor = "" ' the callers Trim the text fields
             If IsDBNull(Valor) Then Continue For
             If Campo.FieldType Is GetType(String) Then
                 Campo.SetValue(Modelo, Trim(CStr(Valor)))
