@@ -27,18 +27,6 @@ Public Class ACBrMonitorTests
         Verificar_ACBR()
     End Sub
 
-    Private Shared Function Executar(conexão As String, sql As String, ParamArray valores() As Object) As Object
-        Dim OleDb = Function(tipo As String, args As Object()) Activator.CreateInstance(GetType(Caixa).Assembly.GetType("System.Data.OleDb." & tipo), args)
-        Dim cmd As Object = OleDb("OleDbCommand", {sql, OleDb("OleDbConnection", {conexão})})
-        For Each v In valores
-            cmd.Parameters.AddWithValue("?", v)
-        Next
-        cmd.Connection.Open()
-        Dim resultado = cmd.ExecuteScalar()
-        cmd.Connection.Close()
-        Return resultado
-    End Function
-
     ' An order of 2 x 12,50 and 1 x 4,90 for the consumer, paid 29,90 in cash; returns its number.
     Private Shared Function NovoPedido() As String
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")

@@ -15,23 +15,24 @@ Friend Module Programa
             aberto = True
         End SyncLock
     End Sub
+
+    ' Runs one statement the way the program does, through its System.Data.OleDb, with positional ? values.
+    Friend Function Executar(conexão As String, sql As String, ParamArray valores() As Object) As Object
+        Dim OleDb = Function(tipo As String, args As Object()) Activator.CreateInstance(GetType(Caixa).Assembly.GetType("System.Data.OleDb." & tipo), args)
+        Dim cmd As Object = OleDb("OleDbCommand", {sql, OleDb("OleDbConnection", {conexão})})
+        For Each v In valores
+            cmd.Parameters.AddWithValue("?", v)
+        Next
+        cmd.Connection.Open()
+        Dim resultado = cmd.ExecuteScalar()
+        cmd.Connection.Close()
+        Return resultado
+    End Function
 End Module
 
 Public Class BancoDeDadosTests
     Shared Sub New()
         AbrirBancos()
-    End Sub
-
-    ' Writes a row the way the program does, through its System.Data.OleDb.
-    Private Shared Sub Gravar(sql As String, ParamArray valores() As Object)
-        Dim OleDb = Function(tipo As String, args As Object()) Activator.CreateInstance(GetType(Caixa).Assembly.GetType("System.Data.OleDb." & tipo), args)
-        Dim cmd As Object = OleDb("OleDbCommand", {sql, OleDb("OleDbConnection", {ConnectionString})})
-        For Each v In valores
-            cmd.Parameters.AddWithValue("?", v)
-        Next
-        cmd.Connection.Open()
-        cmd.ExecuteNonQuery()
-        cmd.Connection.Close()
     End Sub
 
     ' The sale screen writes the order's header; DAO.Pedidos reads the order back by its number (?).
@@ -51,8 +52,8 @@ Public Class BancoDeDadosTests
     Public Sub CaixaDoDiaPelaData()
         Dim documento = CStr(New Random().Next(100000, 999999))
         Dim sql = "INSERT INTO Caixa(lançamento, Data, DC, Banco, Agência, Vencto, Recebimento, Movto, Documento, Pedidos, Valor, Obs) values (?, ?, 'C', '0', '0', ?, ?, '0', ?, ?, ?, ?)"
-        Gravar(sql, 1, CStr(Today), CStr(Today), "DINHEIRO", documento, documento, CStr(12.5D), "")
-        Gravar(sql, 2, CStr(Today.AddDays(-1)), CStr(Today), "DINHEIRO", documento, documento, CStr(3D), "")
+        Executar(ConnectionString, sql, 1, CStr(Today), CStr(Today), "DINHEIRO", documento, documento, CStr(12.5D), "")
+        Executar(ConnectionString, sql, 2, CStr(Today.AddDays(-1)), CStr(Today), "DINHEIRO", documento, documento, CStr(3D), "")
         Dim caixa As List(Of Model.Caixa) = New DAO.Caixa().ConsultarCaixaPorData(CStr(Today))
         Dim linhas = caixa.Where(Function(c) c.documento = documento).ToList()
         Assert.Single(linhas)
@@ -63,7 +64,7 @@ Public Class BancoDeDadosTests
     <Fact>
     Public Sub TítuloPelaEmissãoComDataJet()
         Dim título = "T" & New Random().Next(100000, 999999)
-        Gravar("insert into Recebimento (numerotitulo, idcliente, tipo, emissao, valor, vencimento, obs, numorigem) values (?, 0, 1, ?, ?, ?, '', '')",
+        Executar(ConnectionString, "insert into Recebimento (numerotitulo, idcliente, tipo, emissao, valor, vencimento, obs, numorigem) values (?, 0, 1, ?, ?, ?, '', '')",
                título, Today.AddDays(-3), 40D, Today.AddDays(27))
         Dim títulos = New DAO.Recebimento().ConsultarTituloPorEmissão(Today.AddDays(-3).ToString("dd/MM/yyyy"))
         Assert.Contains(título, CType(títulos, IEnumerable(Of Model.Recebimento)).Select(Function(t) t.NumeroTitulo))

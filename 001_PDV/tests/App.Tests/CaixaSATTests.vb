@@ -33,18 +33,6 @@ Public Class CaixaSATTests
         End If
     End Sub
 
-    Friend Shared Function Executar(conexão As String, sql As String, ParamArray valores() As Object) As Object
-        Dim OleDb = Function(tipo As String, args As Object()) Activator.CreateInstance(GetType(Caixa).Assembly.GetType("System.Data.OleDb." & tipo), args)
-        Dim cmd As Object = OleDb("OleDbCommand", {sql, OleDb("OleDbConnection", {conexão})})
-        For Each v In valores
-            cmd.Parameters.AddWithValue("?", v)
-        Next
-        cmd.Connection.Open()
-        Dim resultado = cmd.ExecuteScalar()
-        cmd.Connection.Close()
-        Return resultado
-    End Function
-
     ' An order of 2 x 12,50 and 1 x 5,75 as the sale screen leaves it, not yet received; returns its number.
     Friend Shared Function NovoPedido(Optional cliente As Integer = 0) As String
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")

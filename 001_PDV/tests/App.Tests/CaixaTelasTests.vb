@@ -11,18 +11,6 @@ Public Class CaixaTelasTests
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
     End Sub
 
-    Private Shared Function Executar(sql As String, ParamArray valores() As Object) As Object
-        Dim OleDb = Function(tipo As String, args As Object()) Activator.CreateInstance(GetType(Caixa).Assembly.GetType("System.Data.OleDb." & tipo), args)
-        Dim cmd As Object = OleDb("OleDbCommand", {sql, OleDb("OleDbConnection", {ConnectionString})})
-        For Each v In valores
-            cmd.Parameters.AddWithValue("?", v)
-        Next
-        cmd.Connection.Open()
-        Dim resultado = cmd.ExecuteScalar()
-        cmd.Connection.Close()
-        Return resultado
-    End Function
-
     ' The form's default instance (My.Forms), the one FrmPrincipal opens and the forms' code reads.
     Private Shared Function Padrão(nome As String) As Form
         Dim forms = GetType(Caixa).Assembly.GetType("My.MyProject").GetProperty("Forms", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
@@ -33,12 +21,12 @@ Public Class CaixaTelasTests
     <Fact>
     Public Sub ExploradorListaVendaSemClienteEItens()
         Dim número = New Random().Next(100000, 999999)
-        Executar("insert into pedidos (número, lançamento, produto, descrição, qte, valor, data, cliente) values (?, 1, 'P1', 'CANETA', 2, 10, ?, 0)", número, Today)
-        Executar("insert into pedidos (número, lançamento, produto, descrição, qte, valor, data, cliente) values (?, 2, 'P2', 'LAPIS', 4, 2.5, ?, 0)", número, Today)
+        Executar(ConnectionString, "insert into pedidos (número, lançamento, produto, descrição, qte, valor, data, cliente) values (?, 1, 'P1', 'CANETA', 2, 10, ?, 0)", número, Today)
+        Executar(ConnectionString, "insert into pedidos (número, lançamento, produto, descrição, qte, valor, data, cliente) values (?, 2, 'P2', 'LAPIS', 4, 2.5, ?, 0)", número, Today)
         ws_codcli = 0
         Call New FrmPrincipal().GravarHeaderDoPedido(CStr(número))
         ' A header written before its first item has no total yet (other tests leave such orders).
-        Executar("update pedidos set valor = 0 where lançamento = 0 and valor is null")
+        Executar(ConnectionString, "update pedidos set valor = 0 where lançamento = 0 and valor is null")
         Dim tela = CType(Padrão("frmProcurarPedido"), frmProcurarPedido)
         Try
             tela.Show()
@@ -57,7 +45,7 @@ Public Class CaixaTelasTests
     <Fact>
     Public Sub ClientesFiltradosPeloNome()
         Dim código = New Random().Next(100000, 999999)
-        Executar("insert into clientes (codigoCliente, RazaoSocial, Pessoa) values (?, ?, 'F')", código, "ZULEICA " & código)
+        Executar(ConnectionString, "insert into clientes (codigoCliente, RazaoSocial, Pessoa) values (?, ?, 'F')", código, "ZULEICA " & código)
         Dim tela = CType(Padrão("ExplorarClientes"), ExplorarClientes)
         Try
             tela.Show()

@@ -7,9 +7,9 @@ Public Class NFCeRejeicaoTests
         AbrirBancos()
         Dim programa = AppDomain.CurrentDomain.BaseDirectory.Replace(Path.Combine("tests", "App.Tests"), "src")
         EscreveIni("NotaFiscal", "PathAcBrNfeMonitor", Path.Combine(programa, "ACBrMonitor"))
-        CaixaSATTests.Executar(ConnectionStringEmpresa, "update empresa set cgc = '11222333000181', IEstadual = '111222333444', Endereço = 'RUA A', Numero = '10', Bairro = 'CENTRO', Cidade = 'SAO PAULO', Estado = 'SP', Cep = '01001000', Ibge = '3550308', Regime = '1' where código = 1")
-        If CInt(CaixaSATTests.Executar(ConnectionString, "select count(*) from Estados where Sigla = 'SP'")) = 0 Then
-            CaixaSATTests.Executar(ConnectionString, "insert into Estados (Sigla, Estado, Icms, AliqInterna, FCP, IEST, SitTributária) values ('SP', 'SAO PAULO', 18, 18, 0, '', '000')")
+        Executar(ConnectionStringEmpresa, "update empresa set cgc = '11222333000181', IEstadual = '111222333444', Endereço = 'RUA A', Numero = '10', Bairro = 'CENTRO', Cidade = 'SAO PAULO', Estado = 'SP', Cep = '01001000', Ibge = '3550308', Regime = '1' where código = 1")
+        If CInt(Executar(ConnectionString, "select count(*) from Estados where Sigla = 'SP'")) = 0 Then
+            Executar(ConnectionString, "insert into Estados (Sigla, Estado, Icms, AliqInterna, FCP, IEST, SitTributária) values ('SP', 'SAO PAULO', 18, 18, 0, '', '000')")
         End If
         Using New Avisos
             Verificar_ACBR()
@@ -21,8 +21,8 @@ Public Class NFCeRejeicaoTests
     <Fact>
     Public Sub CPFInválidoDoCadastroÉRejeitado()
         Dim cliente = New Random().Next(100000, 999999)
-        CaixaSATTests.Executar(ConnectionString, "insert into clientes (codigoCliente, RazaoSocial, Pessoa, CgcCpf) values (?, 'MARIA DA SILVA', 'F', '123.456.789-00')", cliente)
-        CaixaSATTests.Executar(ConnectionString, "insert into Enderecos (CodCli, Codigo, Rua, Numero, Bairro, Cidade, CEP, Estado, CodMunicípio) values (?, 1, 'RUA C', '2', 'CENTRO', 'SAO PAULO', '01001000', 'SP', '3550308')", cliente)
+        Executar(ConnectionString, "insert into clientes (codigoCliente, RazaoSocial, Pessoa, CgcCpf) values (?, 'MARIA DA SILVA', 'F', '123.456.789-00')", cliente)
+        Executar(ConnectionString, "insert into Enderecos (CodCli, Codigo, Rua, Numero, Bairro, Cidade, CEP, Estado, CodMunicípio) values (?, 1, 'RUA C', '2', 'CENTRO', 'SAO PAULO', '01001000', 'SP', '3550308')", cliente)
         Dim número = CaixaSATTests.NovoPedido(cliente)
         NúmeroDoPedido = número : ws_cpf = "" : TipoEmissaoSAT = ""
         ' Bounded: with no reply from the monitor within 2 minutes, sai.txt is answered with an error.
@@ -39,10 +39,10 @@ Public Class NFCeRejeicaoTests
             End Using
             avisos = janelas.Textos
         End Using
-        Dim nota = CStr(CaixaSATTests.Executar(ConnectionString, "select numnota from pedidos where número = ? and lançamento = 0", CInt(número)))
+        Dim nota = CStr(Executar(ConnectionString, "select numnota from pedidos where número = ? and lançamento = 0", CInt(número)))
         ' 237 (or 204 when the monitor already authorised that key for another database).
-        Assert.Matches("^(237|204)$", CStr(CaixaSATTests.Executar(ConnectionString, "select Status from fatura where Número = ?", nota)).Trim)
-        Assert.StartsWith("Rejeicao", CStr(CaixaSATTests.Executar(ConnectionString, "select Motivo from pedidos where número = ? and lançamento = 0", CInt(número))))
+        Assert.Matches("^(237|204)$", CStr(Executar(ConnectionString, "select Status from fatura where Número = ?", nota)).Trim)
+        Assert.StartsWith("Rejeicao", CStr(Executar(ConnectionString, "select Motivo from pedidos where número = ? and lançamento = 0", CInt(número))))
         Assert.Contains(avisos, Function(a) a IsNot Nothing AndAlso a.StartsWith("Rejeição"))
     End Sub
 End Class

@@ -8,23 +8,11 @@ Public Class RecebimentoTests
         EscreveIni("PDV", "AtualizarEstoque", "S")
     End Sub
 
-    Private Shared Function Executar(sql As String, ParamArray valores() As Object) As Object
-        Dim OleDb = Function(tipo As String, args As Object()) Activator.CreateInstance(GetType(Caixa).Assembly.GetType("System.Data.OleDb." & tipo), args)
-        Dim cmd As Object = OleDb("OleDbCommand", {sql, OleDb("OleDbConnection", {ConnectionString})})
-        For Each v In valores
-            cmd.Parameters.AddWithValue("?", v)
-        Next
-        cmd.Connection.Open()
-        Dim resultado = cmd.ExecuteScalar()
-        cmd.Connection.Close()
-        Return resultado
-    End Function
-
     ' An order of 2 x 5,50 whose header the sale screen writes; returns its number.
     Private Shared Function NovoPedido() As String
         Dim número = CStr(New Random().Next(100000, 999999))
-        Executar("insert into produtos (estoque_codigo, estoque_descrição, estoque_tabela, saídas) values (?, 'CAFE', 5.5, 0)", "R" & número)
-        Executar("insert into pedidos (número, lançamento, produto, qte, valor, data) values (?, 1, ?, 2, 5.5, ?)", CInt(número), "R" & número, Today)
+        Executar(ConnectionString, "insert into produtos (estoque_codigo, estoque_descrição, estoque_tabela, saídas) values (?, 'CAFE', 5.5, 0)", "R" & número)
+        Executar(ConnectionString, "insert into pedidos (número, lançamento, produto, qte, valor, data) values (?, 1, ?, 2, 5.5, ?)", CInt(número), "R" & número, Today)
         Call New FrmPrincipal().GravarHeaderDoPedido(número)
         Return número
     End Function
@@ -46,9 +34,9 @@ Public Class RecebimentoTests
     Public Sub TrocoSaiDoDinheiro()
         Dim número = NovoPedido()
         Receber(número, "20,00", "0,00")
-        Assert.Equal(11D, CDec(Executar("select Valor from caixa where documento = ? and Recebimento = 'Dinheiro'", número)))
-        Assert.Equal("1", CStr(Executar("select status from pedidos where número = ? and lançamento = 0", CInt(número))))
-        Assert.Equal(2.0, CDbl(Executar("select saídas from produtos where estoque_codigo = ?", "R" & número)))
+        Assert.Equal(11D, CDec(Executar(ConnectionString, "select Valor from caixa where documento = ? and Recebimento = 'Dinheiro'", número)))
+        Assert.Equal("1", CStr(Executar(ConnectionString, "select status from pedidos where número = ? and lançamento = 0", CInt(número))))
+        Assert.Equal(2.0, CDbl(Executar(ConnectionString, "select saídas from produtos where estoque_codigo = ?", "R" & número)))
     End Sub
 
     ' Change can only come out of cash: 1,00 cash and 20,00 debit for 11,00 is refused and nothing is written.
@@ -56,7 +44,7 @@ Public Class RecebimentoTests
     Public Sub TrocoMaiorQueODinheiroÉRecusado()
         Dim número = NovoPedido()
         Receber(número, "1,00", "20,00")
-        Assert.Equal(0, CInt(Executar("select count(*) from caixa where documento = ?", número)))
-        Assert.Equal("0", CStr(Executar("select status from pedidos where número = ? and lançamento = 0", CInt(número))))
+        Assert.Equal(0, CInt(Executar(ConnectionString, "select count(*) from caixa where documento = ?", número)))
+        Assert.Equal("0", CStr(Executar(ConnectionString, "select status from pedidos where número = ? and lançamento = 0", CInt(número))))
     End Sub
 End Class

@@ -16,18 +16,6 @@ Public Class VendaTests
         AbrirBancos()
     End Sub
 
-    Private Shared Function Executar(sql As String, ParamArray valores() As Object) As Object
-        Dim OleDb = Function(tipo As String, args As Object()) Activator.CreateInstance(GetType(Caixa).Assembly.GetType("System.Data.OleDb." & tipo), args)
-        Dim cmd As Object = OleDb("OleDbCommand", {sql, OleDb("OleDbConnection", {ConnectionString})})
-        For Each v In valores
-            cmd.Parameters.AddWithValue("?", v)
-        Next
-        cmd.Connection.Open()
-        Dim resultado = cmd.ExecuteScalar()
-        cmd.Connection.Close()
-        Return resultado
-    End Function
-
     Private Shared Sub Tecla(controle As Control, tecla As Keys)
         GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(controle, {New KeyEventArgs(tecla)})
     End Sub
@@ -80,13 +68,13 @@ Public Class VendaTests
     ' A product whose code (5 characters, not a number) the sale screen looks up by code.
     Private Shared Function NovoProduto(preço As Decimal, Optional atalho As String = "") As String
         Dim código = "T" & New Random().Next(1000, 9999)
-        Executar("insert into produtos (estoque_codigo, estoque_referência, estoque_descrição, estoque_DescrReduzida, estoque_tabela, estoque_ativo, saídas, entradas, Estoque_Anterior) values (?, ?, ?, ?, ?, -1, 0, 0, 10)",
+        Executar(ConnectionString, "insert into produtos (estoque_codigo, estoque_referência, estoque_descrição, estoque_DescrReduzida, estoque_tabela, estoque_ativo, saídas, entradas, Estoque_Anterior) values (?, ?, ?, ?, ?, -1, 0, 0, 10)",
                  código, "R" & código, "PRODUTO " & código, atalho, preço)
         Return código
     End Function
 
     Private Shared Function Pedido(coluna As String, número As Object, lançamento As Integer) As Object
-        Return Executar("select " & coluna & " from pedidos where número = ? and lançamento = ?", CInt(número), lançamento)
+        Return Executar(ConnectionString, "select " & coluna & " from pedidos where número = ? and lançamento = ?", CInt(número), lançamento)
     End Function
 
     ' VB-01: after the licence check the start takes the company the databases opened, the ini flags and
@@ -115,9 +103,9 @@ Public Class VendaTests
         Dim tela = NovaTela()
         Dim café = NovoProduto(5.5D)
         Dim atalho = Chr(65 + New Random().Next(26)) & Chr(65 + New Random().Next(26))
-        Executar("delete from produtos where estoque_DescrReduzida = ?", atalho)
+        Executar(ConnectionString, "delete from produtos where estoque_DescrReduzida = ?", atalho)
         NovoProduto(4D, atalho)
-        If Executar("select count(*) from produtos where estoque_DescrReduzida = 'DV'") = 0 Then NovoProduto(0D, "DV")
+        If Executar(ConnectionString, "select count(*) from produtos where estoque_DescrReduzida = 'DV'") = 0 Then NovoProduto(0D, "DV")
         Digitar(tela, "2")
         Digitar(tela, café)
         Dim número = NúmeroDoPedido
@@ -147,7 +135,7 @@ Public Class VendaTests
         Assert.Equal("*** Produto Não Encontrado ***", tela.TxtDescrição1.Text)
         Assert.Equal(0, NúmeroDoPedido)
         Digitar(tela, NovoProduto(3D))
-        If Executar("select count(*) from produtos where estoque_DescrReduzida = 'DV'") = 0 Then NovoProduto(0D, "DV")
+        If Executar(ConnectionString, "select count(*) from produtos where estoque_DescrReduzida = 'DV'") = 0 Then NovoProduto(0D, "DV")
         Dim caixas = Responder(Sub() Digitar(tela, "DV"), dialogo:=Sub(f)
                                                                        Dim valor = CType(f, FrmValor).txtValor
                                                                        valor.Text = "500"
@@ -174,7 +162,7 @@ Public Class VendaTests
         Assert.Equal("SEM GELO", Pedido("descrição2", número, 2))
         tela.ExibirDatagrid()
         Responder(Sub() Tecla(tela, Keys.F10), DialogResult.Yes)
-        Assert.Equal(0, CInt(Executar("select count(*) from pedidos where número = ?", CInt(número))))
+        Assert.Equal(0, CInt(Executar(ConnectionString, "select count(*) from pedidos where número = ?", CInt(número))))
         tela.Hide()
     End Sub
 
@@ -196,7 +184,7 @@ Public Class VendaTests
                                                                  receber.txtValorRecebto.Text = "20,00"
                                                                  receber.BtnConfirmar.PerformClick()
                                                              End Sub)
-        Assert.Equal(9D, CDec(Executar("select valor from caixa where documento = ? and Recebimento = 'Dinheiro'", CStr(número))))
+        Assert.Equal(9D, CDec(Executar(ConnectionString, "select valor from caixa where documento = ? and Recebimento = 'Dinheiro'", CStr(número))))
         Assert.Equal("1", CStr(Pedido("status", número, 0)))
         Assert.Equal(0, NúmeroDoPedido)
         tela.Hide()
@@ -245,8 +233,8 @@ Public Class VendaTests
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
         EscreveIni("PDV", "VerificarLimiteDeCredito", "S")
         Dim código = New Random().Next(100000, 999999)
-        Executar("insert into clientes (codigoCliente, RazaoSocial, Pessoa, LimiteCredito) values (?, 'ANA', 'F', 100)", código)
-        Executar("insert into retirada (cliente, pedido, produto, qte, valor, flag, pedidoagrupado) values (?, '1', 'X', 2, 15, '0', '')", código)
+        Executar(ConnectionString, "insert into clientes (codigoCliente, RazaoSocial, Pessoa, LimiteCredito) values (?, 'ANA', 'F', 100)", código)
+        Executar(ConnectionString, "insert into retirada (cliente, pedido, produto, qte, valor, flag, pedidoagrupado) values (?, '1', 'X', 2, 15, '0', '')", código)
         Using dialogo As New FrmCodCliente
             dialogo.Show()
             Dim Enter = Sub(texto As String) Responder(Sub()
@@ -261,7 +249,7 @@ Public Class VendaTests
             Assert.Equal(0, ws_codcli)
             Enter(CStr(código))
             Assert.Equal("ANA R$ 70", Principal().Label10.Text)
-            Executar("insert into retirada (cliente, pedido, produto, qte, valor, flag, pedidoagrupado) values (?, '2', 'X', 1, 80, '0', '')", código)
+            Executar(ConnectionString, "insert into retirada (cliente, pedido, produto, qte, valor, flag, pedidoagrupado) values (?, '2', 'X', 1, 80, '0', '')", código)
             Principal().Label10.Text = ""
             Assert.Equal(1, Responder(Sub() dialogo.VerificarLimiteRetiradoCliente(CStr(código))))
             Assert.Equal("", Principal().Label10.Text)
@@ -272,7 +260,7 @@ Public Class VendaTests
     ' VB-16: leaving the PDV warns of today's grouped retiras not yet paid.
     <Fact>
     Public Sub EncerrarAvisaRetirasAgrupadas()
-        Executar("insert into retirada (cliente, pedido, produto, qte, valor, flag, pedidoagrupado, data) values (1, '3', 'X', 1, 5, '0', '55', ?)", Today)
+        Executar(ConnectionString, "insert into retirada (cliente, pedido, produto, qte, valor, flag, pedidoagrupado, data) values (1, '3', 'X', 1, 5, '0', '55', ?)", Today)
         Dim tela = NovaTela()
         Assert.Equal(1, Responder(Sub() tela.EncerrarTela()))
         tela.Hide()
