@@ -29,11 +29,13 @@ public class ToledoTests
     {
         using (var par = new ParDePty())
         {
-            var toledo = new ToledoDevice { Porta = par.Porta, Timeout = 1000 };
+            var toledo = new ToledoDevice { Porta = par.Porta, Timeout = 3000 };
             toledo.Ativar();
             var leitura = Task.Run(() => toledo.LerPeso());
             Assert.Equal(Const.ENQ, par.Escala.ReadByte());
             par.Escala.Write("\u000201.500\u0003");
+            // The frame must have crossed the pty before the handler reads it (bounded wait).
+            for (int i = 0; i < 200 && toledo.GetSerialPort().BytesToRead < 8; i++) System.Threading.Thread.Sleep(10);
             // Mono's SerialPort never raises DataReceived: call the handler it would run.
             toledo.OnDataReceived(toledo.GetSerialPort(), null);
             Assert.Equal(1.5m, await leitura);
