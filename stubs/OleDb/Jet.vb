@@ -1,4 +1,4 @@
-' Stands in for the Jet 4.0 / SQL-Server engines behind System.Data.OleDb: database files, SQL dialect and functions, on SQLite (Mono.Data.Sqlite).
+﻿' Stands in for the Jet 4.0 / SQL-Server engines behind System.Data.OleDb: database files, SQL dialect and functions, on SQLite (Mono.Data.Sqlite).
 Imports System.Globalization
 Imports System.IO
 Imports System.Text
@@ -254,7 +254,8 @@ Namespace System.Data.OleDb
                         sb.Append("convert('").Append(s.Substring(k + 1, m - k - 1).Trim()).Append("'")
                         j = m
                     Else
-                        sb.Append(palavra)
+                        ' SQLite folds only ASCII case in names; the shipped schemas write accented letters small.
+                        sb.Append(New String(palavra.Select(Function(c) If(AscW(c) > 127, Char.ToLowerInvariant(c), c)).ToArray()))
                     End If
                     Select Case w
                         Case "where", "having", "on" : depoisWhere = True

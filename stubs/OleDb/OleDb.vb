@@ -1,4 +1,4 @@
-' Stands in for System.Data.OleDb (the Jet 4.0 and SQL-Server OLE DB providers): each database is a SQLite file read through Mono.Data.Sqlite.
+﻿' Stands in for System.Data.OleDb (the Jet 4.0 and SQL-Server OLE DB providers): each database is a SQLite file read through Mono.Data.Sqlite.
 Imports System.Data.Common
 Imports System.IO
 Imports Mono.Data.Sqlite
@@ -214,49 +214,71 @@ Namespace System.Data.OleDb
         End Sub
     End Class
 
+    ' Reads every row when it is made and ends the statement at once: Jet lets another connection
+    ' write while a reader is open, SQLite would answer "database is locked".
     Public NotInheritable Class OleDbDataReader
         Inherits DbDataReader
 
-        Private ReadOnly c As SqliteCommand
-        Private ReadOnly r As SqliteDataReader
         Private ReadOnly con As OleDbConnection
         Private ReadOnly fecharConexao As Boolean
+        Private ReadOnly nomes, nomesTipo As String()
+        Private ReadOnly tipos As Type()
+        Private ReadOnly esquema As DataTable
+        Private ReadOnly linhas As New List(Of Object())
+        Private ReadOnly afetados As Integer
+        Private atual As Integer = -1
+        Private fechado As Boolean
 
         Friend Sub New(c As SqliteCommand, con As OleDbConnection, fecharConexao As Boolean)
-            Me.c = c
-            r = c.ExecuteReader()
+            Using comando = c, r = c.ExecuteReader()
+                Dim n = r.FieldCount
+                ReDim nomes(n - 1), nomesTipo(n - 1), tipos(n - 1)
+                For i = 0 To n - 1
+                    nomes(i) = r.GetName(i)
+                    nomesTipo(i) = r.GetDataTypeName(i)
+                    tipos(i) = r.GetFieldType(i)
+                Next
+                If n > 0 Then esquema = r.GetSchemaTable()
+                While r.Read()
+                    Dim linha(n - 1) As Object
+                    r.GetValues(linha)
+                    linhas.Add(linha)
+                End While
+                afetados = r.RecordsAffected
+            End Using
             Me.con = con
             Me.fecharConexao = fecharConexao
             con.Leitores.Add(Me)
         End Sub
 
         Public Overrides Sub Close()
-            If r.IsClosed Then Return
-            r.Close()
-            c.Dispose()
+            If fechado Then Return
+            fechado = True
             con.Leitores.Remove(Me)
             If fecharConexao Then con.Close()
         End Sub
 
         Public Overrides Function Read() As Boolean
-            Return r.Read()
+            If fechado OrElse atual >= linhas.Count Then Return False
+            atual += 1
+            Return atual < linhas.Count
         End Function
         Public Overrides Function NextResult() As Boolean
-            Return r.NextResult()
+            Return False
         End Function
         Public Overrides ReadOnly Property HasRows As Boolean
             Get
-                Return r.HasRows
+                Return linhas.Count > 0
             End Get
         End Property
         Public Overrides ReadOnly Property IsClosed As Boolean
             Get
-                Return r.IsClosed
+                Return fechado
             End Get
         End Property
         Public Overrides ReadOnly Property FieldCount As Integer
             Get
-                Return r.FieldCount
+                Return nomes.Length
             End Get
         End Property
         Public Overrides ReadOnly Property Depth As Integer
@@ -266,7 +288,7 @@ Namespace System.Data.OleDb
         End Property
         Public Overrides ReadOnly Property RecordsAffected As Integer
             Get
-                Return r.RecordsAffected
+                Return afetados
             End Get
         End Property
         Default Public Overrides ReadOnly Property Item(ordinal As Integer) As Object
@@ -280,35 +302,36 @@ Namespace System.Data.OleDb
             End Get
         End Property
         Public Overrides Function GetOrdinal(name As String) As Integer
-            For i = 0 To r.FieldCount - 1
-                If String.Equals(r.GetName(i), name, StringComparison.CurrentCultureIgnoreCase) Then Return i
+            For i = 0 To nomes.Length - 1
+                If String.Equals(nomes(i), name, StringComparison.CurrentCultureIgnoreCase) Then Return i
             Next
             Throw New IndexOutOfRangeException(name)
         End Function
         Public Overrides Function GetValue(ordinal As Integer) As Object
-            Return r.GetValue(ordinal)
+            If atual < 0 OrElse atual >= linhas.Count Then Throw New InvalidOperationException("No current row.")
+            Return linhas(atual)(ordinal)
         End Function
         Public Overrides Function GetValues(values() As Object) As Integer
-            Dim n = Math.Min(values.Length, r.FieldCount)
+            Dim n = Math.Min(values.Length, nomes.Length)
             For i = 0 To n - 1
                 values(i) = GetValue(i)
             Next
             Return n
         End Function
         Public Overrides Function IsDBNull(ordinal As Integer) As Boolean
-            Return r.IsDBNull(ordinal)
+            Return GetValue(ordinal) Is DBNull.Value
         End Function
         Public Overrides Function GetName(ordinal As Integer) As String
-            Return r.GetName(ordinal)
+            Return nomes(ordinal)
         End Function
         Public Overrides Function GetDataTypeName(ordinal As Integer) As String
-            Return r.GetDataTypeName(ordinal)
+            Return nomesTipo(ordinal)
         End Function
         Public Overrides Function GetFieldType(ordinal As Integer) As Type
-            Return r.GetFieldType(ordinal)
+            Return tipos(ordinal)
         End Function
         Public Overrides Function GetSchemaTable() As DataTable
-            Return r.GetSchemaTable()
+            Return esquema
         End Function
         Public Overrides Function GetBoolean(ordinal As Integer) As Boolean
             Return Convert.ToBoolean(GetValue(ordinal))
@@ -317,13 +340,21 @@ Namespace System.Data.OleDb
             Return Convert.ToByte(GetValue(ordinal))
         End Function
         Public Overrides Function GetBytes(ordinal As Integer, dataOffset As Long, buffer() As Byte, bufferOffset As Integer, length As Integer) As Long
-            Return r.GetBytes(ordinal, dataOffset, buffer, bufferOffset, length)
+            Dim dados = DirectCast(GetValue(ordinal), Byte())
+            If buffer Is Nothing Then Return dados.Length
+            Dim n = CInt(Math.Max(0, Math.Min(length, dados.Length - dataOffset)))
+            Array.Copy(dados, dataOffset, buffer, bufferOffset, n)
+            Return n
         End Function
         Public Overrides Function GetChar(ordinal As Integer) As Char
             Return Convert.ToChar(GetValue(ordinal))
         End Function
         Public Overrides Function GetChars(ordinal As Integer, dataOffset As Long, buffer() As Char, bufferOffset As Integer, length As Integer) As Long
-            Return r.GetChars(ordinal, dataOffset, buffer, bufferOffset, length)
+            Dim texto = GetString(ordinal)
+            If buffer Is Nothing Then Return texto.Length
+            Dim n = CInt(Math.Max(0, Math.Min(length, texto.Length - dataOffset)))
+            texto.CopyTo(CInt(dataOffset), buffer, bufferOffset, n)
+            Return n
         End Function
         Public Overrides Function GetDateTime(ordinal As Integer) As Date
             Return Convert.ToDateTime(GetValue(ordinal))
@@ -338,7 +369,7 @@ Namespace System.Data.OleDb
             Return Convert.ToSingle(GetValue(ordinal))
         End Function
         Public Overrides Function GetGuid(ordinal As Integer) As Guid
-            Return r.GetGuid(ordinal)
+            Return DirectCast(GetValue(ordinal), Guid)
         End Function
         Public Overrides Function GetInt16(ordinal As Integer) As Short
             Return Convert.ToInt16(GetValue(ordinal))

@@ -1,4 +1,4 @@
-Imports System.Windows.Forms
+﻿Imports System.Windows.Forms
 Imports Pdv
 
 ' Closes the message boxes the program shows on the way (a MsgBox under a test run waits forever) and keeps their texts.
@@ -83,5 +83,33 @@ Public Class CaixaSATTests
         Receber(número, "123")
         Assert.Equal("1", CStr(Executar(ConnectionStringSAT, "select Flag from PedidosSAT where Pedido = ?", CInt(número))))
         Assert.Contains("ativa", CStr(Executar(ConnectionStringSAT, "select Motivo from PedidosSAT where Pedido = ?", CInt(número))))
+    End Sub
+    ' VB-21, the CF-e button on two received orders of one customer: one CF-e holds the items of both.
+    <Fact>
+    Public Sub DoisPedidosDoClienteNumCFe()
+        Dim cliente = New Random().Next(100000, 999999)
+        Executar(ConnectionString, "insert into clientes (codigoCliente, RazaoSocial, Pessoa) values (?, 'JOSE', 'F')", cliente)
+        If CInt(Executar(ConnectionString, "select count(*) from vendedores where código = 1")) = 0 Then Executar(ConnectionString, "insert into vendedores (código, nome) values (1, 'ANA')")
+        Dim números = {NovoPedido(cliente), NovoPedido(cliente)}
+        For Each n In números
+            ' As the back office registers them, and as receiving leaves the order.
+            Executar(ConnectionString, "update produtos set cfop = '5102' where estoque_codigo in (?, ?)", "C" & n, "L" & n)
+            Executar(ConnectionString, "update pedidos set status = '1', vendedor = 1 where número = ?", CInt(n))
+            Executar(ConnectionString, "insert into caixa (lançamento, data, dc, recebimento, valor, documento, pedidos) select 1, ?, 'C', DescriçãoPagto, 30.75, ?, ? from formapagto where Tipo = 'DIN'", Today, n, n)
+        Next
+        SATEcfAtivo = "S" : ImpressaoAutoSAT = "S" : PerguntarImprimirCFe = "N" : VisualizaCupomSAT = ""
+        modoSAT = "Homologacao" : ModuloSAT.SenhaSAT = "12345678" : FuncaoSAT = New classFuncoesSAT_BemaSAT
+        Dim Forms = GetType(Caixa).Assembly.GetType("My.MyProject").GetProperty("Forms", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+        Dim tela = CType(Forms.GetType().GetProperty("Caixa").GetValue(Forms), Caixa)
+        Dim h = tela.Handle
+        tela.Baixados()
+        For Each linha As DataGridViewRow In tela.DataGridView1.Rows
+            linha.Selected = números.Contains(CStr(linha.Cells(0).Value))
+        Next
+        Using New Avisos
+            tela.Impressao_Manual_Cupom_Fiscal()
+        End Using
+        SATEcfAtivo = ""
+        Assert.Equal(61.5, CDbl(Executar(ConnectionStringSAT, "select Valor from PedidosSAT where Pedido in (?, ?) and Flag = '0'", CInt(números(0)), CInt(números(1)))))
     End Sub
 End Class

@@ -1,4 +1,4 @@
-Imports Pdv
+﻿Imports Pdv
 Imports System.Windows.Forms
 
 ' The sale screen's cash keys (F4, F5, F7, F8, F12) behind the licence check, as FrmPrincipal opens them.
@@ -39,6 +39,50 @@ Public Class CaixaTelasTests
         Finally
             tela.Close()
         End Try
+    End Sub
+
+    ' VB-07 (F4), the "Caixa" view: a day's opening, sale and sangria make the cash balance shown under the list.
+    <Fact>
+    Public Sub ResumoDoCaixaDoDia()
+        Dim dia = New Date(2001, 2, 3).AddDays(New Random().Next(0, 3000))
+        Executar(ConnectionString, "delete from caixa where data = ?", dia)
+        For Each l In {("Saldo Inicial", 100D), ("Dinheiro", 30D), ("Sangria", 20D)}
+            Executar(ConnectionString, "insert into caixa (lançamento, data, dc, recebimento, valor, documento) values (1, ?, 'C', ?, ?, '1')", dia, l.Item1, l.Item2)
+        Next
+        Dim tela = CType(Padrão("frmProcurarPedido"), frmProcurarPedido)
+        Try
+            tela.Show()
+            tela.dtDataInicialFiltro.Value = dia : tela.dtDataFinalFiltro.Value = dia
+            tela.RadioResumo.Checked = True
+            Assert.Equal(3, tela.DataGridProcuraPed.Rows.Count)
+            Assert.Equal("Sdo Caixa R$ 110,00", tela.LblSdoCaixa.Text)
+        Finally
+            tela.radioPedidos.Checked = True
+            tela.Close()
+        End Try
+    End Sub
+
+    ' VB-07 (F4), Delete on an order of the day: its cash entry and its rows go, after the confirmation.
+    <Fact>
+    Public Sub ExcluirPedidoComSeuCaixa()
+        Dim número = CaixaSATTests.NovoPedido()
+        Executar(ConnectionString, "insert into caixa (lançamento, data, dc, recebimento, valor, documento) values (1, ?, 'C', 'Dinheiro', 30.75, ?)", Today, número)
+        Dim tela = CType(Padrão("frmProcurarPedido"), frmProcurarPedido)
+        Dim avisos As List(Of String)
+        Try
+            tela.Show()
+            Dim linha = tela.DataGridProcuraPed.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells(0).Value) = número)
+            tela.DataGridProcuraPed.CurrentCell = linha.Cells(0)
+            Using janelas As New Avisos
+                tela.GetType.GetMethod("frmProcurarPedido_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tela, {tela, New KeyEventArgs(Keys.Delete)})
+                avisos = janelas.Textos
+            End Using
+        Finally
+            tela.Close()
+        End Try
+        Assert.Contains("Registro excluído.", avisos)
+        Assert.Equal(0, CInt(Executar(ConnectionString, "select count(*) from pedidos where número = ?", CInt(número))))
+        Assert.Equal(0, CInt(Executar(ConnectionString, "select count(*) from caixa where documento = ?", número)))
     End Sub
 
     ' VB-08 (F5): typing part of a name leaves only the customers whose name holds it.

@@ -323,6 +323,7 @@ Public Class Produtos
                 ' values listed by ConsultarQuantidadeNCM.
                 .NCM = Trim(MyDR("ncm"))
             End If
+            If Not IsDBNull(MyDR("cfop")) Then .cfop = Trim(MyDR("cfop"))
             If IsDBNull(MyDR("IcmsBaseCalc")) Then
                 .IcmsBaseCalc = 0
             Else
