@@ -101,6 +101,101 @@ Public Class CaixaTelasTests
         End Try
     End Sub
 
+    ' VB-09 (F6): a sangria above the day's cash (opening + cash sales - sangrias) is refused; one within it is written.
+    <Fact>
+    Public Sub SangriaLimitadaAoSaldoDoDia()
+        Dim dia = New Date(2001, 2, 3).AddDays(New Random().Next(0, 3000))
+        Executar(ConnectionString, "delete from caixa where data = ?", dia)
+        For Each l In {("Saldo Inicial", 100D), ("Dinheiro", 30D)}
+            Executar(ConnectionString, "insert into caixa (lançamento, data, dc, recebimento, valor, documento) values (1, ?, 'C', ?, ?, '0')", dia, l.Item1, l.Item2)
+        Next
+        ' The shared connection, as the sale screen leaves it.
+        CódigoDaEmpresa = 1 : Conexao = Activator.CreateInstance(GetType(Caixa).Assembly.GetType("System.Data.OleDb.OleDbConnection"), {ConnectionString})
+        Dim avisos As List(Of String)
+        Using janelas As New Avisos
+            For Each valor In {"500", "30"}
+                Using tela As New FrmSangria
+                    tela.Show()
+                    tela.txtData.Value = dia
+                    tela.txtDescrição.Text = "Cafe" : tela.txtSaldoInicial.Text = valor
+                    tela.Button1.PerformClick()
+                End Using
+            Next
+            avisos = janelas.Textos
+        End Using
+        Assert.Contains(avisos, Function(a) a IsNot Nothing AndAlso a.Contains("insuficiente para Sangria de 500"))
+        Assert.Equal(30D, CDec(Executar(ConnectionString, "select sum(valor) from caixa where data = ? and dc = 'D' and recebimento = 'Sangria CAFE'", dia)))
+    End Sub
+
+    ' VB-15: opening with no amount asks first and writes nothing when not confirmed; 100,00 writes the opening entry.
+    <Fact>
+    Public Sub AberturaDeCaixa()
+        CódigoDaEmpresa = 1 : CódigoOperador = New Random().Next(100000, 999999) : WS_Opção = ""
+        Dim Abertura = Function() CInt(Executar(ConnectionString, "select count(*) from caixa where operador = ? and recebimento = 'Saldo Inicial' and valor = 100", CStr(CódigoOperador)))
+        Using janelas As New Avisos
+            For Each valor In {"", "100,00"}
+                Using tela As New FrmAberturaDeCaixa
+                    tela.Show()
+                    tela.txtSaldoinicial.Text = valor
+                    tela.GetType.GetMethod("TextBox1_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tela, {tela.txtSaldoinicial, New KeyEventArgs(Keys.Enter)})
+                End Using
+                Assert.Equal(If(valor = "", 0, 1), Abertura())
+            Next
+        End Using
+    End Sub
+
+    ' VB-12 (F11): the day's orders kept off-line go to the main database once; a second run copies nothing.
+    <Fact>
+    Public Sub MovimentoOffLineTransferidoUmaVez()
+        Dim dia = New Date(2001, 2, 3).AddDays(New Random().Next(0, 3000))
+        Dim número = New Random().Next(100000, 999999)
+        Dim principal = ConnectionStringOFF
+        ConnectionStringOFF = "Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & App_Path() & "off\emp01.mdb;User Id=admin;Password=;"
+        IO.Directory.CreateDirectory(App_Path() & "off")
+        Executar(ConnectionStringOFF, "insert into pedidos (número, lançamento, produto, qte, valor, data, cliente) values (?, 1, 'P1', 1, 4, ?, 0)", número, dia)
+        Try
+            Using janelas As New Avisos, tela As New TransferirMovimentoOff
+                tela.Show()
+                tela.dtData.Value = dia
+                For Each copiados In {1, 0}
+                    tela.cmdTransferir.PerformClick()
+                    Assert.StartsWith("pedidos: " & copiados & " de 1", tela.txtResultado.Text)
+                Next
+            End Using
+        Finally
+            ConnectionStringOFF = principal
+        End Try
+        Assert.Equal(1, CInt(Executar(ConnectionString, "select count(*) from pedidos where número = ?", número)))
+    End Sub
+
+    ' VB-14: an unknown code is refused; 3 units leave this store's stock and enter the other store's.
+    <Fact>
+    Public Sub TransferênciaDeEstoqueEntreLojas()
+        Dim loja2 = App_Path() & "loja2\emp01.mdb"
+        IO.Directory.CreateDirectory(App_Path() & "loja2")
+        If CInt(Executar(ConnectionStringEmpresa, "select count(*) from empresa where código = 2")) = 0 Then
+            Executar(ConnectionStringEmpresa, "insert into empresa (código, empresa, Fantasia, bancodedados) values (2, 'LOJA 2', 'LOJA 2', ?)", loja2)
+        End If
+        Dim código = "T" & New Random().Next(100000, 999999)
+        For Each banco In {ConnectionString, "Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & loja2 & ";User Id=admin;Password=;"}
+            Executar(banco, "insert into produtos (estoque_codigo, estoque_referência, estoque_descrição, estoque_tabela, estoque_anterior, entradas, saídas) values (?, ?, 'CANETA', 1, 10, 0, 0)", código, código)
+        Next
+        Dim avisos As List(Of String)
+        Using janelas As New Avisos, tela As New FrmEstoque
+            tela.Show()
+            For Each c In {"X" & código, código}
+                tela.txtCodigo.Text = c
+                tela.GetType.GetMethod("txtCodigo_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tela, {tela.txtCodigo, New KeyEventArgs(Keys.Enter)})
+            Next
+            tela.txtQtde.Text = "3"
+            tela.cmdTransferir.PerformClick()
+            avisos = janelas.Textos
+        End Using
+        Assert.Contains("Produto não localizado.", avisos)
+        Assert.Equal(3.0, CDbl(Executar(ConnectionString, "select saídas from produtos where estoque_codigo = ?", código)))
+        Assert.Equal(3.0, CDbl(Executar("Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & loja2 & ";User Id=admin;Password=;", "select entradas from produtos where estoque_codigo = ?", código)))
+    End Sub
+
     ' VB-10 (F7): this machine, the host the shipped estoque.ini names ([Conexao] HostPing), answers the ping.
     <Fact>
     Public Sub LatênciaDoServidor()
