@@ -1,4 +1,4 @@
-Imports System.IO
+﻿Imports System.IO
 Imports System.Windows.Forms
 Imports Pdv
 
@@ -40,6 +40,17 @@ Public Class ACBrMonitorTests
         Return número
     End Function
 
+    ' NFCe_Gerenciador as the program opens it: its Load emits the order's NFC-e and closes the form.
+    Friend Shared Sub MostrarGerenciador()
+        Using tela As New NFCe_Gerenciador
+            Try
+                tela.ShowDialog()
+            Catch ex As ObjectDisposedException
+                ' Mono's ShowDialog meets the form its Load has already closed.
+            End Try
+        End Using
+    End Sub
+
     ' VB-18: the order gets an authorised NFC-e: key and protocol in fatura and pedidos, DANFE PDF kept.
     <Fact>
     Public Sub PedidoRecebeNFCeAutorizada()
@@ -54,13 +65,7 @@ Public Class ACBrMonitorTests
                                                               End Sub
         AddHandler Application.ThreadException, falha
         NúmeroDoPedido = número
-        Using tela As New NFCe_Gerenciador
-            Try
-                tela.ShowDialog()
-            Catch ex As ObjectDisposedException
-                ' Mono's ShowDialog meets the form its Load has already closed.
-            End Try
-        End Using
+        MostrarGerenciador()
         RemoveHandler Application.ThreadException, falha
         If erro IsNot Nothing Then Throw erro
         Dim chave = CStr(Executar(ConnectionString, "select chave from pedidos where número = ? and lançamento = ?", CInt(número), 0)).Trim

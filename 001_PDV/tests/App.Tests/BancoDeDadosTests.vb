@@ -1,4 +1,5 @@
-Imports Pdv
+﻿Imports Pdv
+Imports System.Windows.Forms
 
 ' The program's databases as the Caixa program's start opens them (AbreBancodeDados): Empresa.mdb
 ' beside the program and the main database its row names, made from the scripts in Banco\.
@@ -28,6 +29,17 @@ Friend Module Programa
         cmd.Connection.Close()
         Return resultado
     End Function
+
+    ' A form's default instance (My.Forms), the one the program opens and its classes read.
+    Friend Function Padrão(nome As String) As Form
+        Dim forms = GetType(Caixa).Assembly.GetType("My.MyProject").GetProperty("Forms", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+        Return CType(forms.GetType.GetProperty(nome).GetValue(forms), Form)
+    End Function
+
+    ' A key pressed on a control: its KeyDown handlers run.
+    Friend Sub Tecla(controle As Control, tecla As Keys)
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(controle, {New KeyEventArgs(tecla)})
+    End Sub
 End Module
 
 Public Class BancoDeDadosTests

@@ -47,15 +47,18 @@ Public Class CaixaSATTests
         Return número
     End Function
 
+    ' The SAT on (estoque.ini [SAT]), in homologation, with the extract printed without asking.
+    Private Shared Sub LigarSAT(senhaSAT As String)
+        SATEcfAtivo = "S" : ImpressaoAutoSAT = "S" : PerguntarImprimirCFe = "N" : VisualizaCupomSAT = ""
+        modoSAT = "Homologacao" : ModuloSAT.SenhaSAT = senhaSAT : FuncaoSAT = New classFuncoesSAT_BemaSAT
+    End Sub
+
     ' F10 of the Caixa: 50,00 in cash for the 30,75 of the order, confirmed with the SAT on (estoque.ini [SAT]).
     Private Shared Sub Receber(número As String, senhaSAT As String)
-        SATEcfAtivo = "S" : ImpressaoAutoSAT = "S" : PerguntarImprimirCFe = "N" : VisualizaCupomSAT = "" : BaixaEstoqueCaixa = "S"
-        modoSAT = "Homologacao" : ModuloSAT.SenhaSAT = senhaSAT : FuncaoSAT = New classFuncoesSAT_BemaSAT
+        LigarSAT(senhaSAT) : BaixaEstoqueCaixa = "S"
         ValorTotalPedidoTelaRecebimento = 30.75
         Using New Avisos
-            ' The default instance (My.Forms) the program's classes read.
-            Dim Forms = GetType(Caixa).Assembly.GetType("My.MyProject").GetProperty("Forms", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
-            Dim tela = CType(Forms.GetType().GetProperty("TelaRecebimento").GetValue(Forms), TelaRecebimento)
+            Dim tela = CType(Padrão("TelaRecebimento"), TelaRecebimento)
             tela.Show()
             Executar(ConnectionString, "update formapagto set Valor = 50 where Tipo = 'DIN'")
             tela.GridPagamento()
@@ -97,10 +100,8 @@ Public Class CaixaSATTests
             Executar(ConnectionString, "update pedidos set status = '1', vendedor = 1 where número = ?", CInt(n))
             Executar(ConnectionString, "insert into caixa (lançamento, data, dc, recebimento, valor, documento, pedidos) select 1, ?, 'C', DescriçãoPagto, 30.75, ?, ? from formapagto where Tipo = 'DIN'", Today, n, n)
         Next
-        SATEcfAtivo = "S" : ImpressaoAutoSAT = "S" : PerguntarImprimirCFe = "N" : VisualizaCupomSAT = ""
-        modoSAT = "Homologacao" : ModuloSAT.SenhaSAT = "12345678" : FuncaoSAT = New classFuncoesSAT_BemaSAT
-        Dim Forms = GetType(Caixa).Assembly.GetType("My.MyProject").GetProperty("Forms", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
-        Dim tela = CType(Forms.GetType().GetProperty("Caixa").GetValue(Forms), Caixa)
+        LigarSAT("12345678")
+        Dim tela = CType(Padrão("Caixa"), Caixa)
         Dim h = tela.Handle
         tela.Baixados()
         For Each linha As DataGridViewRow In tela.DataGridView1.Rows

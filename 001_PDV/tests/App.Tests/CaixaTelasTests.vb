@@ -11,12 +11,6 @@ Public Class CaixaTelasTests
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
     End Sub
 
-    ' The form's default instance (My.Forms), the one FrmPrincipal opens and the forms' code reads.
-    Private Shared Function Padrão(nome As String) As Form
-        Dim forms = GetType(Caixa).Assembly.GetType("My.MyProject").GetProperty("Forms", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
-        Return CType(forms.GetType.GetProperty(nome).GetValue(forms), Form)
-    End Function
-
     ' VB-07 (F4): a sale with no customer (cliente 0, "Consumidor") is listed, and a click on it shows its two items.
     <Fact>
     Public Sub ExploradorListaVendaSemClienteEItens()
@@ -74,7 +68,7 @@ Public Class CaixaTelasTests
             Dim linha = tela.DataGridProcuraPed.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells(0).Value) = número)
             tela.DataGridProcuraPed.CurrentCell = linha.Cells(0)
             Using janelas As New Avisos
-                tela.GetType.GetMethod("frmProcurarPedido_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tela, {tela, New KeyEventArgs(Keys.Delete)})
+                Tecla(tela, Keys.Delete)
                 avisos = janelas.Textos
             End Using
         Finally
@@ -137,7 +131,7 @@ Public Class CaixaTelasTests
                 Using tela As New FrmAberturaDeCaixa
                     tela.Show()
                     tela.txtSaldoinicial.Text = valor
-                    tela.GetType.GetMethod("TextBox1_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tela, {tela.txtSaldoinicial, New KeyEventArgs(Keys.Enter)})
+                    Tecla(tela.txtSaldoinicial, Keys.Enter)
                 End Using
                 Assert.Equal(If(valor = "", 0, 1), Abertura())
             Next
@@ -172,12 +166,13 @@ Public Class CaixaTelasTests
     <Fact>
     Public Sub TransferênciaDeEstoqueEntreLojas()
         Dim loja2 = App_Path() & "loja2\emp01.mdb"
+        Dim conexãoLoja2 = "Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & loja2 & ";User Id=admin;Password=;"
         IO.Directory.CreateDirectory(App_Path() & "loja2")
         If CInt(Executar(ConnectionStringEmpresa, "select count(*) from empresa where código = 2")) = 0 Then
             Executar(ConnectionStringEmpresa, "insert into empresa (código, empresa, Fantasia, bancodedados) values (2, 'LOJA 2', 'LOJA 2', ?)", loja2)
         End If
         Dim código = "T" & New Random().Next(100000, 999999)
-        For Each banco In {ConnectionString, "Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & loja2 & ";User Id=admin;Password=;"}
+        For Each banco In {ConnectionString, conexãoLoja2}
             Executar(banco, "insert into produtos (estoque_codigo, estoque_referência, estoque_descrição, estoque_tabela, estoque_anterior, entradas, saídas) values (?, ?, 'CANETA', 1, 10, 0, 0)", código, código)
         Next
         Dim avisos As List(Of String)
@@ -185,7 +180,7 @@ Public Class CaixaTelasTests
             tela.Show()
             For Each c In {"X" & código, código}
                 tela.txtCodigo.Text = c
-                tela.GetType.GetMethod("txtCodigo_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tela, {tela.txtCodigo, New KeyEventArgs(Keys.Enter)})
+                Tecla(tela.txtCodigo, Keys.Enter)
             Next
             tela.txtQtde.Text = "3"
             tela.cmdTransferir.PerformClick()
@@ -193,7 +188,7 @@ Public Class CaixaTelasTests
         End Using
         Assert.Contains("Produto não localizado.", avisos)
         Assert.Equal(3.0, CDbl(Executar(ConnectionString, "select saídas from produtos where estoque_codigo = ?", código)))
-        Assert.Equal(3.0, CDbl(Executar("Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & loja2 & ";User Id=admin;Password=;", "select entradas from produtos where estoque_codigo = ?", código)))
+        Assert.Equal(3.0, CDbl(Executar(conexãoLoja2, "select entradas from produtos where estoque_codigo = ?", código)))
     End Sub
 
     ' VB-10 (F7): this machine, the host the shipped estoque.ini names ([Conexao] HostPing), answers the ping.

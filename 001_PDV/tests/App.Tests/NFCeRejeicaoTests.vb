@@ -1,4 +1,4 @@
-Imports System.IO
+﻿Imports System.IO
 Imports Pdv
 
 ' VB-18, the rejected NFC-e: NFCe_Gerenciador through ACBrMonitor (stubs/ACBrMonitor, started by Verificar_ACBR).
@@ -30,13 +30,7 @@ Public Class NFCeRejeicaoTests
         Dim avisos As List(Of String)
         Using vigia As New Threading.Timer(Sub(o) If Now > prazo AndAlso Not File.Exists(sai) Then File.WriteAllText(sai, "ERRO: sem resposta"), Nothing, 1000, 1000),
               janelas As New Avisos
-            Using tela As New NFCe_Gerenciador
-                Try
-                    tela.ShowDialog()
-                Catch ex As ObjectDisposedException
-                    ' Mono's ShowDialog meets the form its Load has already closed.
-                End Try
-            End Using
+            ACBrMonitorTests.MostrarGerenciador()
             avisos = janelas.Textos
         End Using
         Dim nota = CStr(Executar(ConnectionString, "select numnota from pedidos where número = ? and lançamento = 0", CInt(número)))

@@ -1,4 +1,4 @@
-Imports System.IO
+﻿Imports System.IO
 Imports System.Windows.Forms
 Imports Pdv
 
@@ -14,10 +14,6 @@ Public Class VendaTests
 
     Shared Sub New()
         AbrirBancos()
-    End Sub
-
-    Private Shared Sub Tecla(controle As Control, tecla As Keys)
-        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(controle, {New KeyEventArgs(tecla)})
     End Sub
 
     ' Runs a step while the dialogs it opens are answered: a message box with `resposta`, any other
@@ -52,12 +48,6 @@ Public Class VendaTests
         tela.PrepararTela()
         tela.Show()
         Return tela
-    End Function
-
-    ' The program's default FrmPrincipal (My.Forms), where FrmCodCliente shows the customer.
-    Private Shared Function Principal() As FrmPrincipal
-        Dim formulários = GetType(Caixa).Assembly.GetType("My.MyProject").GetProperty("Forms", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
-        Return formulários.GetType().GetProperty("FrmPrincipal").GetValue(formulários)
     End Function
 
     Private Shared Sub Digitar(tela As Tela, texto As String)
@@ -248,11 +238,11 @@ Public Class VendaTests
                                       End Sub))
             Assert.Equal(0, ws_codcli)
             Enter(CStr(código))
-            Assert.Equal("ANA R$ 70", Principal().Label10.Text)
+            Assert.Equal("ANA R$ 70", CType(Padrão("FrmPrincipal"), FrmPrincipal).Label10.Text)
             Executar(ConnectionString, "insert into retirada (cliente, pedido, produto, qte, valor, flag, pedidoagrupado) values (?, '2', 'X', 1, 80, '0', '')", código)
-            Principal().Label10.Text = ""
+            CType(Padrão("FrmPrincipal"), FrmPrincipal).Label10.Text = ""
             Assert.Equal(1, Responder(Sub() dialogo.VerificarLimiteRetiradoCliente(CStr(código))))
-            Assert.Equal("", Principal().Label10.Text)
+            Assert.Equal("", CType(Padrão("FrmPrincipal"), FrmPrincipal).Label10.Text)
         End Using
         EscreveIni("PDV", "VerificarLimiteDeCredito", "N")
     End Sub
