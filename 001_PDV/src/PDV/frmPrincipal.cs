@@ -713,6 +713,7 @@ namespace PDV
 			if (produto == null)
 			{
 				lblTotal.Text = $@"Produto {codigo} não encontrado.";
+				txtPROPR.Text = string.Empty;
 				return;
 			}
 

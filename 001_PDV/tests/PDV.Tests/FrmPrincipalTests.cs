@@ -31,9 +31,10 @@ namespace PDV.Tests
             {
                 var entrada = (TextBox)typeof(frmPrincipal).GetField("txtPROPR", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(tela);
                 var enter = typeof(frmPrincipal).GetMethod("TxtProdutoQuantidade_KeyDown", BindingFlags.NonPublic | BindingFlags.Instance);
-                foreach (var texto in new[] { "4*" + codigo, "0" + codigo })
+                // An unknown code first: the field is left ready, so the next scan is read alone.
+                foreach (var texto in new[] { "0" + codigo, "4*" + codigo })
                 {
-                    entrada.Text = texto;
+                    entrada.AppendText(texto);
                     enter.Invoke(tela, new object[] { entrada, new KeyEventArgs(Keys.Enter) });
                 }
             }
