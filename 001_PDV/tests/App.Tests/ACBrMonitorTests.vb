@@ -4,6 +4,7 @@ Imports Pdv
 
 ' Fiscal documents through ACBrMonitor (stubs/ACBrMonitor, built beside the program and started by
 ' Verificar_ACBR as at the PDV's start): the NFC-e of NFCe_Gerenciador (VB-18), the CF-e SAT of FrmRecebimento (VB-19).
+<SobAvisos>
 Public Class ACBrMonitorTests
     Shared Sub New()
         AbrirBancos()
@@ -23,8 +24,9 @@ Public Class ACBrMonitorTests
             Executar(ConnectionString, "insert into Enderecos (CodCli, Codigo, Rua, Numero, Bairro, Cidade, CEP, Estado, CodMunicípio) values (?, ?, ?, ?, ?, ?, ?, ?, ?)", 0, 1, "RUA B", "1", "CENTRO", "SAO PAULO", "01001000", "SP", "3550308")
         End If
         CódigoDaEmpresa = "1"
-        ws_cpf = ""
-        Verificar_ACBR()
+        Using New Avisos
+            Verificar_ACBR()
+        End Using
     End Sub
 
     ' An order of 2 x 12,50 and 1 x 4,90 for the consumer, paid 29,90 in cash; returns its number.
@@ -64,7 +66,8 @@ Public Class ACBrMonitorTests
                                                                   Application.OpenForms.Cast(Of Form).ToList().ForEach(Sub(f) f.Close())
                                                               End Sub
         AddHandler Application.ThreadException, falha
-        NúmeroDoPedido = número
+        ' As the order explorer leaves them before the emission: no CPF typed, not from its grid.
+        NúmeroDoPedido = número : ws_cpf = "" : TipoEmissaoSAT = ""
         MostrarGerenciador()
         RemoveHandler Application.ThreadException, falha
         If erro IsNot Nothing Then Throw erro

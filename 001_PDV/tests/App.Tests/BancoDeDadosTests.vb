@@ -12,7 +12,9 @@ Friend Module Programa
             ' runs; xunit's test domain leaves it out.
             Dim setup = CType(GetType(AppDomain).GetProperty("SetupInformationNoCopy", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(AppDomain.CurrentDomain), AppDomainSetup)
             If Not setup.ApplicationBase.EndsWith("/") Then setup.ApplicationBase &= "/"
-            Call New Caixa().AbreBancodeDados("1")
+            Using New Avisos
+                Call New Caixa().AbreBancodeDados("1")
+            End Using
             aberto = True
         End SyncLock
     End Sub
@@ -42,6 +44,7 @@ Friend Module Programa
     End Sub
 End Module
 
+<SobAvisos>
 Public Class BancoDeDadosTests
     Shared Sub New()
         AbrirBancos()

@@ -1,15 +1,19 @@
 ﻿Imports System.Windows.Forms
 Imports Pdv
 
-' Closes the message boxes the program shows on the way (a MsgBox under a test run waits forever) and keeps their texts.
+' Closes the message boxes the program shows on the way (a MsgBox under a test run waits forever) and keeps their texts;
+' with Espera, only a box still open after that many ticks of 200 ms.
 Friend Class Avisos
     Implements IDisposable
     Public ReadOnly Textos As New List(Of String)
     Private ReadOnly Relógio As New Timer With {.Interval = 200}
+    Private ReadOnly Vistas As New Dictionary(Of Form, Integer)
 
-    Sub New()
+    Sub New(Optional Espera As Integer = 1)
         AddHandler Relógio.Tick, Sub()
                                      For Each Caixa In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name.Contains("MessageBox")).ToList()
+                                         Vistas(Caixa) = If(Vistas.ContainsKey(Caixa), Vistas(Caixa), 0) + 1
+                                         If Vistas(Caixa) < Espera Then Continue For
                                          Dim Texto = Caixa.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                                          Textos.Add(CStr(Texto?.GetValue(Caixa)))
                                          Caixa.Close()
@@ -23,8 +27,24 @@ Friend Class Avisos
     End Sub
 End Class
 
+' On a test class: each of its tests runs under Avisos that closes a box left open for 2 s, one that no step of the
+' test answers (as a wrong result brings), so the test fails instead of waiting.
+Friend Class SobAvisos
+    Inherits Xunit.Sdk.BeforeAfterTestAttribute
+    Private Janelas As Avisos
+
+    Public Overrides Sub Before(Teste As Reflection.MethodInfo)
+        Janelas = New Avisos(10)
+    End Sub
+
+    Public Overrides Sub After(Teste As Reflection.MethodInfo)
+        Janelas.Dispose()
+    End Sub
+End Class
+
 ' VB-19: the Caixa program receives an order (TelaRecebimento -> cGerenciamento_de_Pagamento) and, with the SAT
 ' on, classGeraVendaSAT sends its CF-e to the SAT device (stubs/SAT).
+<SobAvisos>
 Public Class CaixaSATTests
     Shared Sub New()
         AbrirBancos()

@@ -2,6 +2,7 @@
 Imports System.Windows.Forms
 
 ' The sale screen's cash keys (F4, F5, F7, F8, F12) behind the licence check, as FrmPrincipal opens them.
+<SobAvisos>
 Public Class CaixaTelasTests
     Shared Sub New()
         AbrirBancos()

@@ -2,6 +2,7 @@
 Imports Pdv
 
 ' VB-18, the rejected NFC-e: NFCe_Gerenciador through ACBrMonitor (stubs/ACBrMonitor, started by Verificar_ACBR).
+<SobAvisos>
 Public Class NFCeRejeicaoTests
     Shared Sub New()
         AbrirBancos()

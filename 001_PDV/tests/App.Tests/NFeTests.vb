@@ -1,6 +1,7 @@
 Imports System.IO
 Imports Pdv
 
+<SobAvisos>
 Public Class NFeTests
     ' NFCe_Gerenciador reads an authorised NFC-e back through NFe.LoadXml: products and protocol.
     <Fact>

@@ -1,6 +1,7 @@
 Imports Pdv
 
 ' FrmRecebimento (F9 of the order explorer): F5 confirms the payment of the order in NúmeroDoPedido.
+<SobAvisos>
 Public Class RecebimentoTests
     Shared Sub New()
         AbrirBancos()

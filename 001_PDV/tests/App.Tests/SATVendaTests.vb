@@ -1,5 +1,6 @@
 Imports Pdv
 
+<SobAvisos>
 Public Class SATVendaTests
     Private Const Venda As String = "<CFe><infCFe versaoDadosEnt=""0.07""><ide><CNPJ>16716114000172</CNPJ><signAC>SGR-SAT</signAC><numeroCaixa>001</numeroCaixa></ide>" &
         "<emit><CNPJ>08723218000186</CNPJ><IE>149626224113</IE></emit><dest><CPF>11122233396</CPF></dest>" &

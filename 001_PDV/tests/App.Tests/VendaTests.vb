@@ -5,6 +5,7 @@ Imports Pdv
 ' The sale screen FrmPrincipal (VB-01 to VB-06, VB-16) behind the licence check: its Load, which runs
 ' VerificarLicença (that ends a run without a licence), is not raised; the tests call what Load does
 ' around it (PrepararTela, then IniciarVenda) and type into the screen through its key handlers.
+<SobAvisos>
 Public Class VendaTests
     Private Class Tela
         Inherits FrmPrincipal
