@@ -41,7 +41,7 @@ Public Class CaixaSATTests
             Executar(ConnectionString, "insert into produtos (estoque_codigo, estoque_referência, estoque_descrição, estoque_tabela, saídas, estoque_anterior, entradas, NCM, SitTributária, estoque_unidade) values (?, ?, ?, ?, 0, 10, 0, '09012100', '0102', 'UN')", p.Item1 & número, p.Item1 & número, "PRODUTO " & p.Item1, p.Item2)
             Executar(ConnectionString, "insert into pedidos (número, lançamento, produto, descrição, qte, valor, desconto, data, cliente) values (?, ?, ?, ?, ?, ?, 0, ?, ?)", CInt(número), If(p.Item1 = "C", 1, 2), p.Item1 & número, "PRODUTO " & p.Item1, p.Item3, p.Item2, Today, cliente)
         Next
-        ws_codcli = cliente
+        ws_codcli = cliente : CodVendedor = 0
         Call New FrmPrincipal().GravarHeaderDoPedido(número)
         ws_codcli = 0
         Return número
@@ -92,12 +92,11 @@ Public Class CaixaSATTests
     Public Sub DoisPedidosDoClienteNumCFe()
         Dim cliente = New Random().Next(100000, 999999)
         Executar(ConnectionString, "insert into clientes (codigoCliente, RazaoSocial, Pessoa) values (?, 'JOSE', 'F')", cliente)
-        If CInt(Executar(ConnectionString, "select count(*) from vendedores where código = 1")) = 0 Then Executar(ConnectionString, "insert into vendedores (código, nome) values (1, 'ANA')")
         Dim números = {NovoPedido(cliente), NovoPedido(cliente)}
         For Each n In números
-            ' As the back office registers them, and as receiving leaves the order.
+            ' As the back office registers them, and as receiving leaves the order (with the seller 0 of the shipped ResponsavelPedido=N).
             Executar(ConnectionString, "update produtos set cfop = '5102' where estoque_codigo in (?, ?)", "C" & n, "L" & n)
-            Executar(ConnectionString, "update pedidos set status = '1', vendedor = 1 where número = ?", CInt(n))
+            Executar(ConnectionString, "update pedidos set status = '1' where número = ?", CInt(n))
             Executar(ConnectionString, "insert into caixa (lançamento, data, dc, recebimento, valor, documento, pedidos) select 1, ?, 'C', DescriçãoPagto, 30.75, ?, ? from formapagto where Tipo = 'DIN'", Today, n, n)
         Next
         LigarSAT("12345678")

@@ -595,7 +595,7 @@ CREATE TABLE status ("NúmeroConsumo" TEXT(20), "Retiradat" DATETIME, "pedidoven
 CREATE TABLE StatusPedido (codigo INTEGER, Status TEXT(50));
 CREATE TABLE Permissao (idusuario INTEGER, idfuncao INTEGER, alteracao YESNO, Exclusao YESNO, Consulta YESNO);
 CREATE INDEX dataIndex ON pedidos (data);
--- What a sale and the Caixa program need to start: the counters row, the payment forms, a seller,
+-- What a sale and the Caixa program need to start: the counters row, the payment forms, sellers 0 (no seller chosen, ResponsavelPedido=N) and 1,
 -- the anonymous customer 0 'Consumidor' of a sale with no customer, and user 1's rights in the
 -- Caixa program (function 5).
 INSERT INTO status ("NúmeroConsumo", pedidovenda) VALUES ('0', 0);
@@ -604,7 +604,7 @@ INSERT INTO formapagto ("CódigoPagto", "DescriçãoPagto", Valor, Tipo, Documen
   (3, 'CARTAO CREDITO', 0, 'CTC', 'CARTAO CREDITO', -1, 0, '03'), (4, 'CARTAO DEBITO', 0, 'CTC', 'CARTAO DEBITO', -1, -1, '04'),
   (5, 'OUTROS', 0, 'OUT', 'OUTROS', -1, 0, '99');
 INSERT INTO clientes ("CodigoCliente", RazaoSocial, Pessoa) VALUES (0, 'Consumidor', 'F');
-INSERT INTO vendedores ("código", nome) VALUES (1, 'VENDEDOR');
+INSERT INTO vendedores ("código", nome) VALUES (0, 'SEM VENDEDOR'), (1, 'VENDEDOR');
 INSERT INTO Permissao (idusuario, idfuncao, alteracao, Exclusao, Consulta) VALUES (1, 5, -1, -1, -1);
 -- caixa.lançamento numbers itself (the AutoNumber of Access): a row written without it (the sangria) takes the next one.
 CREATE TRIGGER caixa_lancamento AFTER INSERT ON caixa WHEN NEW."lançamento" IS NULL BEGIN UPDATE caixa SET "lançamento" = (SELECT IFNULL(MAX("lançamento"), 0) + 1 FROM caixa) WHERE rowid = NEW.rowid; END;
