@@ -1,6 +1,6 @@
 Namespace Pdv
 Public Class cGeraXMLVenda_Manual
-    Private ListaPedidos As New List(Of String)
+    Public ListaPedidos As New List(Of String)
     Public TotalDesc As Decimal
     Public TotalImposto As Decimal
     Private BuscaFormasPagtoTotais As New cTotais_e_FormasPagto

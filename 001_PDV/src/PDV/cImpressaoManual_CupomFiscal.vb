@@ -34,7 +34,8 @@ Public Class cImpressaoManual_CupomFiscal
                     MsgBox(MsgErro, MsgBoxStyle.Critical, "Verificar!")
                 Else
                     PedidoTotais = BLLPedidoTotais.ConsultarPedidoTotais(Pedido)
-                    VendaSAT.EnviaXML(xmlVENDA, Pedido)
+                    ' The extract lists the items of every order the CF-e joins.
+                    VendaSAT.EnviaXML(xmlVENDA, String.Join(",", VendaManual.ListaPedidos))
                     VendaSAT.Trata_Retorno_da_Venda()
                 End If
                 ErroXML = False

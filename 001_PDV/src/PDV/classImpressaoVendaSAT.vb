@@ -11,6 +11,8 @@ Namespace Pdv
 Public Class classImpressaoVendaSAT
     '**Lê do Form o nº do Pedido**
     Dim NumPedido As String = String.Empty
+    ' The orders whose items the extract lists: NumPedido, or all those one CF-e joins.
+    Dim Pedidos() As String
 
     '*Recebe uma string da classepipeVenda, e envia para cá o Pedido e os Pipes*
     Dim PIPES() As String
@@ -90,7 +92,9 @@ Public Class classImpressaoVendaSAT
     ''' depending on VisualizaCupomSAT.
     ''' </summary>
     Public Sub ParametrosImpressao(ByVal _NumPedido As String, ByVal _Pipes() As String)
-        NumPedido = _NumPedido
+        ' Several orders joined in one CF-e come comma-separated; the first names the extract.
+        Pedidos = Split(_NumPedido, ",")
+        NumPedido = Pedidos(0)
         PIPES = _Pipes
 
         Dim pd As New Printing.PrintDocument
@@ -285,8 +289,9 @@ Public Class classImpressaoVendaSAT
         '****************************************************
         Sql = "SELECT cliente, produto, qte, valor, desconto,descrição FROM Pedidos WHERE lançamento <> 0 and número = ?"
         Try
+            For Each Pedido As String In Pedidos
             cmd = New OleDbCommand(Sql, Conexao)
-            cmd.Parameters.AddWithValue("@numero", Val(NumPedido))
+            cmd.Parameters.AddWithValue("@numero", Val(Pedido))
             MyDR = cmd.ExecuteReader
             While MyDR.Read
                 Cli = Trim(MyDR("Cliente"))
@@ -344,6 +349,7 @@ Public Class classImpressaoVendaSAT
                     End If
                 End If
             End While
+            Next
 
         Catch ex As Exception
             MsgBox("Erro ao Inserir Produtos" & Err.Description, MsgBoxStyle.Critical, "Err")

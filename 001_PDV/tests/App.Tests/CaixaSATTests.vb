@@ -87,7 +87,8 @@ Public Class CaixaSATTests
         Assert.Equal("1", CStr(Executar(ConnectionStringSAT, "select Flag from PedidosSAT where Pedido = ?", CInt(número))))
         Assert.Contains("ativa", CStr(Executar(ConnectionStringSAT, "select Motivo from PedidosSAT where Pedido = ?", CInt(número))))
     End Sub
-    ' VB-21, the CF-e button on two received orders of one customer: one CF-e holds the items of both.
+    ' VB-21, the CF-e button on two received orders of one customer: one CF-e holds the items of both, and its
+    ' extract, printed, lists them (it warns of each item it prints with no tax catalogued).
     <Fact>
     Public Sub DoisPedidosDoClienteNumCFe()
         Dim cliente = New Random().Next(100000, 999999)
@@ -99,17 +100,21 @@ Public Class CaixaSATTests
             Executar(ConnectionString, "update pedidos set status = '1' where número = ?", CInt(n))
             Executar(ConnectionString, "insert into caixa (lançamento, data, dc, recebimento, valor, documento, pedidos) select 1, ?, 'C', DescriçãoPagto, 30.75, ?, ? from formapagto where Tipo = 'DIN'", Today, n, n)
         Next
-        LigarSAT("12345678")
+        LigarSAT("12345678") : VisualizaCupomSAT = "N"
         Dim tela = CType(Padrão("Caixa"), Caixa)
         Dim h = tela.Handle
         tela.Baixados()
-        For Each linha As DataGridViewRow In tela.DataGridView1.Rows
-            linha.Selected = números.Contains(CStr(linha.Cells(0).Value))
-        Next
-        Using New Avisos
+        ' Clicked as a user does: the current row is one of them (the list holds other tests' orders too).
+        Dim linhas = tela.DataGridView1.Rows.Cast(Of DataGridViewRow).Where(Function(r) números.Contains(CStr(r.Cells(0).Value))).ToList()
+        tela.DataGridView1.CurrentCell = linhas(0).Cells(0)
+        linhas.ForEach(Sub(r) r.Selected = True)
+        Dim avisos As List(Of String)
+        Using janelas As New Avisos
             tela.Impressao_Manual_Cupom_Fiscal()
+            avisos = janelas.Textos
         End Using
-        SATEcfAtivo = ""
+        SATEcfAtivo = "" : VisualizaCupomSAT = ""
+        Assert.All(números, Sub(n) Assert.Contains(avisos, Function(a) a IsNot Nothing AndAlso a.Contains("Produto C" & n & " ")))
         Assert.Equal(61.5, CDbl(Executar(ConnectionStringSAT, "select Valor from PedidosSAT where Pedido in (?, ?) and Flag = '0'", CInt(números(0)), CInt(números(1)))))
     End Sub
 End Class
