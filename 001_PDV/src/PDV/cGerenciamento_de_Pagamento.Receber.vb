@@ -6,11 +6,12 @@ Partial Public Class cGerenciamento_de_Pagamento
     ''' <summary>
     ''' Receives the orders chosen in the Caixa grid (one customer) with the amounts given in
     ''' TelaRecebimento (formapagto.Valor). Each order gets its stock out ([Caixa]BaixarEstoque)
-    ''' and status '1'; the payments go to caixa once, on the last order, which is also the one
-    ''' the fiscal coupon is made for. The change (troco, worked out by TelaRecebimento) comes off
-    ''' the cash payment.
+    ''' and status '1'; the payments go to caixa once, on the last order, and one fiscal coupon
+    ''' covers all the orders (GerandoCFe). The change (troco, worked out by TelaRecebimento) comes
+    ''' off the cash payment.
     ''' </summary>
     Public Sub ReceberPedidos(Pedidos As List(Of String))
+        Recebidos = Pedidos
         For Each Pedido As String In Pedidos
             UltimoPedido = Pedido
             If mVariaveisConfig.BaixaEstoqueCaixa = "S" Then
@@ -61,6 +62,24 @@ Partial Public Class cGerenciamento_de_Pagamento
         Metodo_de_Impressao_Fiscal()
         TipoEmissaoSAT = ""
         Limpando_Dados()
+    End Sub
+
+    Private Recebidos As New List(Of String)
+
+    ''' <summary>
+    ''' The CF-e of one payment: the order's own, or, for several orders, one CF-e joining their
+    ''' items as the manual CF-e does (cGeraXMLVenda_Manual), with the payments of the last one.
+    ''' </summary>
+    Private Sub GerandoCFe()
+        If Recebidos.Count = 1 Then
+            Call New classGeraVendaSAT().GerandoVendaSAT(UltimoPedido)
+        Else
+            xmlVENDA = ""
+            Dim VendaManual As New cGeraXMLVenda_Manual
+            VendaManual.ListaPedidos.AddRange(Recebidos)
+            VendaManual.Gerando_XML_VendaManual()
+            Classe_ImpManual.EnviandoCFe(Recebidos)
+        End If
     End Sub
 
 End Class

@@ -317,14 +317,12 @@ Public Class cGerenciamento_de_Pagamento
         If mVariaveisConfig.SATEcfAtivo = "S" Then   'Verifica se o Equipamento CF-e está Ligado ou Desligado
             If mVariaveisConfig.PerguntarImprimirCFe = "S" Then
                 If MsgBox("Deseja imprimir Cupom Fiscal ?", vbQuestion + vbYesNo + vbDefaultButton1, "CFe-SAT") = vbYes Then
-                    'número do documento venda CFe recebe UltimoPedido
-                    Dim v_FiscAuto As New classGeraVendaSAT
-                    v_FiscAuto.GerandoVendaSAT(UltimoPedido)
+                    'número do documento venda CFe recebe UltimoPedido, ou o primeiro dos pedidos recebidos juntos
+                    GerandoCFe()
                 End If
             ElseIf mVariaveisConfig.PerguntarImprimirCFe = "N" Then
                 If mVariaveisConfig.ImpressaoAutoSAT = "S" Then
-                    Dim v_FiscAuto As New classGeraVendaSAT
-                    v_FiscAuto.GerandoVendaSAT(UltimoPedido)
+                    GerandoCFe()
                 End If
             End If
         Else

@@ -27,22 +27,30 @@ Public Class cImpressaoManual_CupomFiscal
             xmlVENDA = ""
             Dim VendaManual As New cGeraXMLVenda_Manual
             VendaManual.OrganizandoPedidos()
-            If xmlVENDA <> "" Then
-                Dim TrataXML As New cTratamentoXML_Venda
-                TrataXML.VerificaXML_Venda(xmlVENDA)
-                If ErroXML Then
-                    MsgBox(MsgErro, MsgBoxStyle.Critical, "Verificar!")
-                Else
-                    PedidoTotais = BLLPedidoTotais.ConsultarPedidoTotais(Pedido)
-                    ' The extract lists the items of every order the CF-e joins.
-                    VendaSAT.EnviaXML(xmlVENDA, String.Join(",", VendaManual.ListaPedidos))
-                    VendaSAT.Trata_Retorno_da_Venda()
-                End If
-                ErroXML = False
-                MsgErro = ""
-            End If
+            EnviandoCFe(VendaManual.ListaPedidos)
         End If
         TipoEmissaoSAT = ""
+    End Sub
+
+    ''' <summary>
+    ''' Sends the CF-e cGeraXMLVenda_Manual joined (xmlVENDA) for several orders: it is kept under
+    ''' the first one, and its extract lists the items of all of them.
+    ''' </summary>
+    Public Sub EnviandoCFe(Pedidos As List(Of String))
+        If xmlVENDA = "" Then Exit Sub
+        Dim TrataXML As New cTratamentoXML_Venda
+        TrataXML.VerificaXML_Venda(xmlVENDA)
+        If ErroXML Then
+            MsgBox(MsgErro, MsgBoxStyle.Critical, "Verificar!")
+        Else
+            NumPedido = Pedidos(0)
+            PedidoTotais = BLLPedidoTotais.ConsultarPedidoTotais(Pedidos(0))
+            Dim VendaSAT As New classGeraVendaSAT
+            VendaSAT.EnviaXML(xmlVENDA, String.Join(",", Pedidos))
+            VendaSAT.Trata_Retorno_da_Venda()
+        End If
+        ErroXML = False
+        MsgErro = ""
     End Sub
 End Class
 End Namespace

@@ -34,11 +34,12 @@ Public Class CaixaSATTests
     End Sub
 
     ' An order of 2 x 12,50 and 1 x 5,75 as the sale screen leaves it, not yet received; returns its number.
+    ' Its products carry the CFOP the back office registers (the CF-e of several orders reads it).
     Friend Shared Function NovoPedido(Optional cliente As Integer = 0) As String
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
         Dim número = CStr(New Random().Next(100000, 999999))
         For Each p In {("C", 12.5D, 2D), ("L", 5.75D, 1D)}
-            Executar(ConnectionString, "insert into produtos (estoque_codigo, estoque_referência, estoque_descrição, estoque_tabela, saídas, estoque_anterior, entradas, NCM, SitTributária, estoque_unidade) values (?, ?, ?, ?, 0, 10, 0, '09012100', '0102', 'UN')", p.Item1 & número, p.Item1 & número, "PRODUTO " & p.Item1, p.Item2)
+            Executar(ConnectionString, "insert into produtos (estoque_codigo, estoque_referência, estoque_descrição, estoque_tabela, saídas, estoque_anterior, entradas, NCM, SitTributária, estoque_unidade, cfop) values (?, ?, ?, ?, 0, 10, 0, '09012100', '0102', 'UN', '5102')", p.Item1 & número, p.Item1 & número, "PRODUTO " & p.Item1, p.Item2)
             Executar(ConnectionString, "insert into pedidos (número, lançamento, produto, descrição, qte, valor, desconto, data, cliente) values (?, ?, ?, ?, ?, ?, 0, ?, ?)", CInt(número), If(p.Item1 = "C", 1, 2), p.Item1 & número, "PRODUTO " & p.Item1, p.Item3, p.Item2, Today, cliente)
         Next
         ws_codcli = cliente : CodVendedor = 0
@@ -53,16 +54,16 @@ Public Class CaixaSATTests
         modoSAT = "Homologacao" : ModuloSAT.SenhaSAT = senhaSAT : FuncaoSAT = New classFuncoesSAT_BemaSAT
     End Sub
 
-    ' F10 of the Caixa: 50,00 in cash for the 30,75 of the order, confirmed with the SAT on (estoque.ini [SAT]).
-    Private Shared Sub Receber(número As String, senhaSAT As String)
+    ' F10 of the Caixa: 50,00 in cash for each order of 30,75, confirmed with the SAT on (estoque.ini [SAT]).
+    Private Shared Sub Receber(senhaSAT As String, ParamArray números() As String)
         LigarSAT(senhaSAT) : BaixaEstoqueCaixa = "S"
-        ValorTotalPedidoTelaRecebimento = 30.75
+        ValorTotalPedidoTelaRecebimento = 30.75 * números.Length
         Using New Avisos
             Dim tela = CType(Padrão("TelaRecebimento"), TelaRecebimento)
             tela.Show()
-            Executar(ConnectionString, "update formapagto set Valor = 50 where Tipo = 'DIN'")
+            Executar(ConnectionString, "update formapagto set Valor = ? where Tipo = 'DIN'", 50 * números.Length)
             tela.GridPagamento()
-            Call New cGerenciamento_de_Pagamento().ReceberPedidos(New List(Of String) From {número})
+            Call New cGerenciamento_de_Pagamento().ReceberPedidos(números.ToList())
             tela.Close()
             SATEcfAtivo = ""
         End Using
@@ -71,7 +72,7 @@ Public Class CaixaSATTests
     <Fact>
     Public Sub PedidoRecebidoNoCaixaTemCFe()
         Dim número = NovoPedido()
-        Receber(número, "12345678")
+        Receber("12345678", número)
         Assert.Equal("0", CStr(Executar(ConnectionStringSAT, "select Flag from PedidosSAT where Pedido = ?", CInt(número))))
         Assert.Matches("^\d{44}$", CStr(Executar(ConnectionStringSAT, "select Chave from PedidosSAT where Pedido = ?", CInt(número))))
         ' The change (19,25) comes off the cash, and the stock goes out.
@@ -83,10 +84,18 @@ Public Class CaixaSATTests
     <Fact>
     Public Sub SenhaSATErradaÉRejeitada()
         Dim número = NovoPedido()
-        Receber(número, "123")
+        Receber("123", número)
         Assert.Equal("1", CStr(Executar(ConnectionStringSAT, "select Flag from PedidosSAT where Pedido = ?", CInt(número))))
         Assert.Contains("ativa", CStr(Executar(ConnectionStringSAT, "select Motivo from PedidosSAT where Pedido = ?", CInt(número))))
     End Sub
+    ' F10 on two orders at once: one CF-e covers what was paid for both (61,50), not the last order alone.
+    <Fact>
+    Public Sub DoisPedidosRecebidosNumCFe()
+        Dim números = {NovoPedido(), NovoPedido()}
+        Receber("12345678", números)
+        Assert.Equal(61.5, CDbl(Executar(ConnectionStringSAT, "select Valor from PedidosSAT where Pedido in (?, ?) and Flag = '0'", CInt(números(0)), CInt(números(1)))))
+    End Sub
+
     ' VB-21, the CF-e button on two received orders of one customer: one CF-e holds the items of both, and its
     ' extract, printed, lists them (it warns of each item it prints with no tax catalogued).
     <Fact>
@@ -95,8 +104,7 @@ Public Class CaixaSATTests
         Executar(ConnectionString, "insert into clientes (codigoCliente, RazaoSocial, Pessoa) values (?, 'JOSE', 'F')", cliente)
         Dim números = {NovoPedido(cliente), NovoPedido(cliente)}
         For Each n In números
-            ' As the back office registers them, and as receiving leaves the order (with the seller 0 of the shipped ResponsavelPedido=N).
-            Executar(ConnectionString, "update produtos set cfop = '5102' where estoque_codigo in (?, ?)", "C" & n, "L" & n)
+            ' As receiving leaves the order (with the seller 0 of the shipped ResponsavelPedido=N).
             Executar(ConnectionString, "update pedidos set status = '1' where número = ?", CInt(n))
             Executar(ConnectionString, "insert into caixa (lançamento, data, dc, recebimento, valor, documento, pedidos) select 1, ?, 'C', DescriçãoPagto, 30.75, ?, ? from formapagto where Tipo = 'DIN'", Today, n, n)
         Next
