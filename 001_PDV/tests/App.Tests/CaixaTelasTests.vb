@@ -138,17 +138,23 @@ Public Class CaixaTelasTests
         End Using
     End Sub
 
-    ' VB-12 (F11): the day's orders kept off-line go to the main database once; a second run copies nothing.
+    ' VB-12 (F11): a company on its SQL server (TipoBcoDados SQL) starts with the server as the main database and its
+    ' local file as the off-line copy; the day's orders kept there go to the server once; a second run copies nothing.
     <Fact>
     Public Sub MovimentoOffLineTransferidoUmaVez()
         Dim dia = New Date(2001, 2, 3).AddDays(New Random().Next(0, 3000))
         Dim número = New Random().Next(100000, 999999)
-        Dim principal = ConnectionStringOFF
-        ConnectionStringOFF = "Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & App_Path() & "off\emp01.mdb;User Id=admin;Password=;"
-        IO.Directory.CreateDirectory(App_Path() & "off")
-        Executar(ConnectionStringOFF, "insert into pedidos (número, lançamento, produto, qte, valor, data, cliente) values (?, 1, 'P1', 1, 4, ?, 0)", número, dia)
+        Dim local = ConnectionString, servidor = ""
+        Executar(local, "insert into pedidos (número, lançamento, produto, qte, valor, data, cliente) values (?, 1, 'P1', 1, 4, ?, 0)", número, dia)
+        ' The stand-in keeps the server's database as <NomeDoBanco>.mdb beside the program: servidor/emp01.mdb.
+        IO.Directory.CreateDirectory(App_Path() & "servidor")
+        Executar(ConnectionStringEmpresa, "update empresa set TipoBcoDados = 'SQL', Servidor = '127.0.0.1', NomeDoBanco = 'servidor\emp01' where código = 1")
         Try
             Using janelas As New Avisos, tela As New TransferirMovimentoOff
+                TipoTerminal = "TERMINAL"
+                Dim pdv As New FrmPrincipal
+                pdv.AbreBancodeDados("1") : pdv.IniciarVenda()
+                servidor = ConnectionString
                 tela.Show()
                 tela.dtData.Value = dia
                 For Each copiados In {1, 0}
@@ -157,9 +163,11 @@ Public Class CaixaTelasTests
                 Next
             End Using
         Finally
-            ConnectionStringOFF = principal
+            Executar(ConnectionStringEmpresa, "update empresa set TipoBcoDados = '', Servidor = null, NomeDoBanco = null where código = 1")
+            ConnectionString = local : TipoBcoDados = ""
+            Conexao = Activator.CreateInstance(GetType(Caixa).Assembly.GetType("System.Data.OleDb.OleDbConnection"), {local})
         End Try
-        Assert.Equal(1, CInt(Executar(ConnectionString, "select count(*) from pedidos where número = ?", número)))
+        Assert.Equal(1, CInt(Executar(servidor, "select count(*) from pedidos where número = ?", número)))
     End Sub
 
     ' VB-14: an unknown code is refused; 3 units leave this store's stock and enter the other store's.
