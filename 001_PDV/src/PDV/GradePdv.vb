@@ -1,8 +1,14 @@
 ' Grade (DataGridView) cujas colunas se acham pelo nome sem distinguir maiúsculas, como o código espera
 ' do Windows Forms; o do Mono distingue, e Columns("VALOR") não acharia a coluna "Valor" do SELECT.
+' O Mono também dispara CellClick antes de selecionar a linha clicada; o Windows a seleciona antes.
 Namespace Pdv
 Public Class GradePdv
     Inherits DataGridView
+
+    Protected Overrides Sub OnCellClick(e As DataGridViewCellEventArgs)
+        If e.RowIndex >= 0 AndAlso SelectionMode = DataGridViewSelectionMode.FullRowSelect Then Rows(e.RowIndex).Selected = True
+        MyBase.OnCellClick(e)
+    End Sub
 
     Public Shadows ReadOnly Property Columns As ColunasDaGrade
         Get

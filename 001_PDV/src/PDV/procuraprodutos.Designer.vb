@@ -24,7 +24,7 @@ Partial Class procuraprodutos
     Friend WithEvents txtProcurarPor As System.Windows.Forms.TextBox
     Friend WithEvents btProcurar As System.Windows.Forms.Button
     Friend WithEvents CheckProcurarOBS As System.Windows.Forms.CheckBox
-    Friend WithEvents DataGridViewProcuraProduto As System.Windows.Forms.DataGridView
+    Friend WithEvents DataGridViewProcuraProduto As GradePdv
     Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
     Friend WithEvents Inativos As System.Windows.Forms.CheckBox
     Friend WithEvents Button1 As System.Windows.Forms.Button
@@ -56,7 +56,7 @@ Partial Class procuraprodutos
         Me.txtmarca = New System.Windows.Forms.ComboBox()
         Me.btProcurar = New System.Windows.Forms.Button()
         Me.CheckProcurarOBS = New System.Windows.Forms.CheckBox()
-        Me.DataGridViewProcuraProduto = New System.Windows.Forms.DataGridView()
+        Me.DataGridViewProcuraProduto = New GradePdv()
         Me.Inativos = New System.Windows.Forms.CheckBox()
         Me.Button1 = New System.Windows.Forms.Button()
         Me.CheckListarZero = New System.Windows.Forms.CheckBox()
@@ -208,6 +208,7 @@ Partial Class procuraprodutos
         '
         'DataGridViewProcuraProduto
         '
+        Me.DataGridViewProcuraProduto.AllowUserToAddRows = False
         Me.DataGridViewProcuraProduto.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)

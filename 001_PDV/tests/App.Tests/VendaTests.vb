@@ -202,7 +202,9 @@ Public Class VendaTests
         tela.Hide()
     End Sub
 
-    ' VB-05: the product search (F2) opens and finds a product by part of its description.
+    ' VB-05: the product search (F2) opens and finds a product by part of its description; a mouse
+    ' click on the first row (the current one, which Mono's CellClick meets unselected) selects it,
+    ' and the list has no empty new row.
     <Fact>
     Public Sub ProcurarProduto()
         Dim código = NovoProduto(7.25D)
@@ -210,9 +212,14 @@ Public Class VendaTests
             procura.Show()
             procura.txtProcurarPor.Text = código
             procura.btProcurar.PerformClick()
-            Dim linhas = procura.DataGridViewProcuraProduto.Rows.Cast(Of DataGridViewRow).Where(Function(r) CStr(r.Cells(0).Value) = código).ToList()
+            Dim grade = procura.DataGridViewProcuraProduto
+            Dim linhas = grade.Rows.Cast(Of DataGridViewRow).Where(Function(r) CStr(r.Cells(0).Value) = código).ToList()
             Assert.Single(linhas)
             Assert.Equal("7.25", CStr(linhas(0).Cells("Preço").Value).Replace(",", "."))
+            Dim célula = grade.GetCellDisplayRectangle(1, 0, False)
+            GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grade, {New MouseEventArgs(MouseButtons.Left, 1, célula.X + 3, célula.Y + 3, 0)})
+            Assert.Equal(código, CStr(grade.SelectedRows(0).Cells(0).Value))
+            Assert.Equal(1, grade.Rows.Count)
         End Using
     End Sub
 
