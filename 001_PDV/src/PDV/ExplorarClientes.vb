@@ -99,7 +99,7 @@ Public Class ExplorarClientes
                 ws_ordem = "Cidade"
 
             Case "Estado"
-                ws_ordem = "Estado"
+                ws_ordem = "UF"
 
 
             Case "Fantasia/Sobrenome"
@@ -183,6 +183,7 @@ Public Class ExplorarClientes
         CaixaModulo.Conexao = New OleDbConnection(ConnectionString)
         MySql = "SELECT clientes.codigoCliente as Código ,clientes.RazaoSocial as Nome,Enderecos.Rua,enderecos.complemento as Complemento,Enderecos.numero,Enderecos.bairro"
         MySql += ",Enderecos.cidade,Enderecos.Estado as UF,Enderecos.cep,clientes.email,clientes.situação,situação.sit_descrição ,clientes.Anotações "
+        MySql += ",(select min(Telefone) from Telefones where Telefones.CodCli = clientes.CodigoCliente) as Telefone "
         MySql += " fROM(Clientes LEFT JOIN Enderecos On Clientes.CodigoCliente = Enderecos.CodCli) "
         MySql += " Left JOIN situação ON int(Clientes.situação) = situação.sit_codigo "
         ws_ordem = "Nome"

@@ -24,14 +24,14 @@ Partial Class Extrato
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(Extrato))
-        Me.DataGridView1 = New System.Windows.Forms.DataGridView()
+        Me.DataGridView1 = New GradePdv()
         Me.DataInicial = New System.Windows.Forms.DateTimePicker()
         Me.DataFinal = New System.Windows.Forms.DateTimePicker()
         Me.Label1 = New System.Windows.Forms.Label()
         Me.Label2 = New System.Windows.Forms.Label()
         Me.lblSaldo = New System.Windows.Forms.Label()
         Me.Label3 = New System.Windows.Forms.Label()
-        Me.DataGridView2 = New System.Windows.Forms.DataGridView()
+        Me.DataGridView2 = New GradePdv()
         Me.Label4 = New System.Windows.Forms.Label()
         Me.LblCreditos = New System.Windows.Forms.Label()
         Me.lblcreditototal = New System.Windows.Forms.Label()
@@ -181,14 +181,14 @@ Partial Class Extrato
 
     End Sub
 
-    Friend WithEvents DataGridView1 As System.Windows.Forms.DataGridView
+    Friend WithEvents DataGridView1 As GradePdv
     Friend WithEvents DataInicial As System.Windows.Forms.DateTimePicker
     Friend WithEvents DataFinal As System.Windows.Forms.DateTimePicker
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents lblSaldo As System.Windows.Forms.Label
     Friend WithEvents Label3 As System.Windows.Forms.Label
-    Friend WithEvents DataGridView2 As System.Windows.Forms.DataGridView
+    Friend WithEvents DataGridView2 As GradePdv
     Friend WithEvents Label4 As System.Windows.Forms.Label
     Friend WithEvents LblCreditos As System.Windows.Forms.Label
     Friend WithEvents lblcreditototal As System.Windows.Forms.Label

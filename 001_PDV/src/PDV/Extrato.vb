@@ -48,7 +48,7 @@ Public Class Extrato
 
         ' Credits are reloaded whenever sales are, so both lists follow the same DataFinal.
         Call CarregaDataGridViewCreditos()
-        DataGridView1.DataSource = ""
+        DataGridView1.DataSource = Nothing
 
 
         Sql = " select a_rgm,pedido,produto,descrição,qtde,convert(decimal(15,2),valor)  As valor ,convert(decimal(15,2),qtde*valor)  As Total ,convert(varchar,data,103) as data "
@@ -87,7 +87,7 @@ Public Class Extrato
         DataGridView1.AlternatingRowsDefaultCellStyle.BackColor = Color.Beige
 
         'formata as colunas do gridview
-        DataGridView1.Columns("a_rgm").Width = 0
+        DataGridView1.Columns("a_rgm").Visible = False
         DataGridView1.Columns("pedido").Width = 50
         DataGridView1.Columns("produto").Width = 50
         DataGridView1.Columns("descrição").Width = 200
@@ -125,7 +125,7 @@ Public Class Extrato
 
         '*****************************************************************************************************************************************************************
         'CARREGA DADOS DE VENDAS E CREDITOS
-        DataGridView2.DataSource = ""
+        DataGridView2.DataSource = Nothing
 
         Sql = " select a_rgm,convert(varchar,data,103) as Data  ,convert(decimal(15,2),credito)  As Credito,convert(varchar,datamov,103) as DataMov "
         ' Credits start from a fixed date, not from DataInicial, so this list ignores the start
@@ -163,7 +163,7 @@ Public Class Extrato
         DataGridView2.AlternatingRowsDefaultCellStyle.BackColor = Color.Beige
 
         'formata as colunas do gridview
-        DataGridView2.Columns("a_rgm").Width = 0
+        DataGridView2.Columns("a_rgm").Visible = False
         DataGridView2.Columns("data").Width = 70
 
         DataGridView2.Columns("credito").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight

@@ -95,6 +95,41 @@ Public Class CaixaTelasTests
         End Try
     End Sub
 
+    ' VB-08 (F5): sorted by Estado (the SELECT's UF) and by Telefone; the cantina extract (Extrato) of one opens with his sale.
+    <Fact>
+    Public Sub ClientesPorEstadoETelefoneEExtrato()
+        Dim código = New Random().Next(100000, 999999)
+        For Each c In {(código, "SP", "1190000000"), (código + 1, "AM", "9290000000")}
+            Executar(ConnectionString, "insert into clientes (codigoCliente, RazaoSocial, Pessoa) values (?, ?, 'F')", c.Item1, "XENIA " & código)
+            Executar(ConnectionString, "insert into Enderecos (CodCli, Codigo, Estado) values (?, 1, ?)", c.Item1, c.Item2)
+            Executar(ConnectionString, "insert into Telefones (CodCli, Codigo, Telefone) values (?, 1, ?)", c.Item1, c.Item3)
+        Next
+        Dim tela = CType(Padrão("ExplorarClientes"), ExplorarClientes)
+        Try
+            tela.Show()
+            For Each ordem In {("Estado", código + 1), ("Telefone", código)}
+                tela.CmbClassificar.SelectedItem = ordem.Item1
+                tela.Palavra.Text = "" : tela.Palavra.Text = "XENIA " & código
+                Assert.Equal(ordem.Item2, CInt(tela.DataGridViewClientes.Rows(0).Cells("Código").Value))
+            Next
+        Finally
+            tela.Close()
+        End Try
+        Dim cantina = ConnectionStringSaldo
+        ' The cantina connection as the sale screen's start leaves it.
+        ConnectionStringSaldo = "Provider=SQLOLEDB;Data Source=127.0.0.1;Initial Catalog=cantina" : codcli = código
+        conexaoCantina = Activator.CreateInstance(GetType(Caixa).Assembly.GetType("System.Data.OleDb.OleDbConnection"), {ConnectionStringSaldo})
+        Executar(ConnectionStringSaldo, "insert into vendas (a_rgm, pedido, produto, descrição, qtde, valor, data, contador) values (?, 1, 'P1', 'SUCO', 2, 4.5, ?, 1)", código, Today)
+        Try
+            Using janelas As New Avisos, extrato As New Extrato
+                extrato.Show()
+                Assert.Equal("SUCO", CStr(extrato.DataGridView1.Rows(0).Cells("descrição").Value))
+            End Using
+        Finally
+            ConnectionStringSaldo = cantina
+        End Try
+    End Sub
+
     ' VB-09 (F6): a sangria above the day's cash (opening + cash sales - sangrias) is refused; one within it is written.
     <Fact>
     Public Sub SangriaLimitadaAoSaldoDoDia()
