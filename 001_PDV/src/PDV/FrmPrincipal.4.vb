@@ -359,14 +359,17 @@ Partial Public Class FrmPrincipal
 
 
     ''' <summary>
-    ''' Waits up to 3000 ms for a reply. Any status other than Success returns -1. Ping.Send throws
-    ''' instead of returning a status when the request cannot be sent, for example when the host
-    ''' name does not resolve.
+    ''' Waits up to 3000 ms for a reply. Any status other than Success returns -1, and so does a
+    ''' host name that does not resolve (Ping.Send throws PingException, under Mono SocketException).
     ''' </summary>
     Public Function MedirPing(host As String) As Long
         Dim ping As New Net.NetworkInformation.Ping
         Dim resposta As Net.NetworkInformation.PingReply
-        resposta = ping.Send(host, 3000)
+        Try
+            resposta = ping.Send(host, 3000)
+        Catch ex As Exception When TypeOf ex Is Net.NetworkInformation.PingException OrElse TypeOf ex Is Net.Sockets.SocketException
+            Return -1
+        End Try
         If resposta.Status = Net.NetworkInformation.IPStatus.Success Then
             Return resposta.RoundtripTime
         Else

@@ -226,10 +226,12 @@ Public Class CaixaTelasTests
         Assert.Equal(3.0, CDbl(Executar(conexãoLoja2, "select entradas from produtos where estoque_codigo = ?", código)))
     End Sub
 
-    ' VB-10 (F7): this machine, the host the shipped estoque.ini names ([Conexao] HostPing), answers the ping.
+    ' VB-10 (F7): this machine, the host the shipped estoque.ini names ([Conexao] HostPing), answers the ping;
+    ' a name that does not resolve is no reply (-1).
     <Fact>
     Public Sub LatênciaDoServidor()
         Assert.InRange(New FrmPrincipal().MedirPing("127.0.0.1"), 0L, 3000L)
+        Assert.Equal(-1L, New FrmPrincipal().MedirPing("semservidor.invalid"))
     End Sub
 
     ' VB-11 (F8): an entry (C) and an exit (D) of the day make the day's balance.
