@@ -6,17 +6,21 @@ Namespace Pdv
 Public Class Utils
 
     ''' <summary>
-    ''' True when another copy of this program is already running on the machine.
+    ''' True when another copy of this program is already running on the machine. Under Mono other
+    ''' processes carry the runtime's name, so the copy started from this folder is the one whose
+    ''' id the Caixa.pid here holds, while /proc shows it running this program.
     ''' </summary>
     Public ReadOnly Property Verifica_Se_Ja_Existe_Processo_em_Execucao As Boolean
         Get
             Dim Atual As Process = Process.GetCurrentProcess()
-            For Each Outro As Process In Process.GetProcessesByName(Atual.ProcessName)
-                If Outro.Id <> Atual.Id Then
-                    MsgBox("O Caixa já está em execução nesta máquina.", MsgBoxStyle.Exclamation, "Atenção!")
-                    Return True
-                End If
-            Next
+            Dim Pid As String = App_Path() & "Caixa.pid", Anterior As Integer
+            Dim NaPasta As Boolean = IO.File.Exists(Pid) AndAlso Integer.TryParse(IO.File.ReadAllText(Pid), Anterior) AndAlso Anterior <> Atual.Id _
+                AndAlso IO.File.Exists("/proc/" & Anterior & "/cmdline") AndAlso IO.File.ReadAllText("/proc/" & Anterior & "/cmdline").Contains(Atual.ProcessName & ".exe")
+            If NaPasta OrElse Process.GetProcessesByName(Atual.ProcessName).Any(Function(Outro) Outro.Id <> Atual.Id) Then
+                MsgBox("O Caixa já está em execução nesta máquina.", MsgBoxStyle.Exclamation, "Atenção!")
+                Return True
+            End If
+            IO.File.WriteAllText(Pid, CStr(Atual.Id))
             Return False
         End Get
     End Property
