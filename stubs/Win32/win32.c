@@ -141,8 +141,9 @@ long GetPrivateProfileStringA(char *s, char *k, char *d, char *r, long t, char *
 /* Writes key=value in section (made when missing); a NULL value deletes the key, a NULL key the section. */
 static long grava_perfil(const char *secao, const char *chave, const char *valor, const char *arquivo)
 {
-    char nome[4096], linha[8192], atual[8192] = "";
+    char nome[4096], linha[8192], atual[8192] = "", ch[8192];
     if (!secao || !arquivo) return 0;
+    if (chave) { snprintf(ch, sizeof ch, "%s", chave); chave = apara(ch); } /* "Chave " is the key Chave, as on Windows */
     caminho(arquivo, nome, sizeof nome);
     FILE *f = fopen(nome, "r");
     size_t cap = 1 << 16, len = 0;

@@ -265,6 +265,26 @@ Public Class CaixaTelasTests
         End Try
     End Sub
 
+    ' VB-21 Config (frmConfigCaixa): "Visualizar pedido", which cGravaDados writes under "VisualizarPedido ", is read back after each save.
+    <Fact>
+    Public Sub ConfigDoCaixaGravadaDuasVezes()
+        ArquivoIni = App_Path() & "\estoque.ini"
+        Dim antes = IO.File.ReadAllBytes(ArquivoIni)
+        Try
+            Using janelas As New Avisos
+                For Each visualizar In {True, False}
+                    Dim tela = CType(Padrão("frmConfigCaixa"), frmConfigCaixa)
+                    tela.Show()
+                    tela.chkVisualizaPedImpresso.Checked = visualizar
+                    tela.cmdGravar.PerformClick()
+                    Assert.Equal(If(visualizar, "S", "N"), Fu_le_Meuini("Caixa", "VisualizarPedido", 3).Trim)
+                Next
+            End Using
+        Finally
+            IO.File.WriteAllBytes(ArquivoIni, antes)
+        End Try
+    End Sub
+
     ' VB-17: an amount typed in "Outros" is counted at once: received and change follow it.
     <Fact>
     Public Sub OutrosRecalculaTroco()
