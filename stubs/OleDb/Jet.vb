@@ -293,6 +293,36 @@ Namespace System.Data.OleDb
             Return r
         End Function
 
+        ' Whether the i-th item of a SELECT is money as Jet types it: it reads a CURRENCY column of a
+        ' table the statement names (a sum, product or difference of money is money), divides nothing
+        ' (a quotient is a Double) and counts nothing.
+        Friend Shared Function Moeda(sql As String, i As Integer, db As SqliteConnection) As Boolean
+            Dim inicio = Regex.Match(sql, "^\s*select\s+(distinct\s+)?", RegexOptions.IgnoreCase), from = New Regex("\G\s+from\b", RegexOptions.IgnoreCase)
+            If Not inicio.Success Then Return False
+            Dim itens As New List(Of String), nivel = 0, de = inicio.Length, fecha = ChrW(0)
+            For p = inicio.Length To sql.Length
+                Dim ch = If(p < sql.Length, sql(p), ","c)
+                If fecha <> ChrW(0) Then
+                    If ch = fecha Then fecha = ChrW(0)
+                ElseIf ch = "'"c OrElse ch = "["c Then
+                    fecha = If(ch = "["c, "]"c, ch)
+                ElseIf ch = "("c OrElse ch = ")"c Then
+                    nivel += If(ch = "("c, 1, -1)
+                ElseIf nivel = 0 AndAlso (ch = ","c OrElse from.IsMatch(sql, p)) Then
+                    itens.Add(sql.Substring(de, p - de))
+                    If ch <> ","c Then Exit For
+                    de = p + 1
+                End If
+            Next
+            If i >= itens.Count Then Return False
+            Dim item = Regex.Replace(Regex.Replace(itens(i), "'[^']*'", ""), "\s+as\s+(\[[^\]]*\]|\S+)\s*$", "", RegexOptions.IgnoreCase)
+            If item.Contains("/") OrElse Regex.IsMatch(item, "^\s*count\s*\(", RegexOptions.IgnoreCase) Then Return False
+            Dim Nomes = Function(t As String) New HashSet(Of String)(Regex.Matches(t, "[\p{L}_][\p{L}\p{N}_]*").Cast(Of Match).Select(Function(m) m.Value), StringComparer.OrdinalIgnoreCase)
+            Dim lidos = Nomes(item), citados = Nomes(sql)
+            Return OleDbBanco.Tabelas(db).Any(Function(t) citados.Contains(t) AndAlso
+                OleDbBanco.Colunas(db, t).Any(Function(c) lidos.Contains(c.Key) AndAlso c.Value.Trim().ToUpperInvariant() = "CURRENCY"))
+        End Function
+
         ' A parameter value as SQLite takes it, with dates, money and yes/no stored as Jet compares them.
         Friend Shared Function Valor(v As Object, comparacao As Boolean) As Object
             If v Is Nothing Then Return DBNull.Value

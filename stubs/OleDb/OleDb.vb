@@ -230,6 +230,7 @@ Namespace System.Data.OleDb
         Private fechado As Boolean
 
         Friend Sub New(c As SqliteCommand, con As OleDbConnection, fecharConexao As Boolean)
+            Dim texto = c.CommandText
             Using comando = c, r = c.ExecuteReader()
                 Dim n = r.FieldCount
                 ReDim nomes(n - 1), nomesTipo(n - 1), tipos(n - 1)
@@ -246,6 +247,16 @@ Namespace System.Data.OleDb
                 End While
                 afetados = r.RecordsAffected
             End Using
+            ' Jet hands such an expression of a CURRENCY column back as CURRENCY (Decimal, four places);
+            ' SQLite gives an expression no declared type, so its values come as plain numbers.
+            For i = 0 To nomes.Length - 1
+                If String.IsNullOrEmpty(nomesTipo(i)) AndAlso (tipos(i) Is GetType(Double) OrElse tipos(i) Is GetType(Long)) AndAlso OleDbJet.Moeda(texto, i, con.Db) Then
+                    tipos(i) = GetType(Decimal)
+                    For Each linha In linhas
+                        If linha(i) IsNot DBNull.Value Then linha(i) = Math.Round(Convert.ToDecimal(linha(i)), 4)
+                    Next
+                End If
+            Next
             Me.con = con
             Me.fecharConexao = fecharConexao
             con.Leitores.Add(Me)

@@ -223,6 +223,20 @@ Public Class VendaTests
         End Using
     End Sub
 
+    ' VB-05 (F3, Relatórios): "Produtos vendidos no período" totals money as money, as Jet does: 6 x 12,95 is 77,70.
+    <Fact>
+    Public Sub ProdutosVendidosTotalEmDinheiro()
+        Dim código = NovoProduto(12.95D)
+        Executar(ConnectionString, "insert into pedidos (número, lançamento, produto, descrição, qte, valor, data) values (?, 1, ?, 'X', 6, 12.95, ?)", New Random().Next(100000, 999999), código, Today)
+        Using tela As New FrmRelatórios
+            tela.Show()
+            tela.cboRelatorio.SelectedIndex = 3
+            tela.cmdGerar.PerformClick()
+            Dim linha = tela.DataGridViewRelatorio.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("Código").Value) = código)
+            Assert.Equal(Of Object)(77.7D, linha.Cells("Total").Value)
+        End Using
+    End Sub
+
     ' VB-06: F3 with the credit check on: a known customer shows the credit left; one whose open
     ' retiras pass the limit gets the warning; an unknown code is refused.
     <Fact>
