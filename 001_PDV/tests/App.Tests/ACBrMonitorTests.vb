@@ -64,7 +64,8 @@ Public Class ACBrMonitorTests
                                                                   Application.OpenForms.Cast(Of Form).ToList().ForEach(Sub(f) f.Close())
                                                               End Sub
         AddHandler Application.ThreadException, falha
-        NúmeroDoPedido = número
+        ' The explorer clears the CPF before each NFC-e (no CPF given: the consumer's register).
+        NúmeroDoPedido = número : ws_cpf = ""
         MostrarGerenciador()
         RemoveHandler Application.ThreadException, falha
         If erro IsNot Nothing Then Throw erro
