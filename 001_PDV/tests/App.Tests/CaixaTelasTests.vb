@@ -96,6 +96,41 @@ Public Class CaixaTelasTests
         End Try
     End Sub
 
+    ' VB-08 (F5): sorted by Estado (the SELECT's UF) and by Telefone; the cantina extract (Extrato) of one opens with his sale.
+    <Fact>
+    Public Sub ClientesPorEstadoETelefoneEExtrato()
+        Dim código = New Random().Next(100000, 999999)
+        For Each c In {(código, "SP", "1190000000"), (código + 1, "AM", "9290000000")}
+            Executar(ConnectionString, "insert into clientes (codigoCliente, RazaoSocial, Pessoa) values (?, ?, 'F')", c.Item1, "XENIA " & código)
+            Executar(ConnectionString, "insert into Enderecos (CodCli, Codigo, Estado) values (?, 1, ?)", c.Item1, c.Item2)
+            Executar(ConnectionString, "insert into Telefones (CodCli, Codigo, Telefone) values (?, 1, ?)", c.Item1, c.Item3)
+        Next
+        Dim tela = CType(Padrão("ExplorarClientes"), ExplorarClientes)
+        Try
+            tela.Show()
+            For Each ordem In {("Estado", código + 1), ("Telefone", código)}
+                tela.CmbClassificar.SelectedItem = ordem.Item1
+                tela.Palavra.Text = "" : tela.Palavra.Text = "XENIA " & código
+                Assert.Equal(ordem.Item2, CInt(tela.DataGridViewClientes.Rows(0).Cells("Código").Value))
+            Next
+        Finally
+            tela.Close()
+        End Try
+        Dim cantina = ConnectionStringSaldo
+        ' The cantina connection as the sale screen's start leaves it.
+        ConnectionStringSaldo = "Provider=SQLOLEDB;Data Source=127.0.0.1;Initial Catalog=cantina" : codcli = código
+        conexaoCantina = Activator.CreateInstance(GetType(Caixa).Assembly.GetType("System.Data.OleDb.OleDbConnection"), {ConnectionStringSaldo})
+        Executar(ConnectionStringSaldo, "insert into vendas (a_rgm, pedido, produto, descrição, qtde, valor, data, contador) values (?, 1, 'P1', 'SUCO', 2, 4.5, ?, 1)", código, Today)
+        Try
+            Using janelas As New Avisos, extrato As New Extrato
+                extrato.Show()
+                Assert.Equal("SUCO", CStr(extrato.DataGridView1.Rows(0).Cells("descrição").Value))
+            End Using
+        Finally
+            ConnectionStringSaldo = cantina
+        End Try
+    End Sub
+
     ' VB-09 (F6): a sangria above the day's cash (opening + cash sales - sangrias) is refused; one within it is written.
     <Fact>
     Public Sub SangriaLimitadaAoSaldoDoDia()
@@ -200,10 +235,12 @@ Public Class CaixaTelasTests
         Assert.Equal(3.0, CDbl(Executar(conexãoLoja2, "select entradas from produtos where estoque_codigo = ?", código)))
     End Sub
 
-    ' VB-10 (F7): this machine, the host the shipped estoque.ini names ([Conexao] HostPing), answers the ping.
+    ' VB-10 (F7): this machine, the host the shipped estoque.ini names ([Conexao] HostPing), answers the ping;
+    ' a name that does not resolve is no reply (-1).
     <Fact>
     Public Sub LatênciaDoServidor()
         Assert.InRange(New FrmPrincipal().MedirPing("127.0.0.1"), 0L, 3000L)
+        Assert.Equal(-1L, New FrmPrincipal().MedirPing("semservidor.invalid"))
     End Sub
 
     ' VB-11 (F8): an entry (C) and an exit (D) of the day make the day's balance.
@@ -234,6 +271,26 @@ Public Class CaixaTelasTests
             Assert.Equal("21069090", Fu_le_Meuini("PDV", "NCMPadrao", 20))
         Finally
             IO.File.WriteAllBytes(ini, antes)
+        End Try
+    End Sub
+
+    ' VB-21 Config (frmConfigCaixa): "Visualizar pedido", which cGravaDados writes under "VisualizarPedido ", is read back after each save.
+    <Fact>
+    Public Sub ConfigDoCaixaGravadaDuasVezes()
+        ArquivoIni = App_Path() & "\estoque.ini"
+        Dim antes = IO.File.ReadAllBytes(ArquivoIni)
+        Try
+            Using janelas As New Avisos
+                For Each visualizar In {True, False}
+                    Dim tela = CType(Padrão("frmConfigCaixa"), frmConfigCaixa)
+                    tela.Show()
+                    tela.chkVisualizaPedImpresso.Checked = visualizar
+                    tela.cmdGravar.PerformClick()
+                    Assert.Equal(If(visualizar, "S", "N"), Fu_le_Meuini("Caixa", "VisualizarPedido", 3).Trim)
+                Next
+            End Using
+        Finally
+            IO.File.WriteAllBytes(ArquivoIni, antes)
         End Try
     End Sub
 

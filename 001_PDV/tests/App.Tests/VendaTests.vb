@@ -203,7 +203,9 @@ Public Class VendaTests
         tela.Hide()
     End Sub
 
-    ' VB-05: the product search (F2) opens and finds a product by part of its description.
+    ' VB-05: the product search (F2) opens and finds a product by part of its description; a mouse
+    ' click on the first row (the current one, which Mono's CellClick meets unselected) selects it,
+    ' and the list has no empty new row.
     <Fact>
     Public Sub ProcurarProduto()
         Dim código = NovoProduto(7.25D)
@@ -211,9 +213,28 @@ Public Class VendaTests
             procura.Show()
             procura.txtProcurarPor.Text = código
             procura.btProcurar.PerformClick()
-            Dim linhas = procura.DataGridViewProcuraProduto.Rows.Cast(Of DataGridViewRow).Where(Function(r) CStr(r.Cells(0).Value) = código).ToList()
+            Dim grade = procura.DataGridViewProcuraProduto
+            Dim linhas = grade.Rows.Cast(Of DataGridViewRow).Where(Function(r) CStr(r.Cells(0).Value) = código).ToList()
             Assert.Single(linhas)
             Assert.Equal("7.25", CStr(linhas(0).Cells("Preço").Value).Replace(",", "."))
+            Dim célula = grade.GetCellDisplayRectangle(1, 0, False)
+            GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grade, {New MouseEventArgs(MouseButtons.Left, 1, célula.X + 3, célula.Y + 3, 0)})
+            Assert.Equal(código, CStr(grade.SelectedRows(0).Cells(0).Value))
+            Assert.Equal(1, grade.Rows.Count)
+        End Using
+    End Sub
+
+    ' VB-05 (F3, Relatórios): "Produtos vendidos no período" totals money as money, as Jet does: 6 x 12,95 is 77,70.
+    <Fact>
+    Public Sub ProdutosVendidosTotalEmDinheiro()
+        Dim código = NovoProduto(12.95D)
+        Executar(ConnectionString, "insert into pedidos (número, lançamento, produto, descrição, qte, valor, data) values (?, 1, ?, 'X', 6, 12.95, ?)", New Random().Next(100000, 999999), código, Today)
+        Using tela As New FrmRelatórios
+            tela.Show()
+            tela.cboRelatorio.SelectedIndex = 3
+            tela.cmdGerar.PerformClick()
+            Dim linha = tela.DataGridViewRelatorio.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("Código").Value) = código)
+            Assert.Equal(Of Object)(77.7D, linha.Cells("Total").Value)
         End Using
     End Sub
 
