@@ -125,7 +125,7 @@ Partial Public Class frmProcurarPedido
         Dim linha = DataGridProcuraPed.SelectedRows(0)
         Dim chaveCFe = If(IsDBNull(linha.Cells("Chave").Value), "", CStr(linha.Cells("Chave").Value)).Trim
         If chaveCFe = "" Then MsgBox("Pedido sem cupom fiscal.", MsgBoxStyle.Critical) : Exit Sub
-        nomearquivoPdf = IO.Path.Combine(If(PathPDF, ""), chaveCFe & If(Fu_le_Meuini("PDV", "UtilizarNFCe", 3).Trim.ToUpper = "S", "-nfe.pdf", ".pdf"))
+        nomearquivoPdf = IO.Path.Combine(If(PathPDF, ""), If(Fu_le_Meuini("PDV", "UtilizarNFCe", 3).Trim.ToUpper = "S", chaveCFe & "-nfe.pdf", "AD" & chaveCFe & ".pdf"))
         EnvioEmail.TxtNúmeroOrçamento.Text = CStr(linha.Cells(0).Value)
         EnvioEmail.txtemail.Text = If(txtEmail, "")
         EnvioEmail.ShowDialog()
