@@ -182,7 +182,7 @@ Partial Public Class frmProcurarPedido
                     ' The folder is the four-digit year and two-digit month of today, not of the
                     ' row. Issued receipts use the AD prefix and cancelled ones use ADC, both
                     ' under PathCFe.
-                    NomeArquivoSat = PathCFe & "\vendas\" & (Format(Year(Today), "0000") & Format(Month(Today), "00")) & "\AD" & DataGridProcuraPed.Rows(oRow.Index).Cells("chave").Value & ".xml"
+                    NomeArquivoSat = PathCFe & "\Vendas\" & (Format(Year(Today), "0000") & Format(Month(Today), "00")) & "\AD" & DataGridProcuraPed.Rows(oRow.Index).Cells("chave").Value & ".xml"
                 Else
                     ' Cancelled rows count in both totals, so the net figure subtracts them. For
                     ' example, 50 issued plus 20 cancelled shows Emitidos 70, Cancelados 20 and
