@@ -10,7 +10,7 @@ Namespace Pdv
 ''' pointer to an ANSI text of fields separated by "|" (sessão|EEEEE|CCCC|mensagem|cod|
 ''' mensagemSEFAZ|CF-e em Base64|AAAAMMDDHHMMSS|CFe+chave|...). The CF-e, its 44-digit key, number
 ''' and totals are computed from the XML given; the device's CF-e counter and last key are kept in
-''' a file beside the program.
+''' one file of the machine's user, so the PDV and ACBrMonitor talk to the same device.
 ''' </summary>
 Public MustInherit Class classFuncoesSAT
     Protected MustOverride ReadOnly Property NumeroSerie As String
@@ -19,7 +19,7 @@ Public MustInherit Class classFuncoesSAT
 
     Private ReadOnly Property ArquivoEstado As String
         Get
-            Return Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SAT-" & NumeroSerie & ".dat")
+            Return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData, Environment.SpecialFolderOption.Create), "SAT-" & NumeroSerie & ".dat")
         End Get
     End Property
 

@@ -293,7 +293,7 @@ Partial Public Class FrmRecebimento
             up.ExecuteNonQuery()
             conSAT.Open()
             Dim máximo = New OleDbCommand("select max(Contador) from PedidosSAT", conSAT).ExecuteScalar()
-            Dim ins As New OleDbCommand("insert into PedidosSAT (Pedido, Contador, Data, Hora, Flag, Motivo, Chave, Valor, CPF) values (?, ?, ?, ?, '0', ?, ?, ?, ?)", conSAT)
+            Dim ins As New OleDbCommand("insert into PedidosSAT (Pedido, Contador, Data, Hora, Flag, Motivo, Chave, Valor, CPF, nCFe) values (?, ?, ?, ?, '0', ?, ?, ?, ?, ?)", conSAT)
             ins.Parameters.AddWithValue("?", Val(número))
             ins.Parameters.AddWithValue("?", If(IsDBNull(máximo) OrElse máximo Is Nothing, 0, CInt(máximo)) + 1)
             ins.Parameters.AddWithValue("?", Today)
@@ -302,7 +302,11 @@ Partial Public Class FrmRecebimento
             ins.Parameters.AddWithValue("?", ws_chave)
             ins.Parameters.AddWithValue("?", ListadePedidos(0).valor)
             ins.Parameters.AddWithValue("?", If(cpf, ""))
+            ins.Parameters.AddWithValue("?", Val(Mid(ws_chave, 32, 6)))
             ins.ExecuteNonQuery()
+            ' O XML fica também em SAT\Autorizadas, onde o extrato do cancelamento (e a reimpressão) o leem.
+            Directory.CreateDirectory(PastaSistema & "SAT/Autorizadas/" & Format(Today.Month, "#00") & "-" & Today.Year)
+            File.Copy(NomeArquivoSat, PastaSistema & "SAT\Autorizadas\" & Format(Today.Month, "#00") & "-" & Today.Year & "\CFe" & ws_chave & ".xml", True)
             MeuLog.log(String.Format(Now & " - PDV - SAT emitido, pedido: " & número & " chave: " & ws_chave), App_Path() & "LOGPDV.dat")
         Catch ex As Exception
             MsgBox("Erro gravando CF-e do pedido " & número & ": " & ex.Message, vbCritical)

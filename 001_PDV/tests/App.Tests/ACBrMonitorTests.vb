@@ -75,7 +75,8 @@ Public Class ACBrMonitorTests
         Assert.True(File.Exists(Path.Combine(PastaSistema, "NFC-e", "PDF", chave & "-nfe.pdf")))
     End Sub
 
-    ' VB-19: the SAT device behind ACBrMonitor makes the order's CF-e; PedidosSAT and the order keep its key.
+    ' VB-19: the SAT device behind ACBrMonitor makes the order's CF-e; PedidosSAT and the order keep its key, PedidosSAT
+    ' its number.
     <Fact>
     Public Sub PedidoRecebeCFeSAT()
         Dim número = NovoPedido()
@@ -85,6 +86,46 @@ Public Class ACBrMonitorTests
         Dim chave = CStr(Executar(ConnectionString, "select chave from pedidos where número = ? and lançamento = ?", CInt(número), 0)).Trim
         Assert.Matches("^\d{44}$", chave)
         Assert.Equal(chave, CStr(Executar(ConnectionStringSAT, "select Chave from PedidosSAT where Pedido = ?", CInt(número))))
+        Assert.Equal(CDbl(Mid(chave, 32, 6)), CDbl(Executar(ConnectionStringSAT, "select nCFe from PedidosSAT where Pedido = ?", CInt(número))))
         Assert.True(File.Exists(NomeArquivoSat))
+    End Sub
+
+    ' VB-07/VB-19: the explorer on a CF-e made on the PDV: the SAT view finds its XML, F3 and "SAT e-mail" attach its
+    ' PDF, and "Cancelar SAT" cancels it through the SAT module the PDV's start loads.
+    <Fact>
+    Public Sub CFeDoPDVNoExplorador()
+        Dim número = NovoPedido()
+        Using tela As New FrmRecebimento
+            tela.ImprimirSATACBR(número, "")
+        End Using
+        Dim chave = CStr(Executar(ConnectionString, "select chave from pedidos where número = ? and lançamento = ?", CInt(número), 0)).Trim
+        ' A PDV just started has no SAT module until its start after the licence check (IniciarVenda) loads one.
+        FuncaoSAT = Nothing : TipoTerminal = "TERMINAL"
+        Dim explorador = CType(Padrão("frmProcurarPedido"), frmProcurarPedido)
+        Dim avisos As List(Of String)
+        Try
+            Using janelas As New Avisos("EnvioEmail", "PrintPreviewDialog")
+                Call New FrmPrincipal().IniciarVenda()
+                EscreveIni("PDV", "UtilizarNFCe", "N")
+                explorador.Show()
+                explorador.RadioSAT.Checked = True
+                explorador.BotãoFiltrar.PerformClick()
+                explorador.DataGridProcuraPed.CurrentCell = explorador.DataGridProcuraPed.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells(0).Value) = número).Cells(0)
+                Tecla(explorador, Keys.F3)
+                explorador.Button5.PerformClick()
+                explorador.Button3.PerformClick()
+                avisos = janelas.Textos
+            End Using
+        Finally
+            explorador.radioPedidos.Checked = True
+            explorador.Close()
+            EscreveIni("PDV", "UtilizarNFCe", "S")
+        End Try
+        ' No XML of the CF-e goes missing: in the SAT view, for the cancellation's extract.
+        Assert.DoesNotContain(avisos, Function(a) a IsNot Nothing AndAlso (a.Contains("Arquivo Xml não encontrado: " & chave) OrElse a.Contains(chave & ".xml")))
+        Assert.True(File.Exists(nomearquivoPdf), nomearquivoPdf)
+        ' The cancellation is recorded (Flag 2) and its CF-e kept in SAT\Canceladas.
+        Dim cancelamento = CStr(Executar(ConnectionStringSAT, "select Chave from PedidosSAT where Pedido = ? and Flag = '2'", CInt(número)))
+        Assert.True(File.Exists(PastaSistema & "SAT\Canceladas\" & Today.ToString("MM-yyyy") & "\CFe" & cancelamento & ".xml"))
     End Sub
 End Class

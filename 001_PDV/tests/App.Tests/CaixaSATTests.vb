@@ -1,15 +1,16 @@
 ﻿Imports System.Windows.Forms
 Imports Pdv
 
-' Closes the message boxes the program shows on the way (a MsgBox under a test run waits forever) and keeps their texts.
+' Closes the message boxes the program shows on the way (a MsgBox under a test run waits forever) and keeps their texts;
+' also the dialogs of the types named (an e-mail screen, a print preview).
 Friend Class Avisos
     Implements IDisposable
     Public ReadOnly Textos As New List(Of String)
     Private ReadOnly Relógio As New Timer With {.Interval = 200}
 
-    Sub New()
+    Sub New(ParamArray dialogos() As String)
         AddHandler Relógio.Tick, Sub()
-                                     For Each Caixa In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name.Contains("MessageBox")).ToList()
+                                     For Each Caixa In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name.Contains("MessageBox") OrElse dialogos.Contains(f.GetType().Name)).ToList()
                                          Dim Texto = Caixa.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                                          Textos.Add(CStr(Texto?.GetValue(Caixa)))
                                          Caixa.Close()
