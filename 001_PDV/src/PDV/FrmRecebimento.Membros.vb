@@ -261,7 +261,13 @@ Partial Public Class FrmRecebimento
             ini.AppendLine("[PIS" & s & "]").AppendLine("CST=49").AppendLine("[COFINS" & s & "]").AppendLine("CST=49")
         Next
         ini.AppendLine("[Total]").AppendLine("[DescAcrEntr]").AppendLine("vDescSubtot=" & ponto(desconto))
-        ini.AppendLine("[Pagto001]").AppendLine("cMP=01").AppendLine("vMP=" & ponto(ListadePedidos(0).valor))
+        ' As formas do recebimento (caixa do pedido), como no INI da NFC-e; sem caixa, o total em dinheiro.
+        caixax = If(Ocaixa.ConsultarcaixaPorDocumento(número), New List(Of Model.Caixa) From {New Model.Caixa With {.Recebimento = "Dinheiro", .valor = ListadePedidos(0).valor}})
+        For j = 0 To caixax.Count - 1
+            Dim forma = caixax(j).Recebimento.ToUpper
+            ini.AppendLine("[Pagto" & Format(j + 1, "000") & "]").AppendLine("cMP=" & If(forma.Contains("DINHEIRO"), "01", If(forma.Contains("CHEQUE"), "02", If(forma.Contains("CRÉDITO") OrElse forma.Contains("CREDITO"), "03",
+                If(forma.Contains("DÉBITO") OrElse forma.Contains("DEBITO"), "04", "99"))))).AppendLine("vMP=" & ponto(caixax(j).valor))
+        Next
         ini.AppendLine("[DadosAdicionais]").AppendLine("infCpl=Pedido: " & número)
         Dim arquivo = App_Path() & "SAT" & Path.DirectorySeparatorChar & "venda-" & número & ".ini"
         Directory.CreateDirectory(Path.GetDirectoryName(arquivo))

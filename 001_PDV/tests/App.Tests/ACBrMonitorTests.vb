@@ -75,11 +75,12 @@ Public Class ACBrMonitorTests
         Assert.True(File.Exists(Path.Combine(PastaSistema, "NFC-e", "PDF", chave & "-nfe.pdf")))
     End Sub
 
-    ' VB-19: the SAT device behind ACBrMonitor makes the order's CF-e; PedidosSAT and the order keep its key, PedidosSAT
-    ' its number.
+    ' VB-19: the SAT device behind ACBrMonitor makes the order's CF-e with the order's payment (a credit card here);
+    ' PedidosSAT and the order keep its key, PedidosSAT its number.
     <Fact>
     Public Sub PedidoRecebeCFeSAT()
         Dim número = NovoPedido()
+        Executar(ConnectionString, "update caixa set Recebimento = ? where documento = ?", "Cartão Crédito", número)
         Using tela As New FrmRecebimento
             tela.ImprimirSATACBR(número, "52998224725")
         End Using
@@ -87,7 +88,7 @@ Public Class ACBrMonitorTests
         Assert.Matches("^\d{44}$", chave)
         Assert.Equal(chave, CStr(Executar(ConnectionStringSAT, "select Chave from PedidosSAT where Pedido = ?", CInt(número))))
         Assert.Equal(CDbl(Mid(chave, 32, 6)), CDbl(Executar(ConnectionStringSAT, "select nCFe from PedidosSAT where Pedido = ?", CInt(número))))
-        Assert.True(File.Exists(NomeArquivoSat))
+        Assert.Contains("<pgto><MP><cMP>03</cMP><vMP>29.90</vMP></MP>", File.ReadAllText(NomeArquivoSat))
     End Sub
 
     ' VB-07/VB-19: the explorer on a CF-e made on the PDV: the SAT view finds its XML, F3 and "SAT e-mail" attach its
