@@ -96,7 +96,7 @@ Partial Public Class FrmRecebimento
         WS_Opção = ""
         Button1.Enabled = True
         lblValorStatus.Text = ""
-        Me.Hide()
+        Me.Close()
     End Sub
 
     ' F7: documento fiscal do pedido (NFC-e ou SAT, como o estoque.ini manda).

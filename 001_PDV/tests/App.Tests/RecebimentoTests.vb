@@ -47,4 +47,24 @@ Public Class RecebimentoTests
         Assert.Equal(0, CInt(Executar(ConnectionString, "select count(*) from caixa where documento = ?", número)))
         Assert.Equal("0", CStr(Executar(ConnectionString, "select status from pedidos where número = ? and lançamento = 0", CInt(número))))
     End Sub
+
+    ' F12 (Finalizar) ends the dialog the order explorer opened, and the explorer is enabled again (hiding the
+    ' dialog left it disabled under Mono); the second tick ends both forms whatever happened.
+    <Fact>
+    Public Sub FinalizarDevolveOExplorador()
+        Dim habilitado As Boolean, toques = 0
+        Using explorador As New Windows.Forms.Form, tela As New FrmRecebimento, relógio As New Windows.Forms.Timer With {.Interval = 300}
+            AddHandler explorador.Shown, Sub()
+                                             tela.ShowDialog()
+                                             habilitado = explorador.Enabled
+                                         End Sub
+            AddHandler relógio.Tick, Sub()
+                                         toques += 1
+                                         If toques = 1 Then Tecla(tela, Windows.Forms.Keys.F12) Else tela.Dispose() : explorador.Dispose()
+                                     End Sub
+            relógio.Start()
+            explorador.ShowDialog()
+        End Using
+        Assert.True(habilitado)
+    End Sub
 End Class
