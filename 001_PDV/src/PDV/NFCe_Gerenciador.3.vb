@@ -181,6 +181,9 @@ Partial Public Class NFCe_Gerenciador
         Me.Refresh()
         ws_ok = False
         Rejeição = False
+        ' Protocolo e recibo vêm só da resposta deste envio (uma rejeição não traz protocolo).
+        Protocolo = ""
+        Recibo = ""
         LimparLog2.logEvento(PathSaiNfe)
         MeuLog.log("NFE.EnviarNfe(" & PathLogs & "\" & ws_chave & "-nfe.xml,1,1,0,1,1)", PathEntNfe)
         While Dir(PathSaiNfe) = ""

@@ -25,6 +25,8 @@ Public Class NFCeRejeicaoTests
         Executar(ConnectionString, "insert into Enderecos (CodCli, Codigo, Rua, Numero, Bairro, Cidade, CEP, Estado, CodMunicípio) values (?, 1, 'RUA C', '2', 'CENTRO', 'SAO PAULO', '01001000', 'SP', '3550308')", cliente)
         Dim número = CaixaSATTests.NovoPedido(cliente)
         NúmeroDoPedido = número : ws_cpf = "" : TipoEmissaoSAT = ""
+        ' As an earlier NFC-e authorised in this run leaves it.
+        Protocolo = "135260000000001"
         ' Bounded: with no reply from the monitor within 2 minutes, sai.txt is answered with an error.
         Dim prazo = Now.AddMinutes(2), sai = PathSaiNfe.Replace("\", "/")
         Dim avisos As List(Of String)
@@ -37,6 +39,7 @@ Public Class NFCeRejeicaoTests
         ' 237 (or 204 when the monitor already authorised that key for another database).
         Assert.Matches("^(237|204)$", CStr(Executar(ConnectionString, "select Status from fatura where Número = ?", nota)).Trim)
         Assert.StartsWith("Rejeicao", CStr(Executar(ConnectionString, "select Motivo from pedidos where número = ? and lançamento = 0", CInt(número))))
+        Assert.Equal("", CStr(Executar(ConnectionString, "select Protocolo from fatura where Número = ?", nota)).Trim)
         Assert.Contains(avisos, Function(a) a IsNot Nothing AndAlso a.StartsWith("Rejeição"))
     End Sub
 End Class
