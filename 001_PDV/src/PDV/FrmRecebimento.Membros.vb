@@ -96,7 +96,7 @@ Partial Public Class FrmRecebimento
         WS_Opção = ""
         Button1.Enabled = True
         lblValorStatus.Text = ""
-        Me.Hide()
+        Me.Close()
     End Sub
 
     ' F7: documento fiscal do pedido (NFC-e ou SAT, como o estoque.ini manda).
@@ -261,7 +261,13 @@ Partial Public Class FrmRecebimento
             ini.AppendLine("[PIS" & s & "]").AppendLine("CST=49").AppendLine("[COFINS" & s & "]").AppendLine("CST=49")
         Next
         ini.AppendLine("[Total]").AppendLine("[DescAcrEntr]").AppendLine("vDescSubtot=" & ponto(desconto))
-        ini.AppendLine("[Pagto001]").AppendLine("cMP=01").AppendLine("vMP=" & ponto(ListadePedidos(0).valor))
+        ' As formas do recebimento (caixa do pedido), como no INI da NFC-e; sem caixa, o total em dinheiro.
+        caixax = If(Ocaixa.ConsultarcaixaPorDocumento(número), New List(Of Model.Caixa) From {New Model.Caixa With {.Recebimento = "Dinheiro", .valor = ListadePedidos(0).valor}})
+        For j = 0 To caixax.Count - 1
+            Dim forma = caixax(j).Recebimento.ToUpper
+            ini.AppendLine("[Pagto" & Format(j + 1, "000") & "]").AppendLine("cMP=" & If(forma.Contains("DINHEIRO"), "01", If(forma.Contains("CHEQUE"), "02", If(forma.Contains("CRÉDITO") OrElse forma.Contains("CREDITO"), "03",
+                If(forma.Contains("DÉBITO") OrElse forma.Contains("DEBITO"), "04", "99"))))).AppendLine("vMP=" & ponto(caixax(j).valor))
+        Next
         ini.AppendLine("[DadosAdicionais]").AppendLine("infCpl=Pedido: " & número)
         Dim arquivo = App_Path() & "SAT" & Path.DirectorySeparatorChar & "venda-" & número & ".ini"
         Directory.CreateDirectory(Path.GetDirectoryName(arquivo))
@@ -293,7 +299,7 @@ Partial Public Class FrmRecebimento
             up.ExecuteNonQuery()
             conSAT.Open()
             Dim máximo = New OleDbCommand("select max(Contador) from PedidosSAT", conSAT).ExecuteScalar()
-            Dim ins As New OleDbCommand("insert into PedidosSAT (Pedido, Contador, Data, Hora, Flag, Motivo, Chave, Valor, CPF) values (?, ?, ?, ?, '0', ?, ?, ?, ?)", conSAT)
+            Dim ins As New OleDbCommand("insert into PedidosSAT (Pedido, Contador, Data, Hora, Flag, Motivo, Chave, Valor, CPF, nCFe) values (?, ?, ?, ?, '0', ?, ?, ?, ?, ?)", conSAT)
             ins.Parameters.AddWithValue("?", Val(número))
             ins.Parameters.AddWithValue("?", If(IsDBNull(máximo) OrElse máximo Is Nothing, 0, CInt(máximo)) + 1)
             ins.Parameters.AddWithValue("?", Today)
@@ -302,7 +308,11 @@ Partial Public Class FrmRecebimento
             ins.Parameters.AddWithValue("?", ws_chave)
             ins.Parameters.AddWithValue("?", ListadePedidos(0).valor)
             ins.Parameters.AddWithValue("?", If(cpf, ""))
+            ins.Parameters.AddWithValue("?", Val(Mid(ws_chave, 32, 6)))
             ins.ExecuteNonQuery()
+            ' O XML fica também em SAT\Autorizadas, onde o extrato do cancelamento (e a reimpressão) o leem.
+            Directory.CreateDirectory(PastaSistema & "SAT/Autorizadas/" & Format(Today.Month, "#00") & "-" & Today.Year)
+            File.Copy(NomeArquivoSat, PastaSistema & "SAT\Autorizadas\" & Format(Today.Month, "#00") & "-" & Today.Year & "\CFe" & ws_chave & ".xml", True)
             MeuLog.log(String.Format(Now & " - PDV - SAT emitido, pedido: " & número & " chave: " & ws_chave), App_Path() & "LOGPDV.dat")
         Catch ex As Exception
             MsgBox("Erro gravando CF-e do pedido " & número & ": " & ex.Message, vbCritical)

@@ -2,16 +2,19 @@
 Imports Pdv
 
 ' Closes the message boxes the program shows on the way (a MsgBox under a test run waits forever) and keeps their texts;
-' with Espera, only a box still open after that many ticks of 200 ms.
+' also the dialogs of the types named (an e-mail screen, a print preview); with Espera, only those still open after
+' that many ticks of 200 ms.
 Friend Class Avisos
     Implements IDisposable
     Public ReadOnly Textos As New List(Of String)
     Private ReadOnly Relógio As New Timer With {.Interval = 200}
     Private ReadOnly Vistas As New Dictionary(Of Form, Integer)
 
-    Sub New(Optional Espera As Integer = 1)
+    Public Espera As Integer = 1
+
+    Sub New(ParamArray dialogos() As String)
         AddHandler Relógio.Tick, Sub()
-                                     For Each Caixa In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name.Contains("MessageBox")).ToList()
+                                     For Each Caixa In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name.Contains("MessageBox") OrElse dialogos.Contains(f.GetType().Name)).ToList()
                                          Vistas(Caixa) = If(Vistas.ContainsKey(Caixa), Vistas(Caixa), 0) + 1
                                          If Vistas(Caixa) < Espera Then Continue For
                                          Dim Texto = Caixa.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
@@ -34,7 +37,7 @@ Friend Class SobAvisos
     Private Janelas As Avisos
 
     Public Overrides Sub Before(Teste As Reflection.MethodInfo)
-        Janelas = New Avisos(10)
+        Janelas = New Avisos With {.Espera = 10}
     End Sub
 
     Public Overrides Sub After(Teste As Reflection.MethodInfo)
