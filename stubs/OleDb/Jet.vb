@@ -293,12 +293,13 @@ Namespace System.Data.OleDb
             Return r
         End Function
 
-        ' Whether the i-th item of a SELECT is money as Jet types it: it reads a CURRENCY column of a
+        ' Which items of a SELECT are money as Jet types them: an item that reads a CURRENCY column of a
         ' table the statement names (a sum, product or difference of money is money), divides nothing
-        ' (a quotient is a Double) and counts nothing.
-        Friend Shared Function Moeda(sql As String, i As Integer, db As SqliteConnection) As Boolean
+        ' (a quotient is a Double) and counts nothing. The tables are looked up once, and only when an
+        ' item could be money.
+        Friend Shared Function Moedas(sql As String, db As SqliteConnection) As Boolean()
             Dim inicio = Regex.Match(sql, "^\s*select\s+(distinct\s+)?", RegexOptions.IgnoreCase), from = New Regex("\G\s+from\b", RegexOptions.IgnoreCase)
-            If Not inicio.Success Then Return False
+            If Not inicio.Success Then Return {}
             Dim itens As New List(Of String), nivel = 0, de = inicio.Length, fecha = ChrW(0)
             For p = inicio.Length To sql.Length
                 Dim ch = If(p < sql.Length, sql(p), ","c)
@@ -314,13 +315,14 @@ Namespace System.Data.OleDb
                     de = p + 1
                 End If
             Next
-            If i >= itens.Count Then Return False
-            Dim item = Regex.Replace(Regex.Replace(itens(i), "'[^']*'", ""), "\s+as\s+(\[[^\]]*\]|\S+)\s*$", "", RegexOptions.IgnoreCase)
-            If item.Contains("/") OrElse Regex.IsMatch(item, "^\s*count\s*\(", RegexOptions.IgnoreCase) Then Return False
             Dim Nomes = Function(t As String) New HashSet(Of String)(Regex.Matches(t, "[\p{L}_][\p{L}\p{N}_]*").Cast(Of Match).Select(Function(m) m.Value), StringComparer.OrdinalIgnoreCase)
-            Dim lidos = Nomes(item), citados = Nomes(sql)
-            Return OleDbBanco.Tabelas(db).Any(Function(t) citados.Contains(t) AndAlso
-                OleDbBanco.Colunas(db, t).Any(Function(c) lidos.Contains(c.Key) AndAlso c.Value.Trim().ToUpperInvariant() = "CURRENCY"))
+            Dim lidos = itens.Select(Function(x) Regex.Replace(Regex.Replace(x, "'[^']*'", ""), "\s+as\s+(\[[^\]]*\]|\S+)\s*$", "", RegexOptions.IgnoreCase)) _
+                .Select(Function(x) If(x.Contains("/") OrElse Regex.IsMatch(x, "^\s*count\s*\(", RegexOptions.IgnoreCase), New HashSet(Of String), Nomes(x))).ToList()
+            If lidos.All(Function(l) l.Count = 0) Then Return New Boolean(lidos.Count - 1) {}
+            Dim citados = Nomes(sql)
+            Dim dinheiro As New HashSet(Of String)(OleDbBanco.Tabelas(db).Where(Function(t) citados.Contains(t)).SelectMany(Function(t) OleDbBanco.Colunas(db, t)) _
+                .Where(Function(c) c.Value.Trim().ToUpperInvariant() = "CURRENCY").Select(Function(c) c.Key), StringComparer.OrdinalIgnoreCase)
+            Return lidos.Select(Function(l) l.Overlaps(dinheiro)).ToArray()
         End Function
 
         ' A parameter value as SQLite takes it, with dates, money and yes/no stored as Jet compares them.

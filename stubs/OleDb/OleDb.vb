@@ -249,8 +249,9 @@ Namespace System.Data.OleDb
             End Using
             ' Jet hands such an expression of a CURRENCY column back as CURRENCY (Decimal, four places);
             ' SQLite gives an expression no declared type, so its values come as plain numbers.
+            Dim moedas As New Lazy(Of Boolean())(Function() OleDbJet.Moedas(texto, con.Db))
             For i = 0 To nomes.Length - 1
-                If String.IsNullOrEmpty(nomesTipo(i)) AndAlso (tipos(i) Is GetType(Double) OrElse tipos(i) Is GetType(Long)) AndAlso OleDbJet.Moeda(texto, i, con.Db) Then
+                If String.IsNullOrEmpty(nomesTipo(i)) AndAlso (tipos(i) Is GetType(Double) OrElse tipos(i) Is GetType(Long)) AndAlso i < moedas.Value.Length AndAlso moedas.Value(i) Then
                     tipos(i) = GetType(Decimal)
                     For Each linha In linhas
                         If linha(i) IsNot DBNull.Value Then linha(i) = Math.Round(Convert.ToDecimal(linha(i)), 4)
