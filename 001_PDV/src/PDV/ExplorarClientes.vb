@@ -230,7 +230,7 @@ Public Class ExplorarClientes
         Me.Cursor = Cursors.Default
         CmbClassificar.Items.Clear()
 
-        CmbClassificar.Items.Add("Nome/Empresa")
+        CmbClassificar.Items.Add("Empresa/Nome")
         CmbClassificar.Items.Add("Endereço")
         CmbClassificar.Items.Add("Cidade")
         CmbClassificar.Items.Add("Estado")

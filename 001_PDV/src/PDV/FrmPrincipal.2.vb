@@ -221,6 +221,7 @@ Partial Public Class FrmPrincipal
             ' Zeroing the order number and item counter lets the next product start a new order.
             NúmeroDoPedido = 0
             lançamento = 0
+            Itens = 0
             Label1.Text = ""
             TxtTotalPedido.Text = "0,00"
         Else

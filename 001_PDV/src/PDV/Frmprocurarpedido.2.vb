@@ -93,6 +93,8 @@ Partial Public Class frmProcurarPedido
         End If
 
         WS_Opção = "ReceberRetira"
+        ' O documento do F7 nomeia só o consumidor deste pedido, como "Emitir SAT", não o CPF de uma nota anterior.
+        ws_cpf = ""
         NúmeroDoPedido = DataGridProcuraPed.SelectedRows(0).Cells("pedido").Value
         ws_DataRetira = DataGridProcuraPed.SelectedRows(0).Cells("data").Value
         ' Any cash record found for this order number counts as already received, and no second

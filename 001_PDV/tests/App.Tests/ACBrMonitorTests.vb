@@ -105,8 +105,6 @@ Public Class ACBrMonitorTests
         Dim chave = CStr(Executar(ConnectionString, "select chave from pedidos where número = ? and lançamento = ?", CInt(número), 0)).Trim
         ' A PDV just started has no SAT module until its start after the licence check (IniciarVenda) loads one.
         FuncaoSAT = Nothing : TipoTerminal = "TERMINAL"
-        ' A header written before its first item has no total yet (other tests leave such orders).
-        Executar(ConnectionString, "update pedidos set valor = 0 where lançamento = 0 and valor is null")
         Dim explorador = CType(Padrão("frmProcurarPedido"), frmProcurarPedido)
         Dim avisos As List(Of String)
         Try
@@ -117,8 +115,11 @@ Public Class ACBrMonitorTests
                 explorador.RadioSAT.Checked = True
                 explorador.BotãoFiltrar.PerformClick()
                 explorador.DataGridProcuraPed.CurrentCell = explorador.DataGridProcuraPed.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells(0).Value) = número).Cells(0)
-                Tecla(explorador, Keys.F3)
+                ' "SAT e-mail" before F3 makes the PDF it attaches; F3 makes it again.
                 explorador.Button5.PerformClick()
+                Assert.True(File.Exists(nomearquivoPdf), nomearquivoPdf)
+                File.Delete(nomearquivoPdf)
+                Tecla(explorador, Keys.F3)
                 explorador.Button3.PerformClick()
                 avisos = janelas.Textos
             End Using

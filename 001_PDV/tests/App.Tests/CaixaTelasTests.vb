@@ -12,7 +12,8 @@ Public Class CaixaTelasTests
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
     End Sub
 
-    ' VB-07 (F4): a sale with no customer (cliente 0, "Consumidor") is listed, and a click on it shows its two items.
+    ' VB-07 (F4): a sale with no customer (cliente 0, "Consumidor") is listed, and a click on it shows its two items;
+    ' F9 on it (a grouped retira) leaves FrmRecebimento's F7 no CPF of an earlier note.
     <Fact>
     Public Sub ExploradorListaVendaSemClienteEItens()
         Dim número = New Random().Next(100000, 999999)
@@ -20,8 +21,7 @@ Public Class CaixaTelasTests
         Executar(ConnectionString, "insert into pedidos (número, lançamento, produto, descrição, qte, valor, data, cliente) values (?, 2, 'P2', 'LAPIS', 4, 2.5, ?, 0)", número, Today)
         ws_codcli = 0
         Call New FrmPrincipal().GravarHeaderDoPedido(CStr(número))
-        ' A header written before its first item has no total yet (other tests leave such orders).
-        Executar(ConnectionString, "update pedidos set valor = 0 where lançamento = 0 and valor is null")
+        Executar(ConnectionString, "update pedidos set obs = 'Agrupa Retira' where número = ? and lançamento = 0", número)
         Dim tela = CType(Padrão("frmProcurarPedido"), frmProcurarPedido)
         Try
             tela.Show()
@@ -31,6 +31,11 @@ Public Class CaixaTelasTests
             tela.DataGridProcuraPed.CurrentCell = linha.Cells(0)
             tela.GetType.GetMethod("DataGridProcuraPed_CellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tela, {tela.DataGridProcuraPed, New DataGridViewCellEventArgs(0, linha.Index)})
             Assert.Equal({"CANETA", "LAPIS"}, tela.DataGridViewItens.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("descrição").Value).Trim).ToArray)
+            ws_cpf = "12345678900"
+            Using New Avisos("FrmRecebimento")
+                Tecla(tela, Keys.F9)
+            End Using
+            Assert.Equal("", ws_cpf)
         Finally
             tela.Close()
         End Try
@@ -96,19 +101,20 @@ Public Class CaixaTelasTests
         End Try
     End Sub
 
-    ' VB-08 (F5): sorted by Estado (the SELECT's UF) and by Telefone; the cantina extract (Extrato) of one opens with his sale.
+    ' VB-08 (F5): sorted by Estado (the SELECT's UF), by Telefone and by Empresa/Nome, the order it opens with; the cantina extract (Extrato) of one opens with his sale.
     <Fact>
     Public Sub ClientesPorEstadoETelefoneEExtrato()
         Dim código = New Random().Next(100000, 999999)
-        For Each c In {(código, "SP", "1190000000"), (código + 1, "AM", "9290000000")}
-            Executar(ConnectionString, "insert into clientes (codigoCliente, RazaoSocial, Pessoa) values (?, ?, 'F')", c.Item1, "XENIA " & código)
+        For Each c In {(código, "SP", "1190000000", "B"), (código + 1, "AM", "9290000000", "A")}
+            Executar(ConnectionString, "insert into clientes (codigoCliente, RazaoSocial, Pessoa) values (?, ?, 'F')", c.Item1, "XENIA " & código & " " & c.Item4)
             Executar(ConnectionString, "insert into Enderecos (CodCli, Codigo, Estado) values (?, 1, ?)", c.Item1, c.Item2)
             Executar(ConnectionString, "insert into Telefones (CodCli, Codigo, Telefone) values (?, 1, ?)", c.Item1, c.Item3)
         Next
         Dim tela = CType(Padrão("ExplorarClientes"), ExplorarClientes)
         Try
             tela.Show()
-            For Each ordem In {("Estado", código + 1), ("Telefone", código)}
+            Assert.Equal("Empresa/Nome", tela.CmbClassificar.Text)
+            For Each ordem In {("Estado", código + 1), ("Telefone", código), ("Empresa/Nome", código + 1)}
                 tela.CmbClassificar.SelectedItem = ordem.Item1
                 tela.Palavra.Text = "" : tela.Palavra.Text = "XENIA " & código
                 Assert.Equal(ordem.Item2, CInt(tela.DataGridViewClientes.Rows(0).Cells("Código").Value))

@@ -125,6 +125,9 @@ Public Class VendaTests
         Assert.Equal(1, Responder(Sub() Digitar(tela, "Z9Z9Z")))
         Assert.Equal("*** Produto Não Encontrado ***", tela.TxtDescrição1.Text)
         Assert.Equal(0, NúmeroDoPedido)
+        ' Esc on the price of a first item of price 0: the header it left has a total of 0, not none.
+        Responder(Sub() Digitar(tela, NovoProduto(0D)), dialogo:=Sub(f) Tecla(CType(f, FrmValor).txtValor, Keys.Escape))
+        Assert.Equal(0D, CDec(Pedido("valor", NúmeroDoPedido, 0)))
         Digitar(tela, NovoProduto(3D))
         If Executar(ConnectionString, "select count(*) from produtos where estoque_DescrReduzida = 'DV'") = 0 Then NovoProduto(0D, "DV")
         Dim caixas = Responder(Sub() Digitar(tela, "DV"), dialogo:=Sub(f)
@@ -154,6 +157,11 @@ Public Class VendaTests
         tela.ExibirDatagrid()
         Responder(Sub() Tecla(tela, Keys.F10), DialogResult.Yes)
         Assert.Equal(0, CInt(Executar(ConnectionString, "select count(*) from pedidos where número = ?", CInt(número))))
+        ' The only item deleted: the next order counts its items from one.
+        Digitar(tela, NovoProduto(2D))
+        Responder(Sub() tela.ExcluirItemNoPedido(1))
+        Digitar(tela, NovoProduto(3D))
+        Assert.Equal("1 Itens", tela.Label1.Text)
         tela.Hide()
     End Sub
 
