@@ -167,6 +167,8 @@ Namespace System.Data.OleDb
     Friend NotInheritable Class OleDbJet
 
         Private Shared registrado As Boolean
+        ' Whether the statement being run is a SQL Server's (set by Traduzir, read by its triggers and functions).
+        <ThreadStatic> Private Shared servidor As Boolean
 
         Friend Shared Sub Registrar()
             If registrado Then Return
@@ -182,6 +184,7 @@ Namespace System.Data.OleDb
         ' program's culture (as Jet does) and stored dates are compared in one form. Adds to
         ' comparacoes, for each ? in order, whether it stands in such a comparison.
         Friend Shared Function Traduzir(sql As String, sqlServer As Boolean, comparacoes As List(Of Boolean)) As String
+            servidor = sqlServer
             Dim s = If(sql, "")
             Dim sb As New StringBuilder(s.Length + 16)
             Dim i = 0, n = s.Length
@@ -366,7 +369,8 @@ Namespace System.Data.OleDb
             Dim a = CInt(m.Groups(1).Value), b = CInt(m.Groups(3).Value), c = CInt(m.Groups(4).Value)
             Dim ano, mes, dia As Integer
             If m.Groups(1).Value.Length > 2 Then
-                ano = a : mes = b : dia = c
+                ' A SQL Server in the dmy date format reads 'yyyy/dd/MM' (ConverteDataSQL's, TipoDataSQL 103) year/day/month.
+                ano = a : If servidor AndAlso Not jet AndAlso m.Groups(2).Value = "/" Then dia = b : mes = c Else mes = b : dia = c
             Else
                 ano = If(m.Groups(4).Value.Length > 2, c, If(c < 30, 2000 + c, 1900 + c))
                 Dim mesPrimeiro = If(jet, a <= 12, CultureInfo.CurrentCulture.DateTimeFormat.ShortDatePattern.TrimStart().StartsWith("M", StringComparison.OrdinalIgnoreCase))

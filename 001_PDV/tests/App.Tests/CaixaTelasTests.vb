@@ -191,12 +191,23 @@ Public Class CaixaTelasTests
                 Dim pdv As New FrmPrincipal
                 pdv.AbreBancodeDados("1") : pdv.IniciarVenda()
                 servidor = ConnectionString
+                ' The day's opening on the server reads back as today and is found again; F11 leaves the local one there.
+                Dim valor = New Random().Next(1000, 9999)
+                Executar(local, "insert into caixa (lançamento, data, dc, recebimento, valor, documento) values (1, ?, 'C', 'Saldo Inicial', ?, '0')", Today, valor)
+                CódigoOperador = valor : WS_Opção = "" : CaixaAberto = False
+                Using abertura As New FrmAberturaDeCaixa
+                    abertura.Show() : abertura.txtSaldoinicial.Text = valor & ",00" : Tecla(abertura.txtSaldoinicial, Keys.Enter)
+                End Using
+                Assert.Equal(Today, CDate(Executar(servidor, "select data from caixa where operador = ? and valor = ?", CStr(valor), valor)))
+                Assert.True(CaixaAberto)
                 tela.Show()
                 tela.dtData.Value = dia
                 For Each copiados In {1, 0}
                     tela.cmdTransferir.PerformClick()
                     Assert.StartsWith("pedidos: " & copiados & " de 1", tela.txtResultado.Text)
                 Next
+                tela.dtData.Value = Today : tela.cmdTransferir.PerformClick()
+                Assert.Equal(1, CInt(Executar(servidor, "select count(*) from caixa where data = ? and recebimento = 'Saldo Inicial' and valor = ?", Today, valor)))
             End Using
         Finally
             Executar(ConnectionStringEmpresa, "update empresa set TipoBcoDados = '', Servidor = null, NomeDoBanco = null where código = 1")
