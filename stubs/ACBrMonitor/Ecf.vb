@@ -1,8 +1,10 @@
 ' Stand-in for ACBrMonitor's ECF.* commands and the fiscal printer behind them (receipts printed through PrintDocument).
+Imports Pdv
+
 ''' <summary>
 ''' A fiscal printer's receipt cycle: free, sale (AbreCupom, VendeItem), payment (SubtotalizaCupom,
 ''' EfetuaPagamento), closed (FechaCupom prints it). Out-of-turn commands get ERRO. The COO
-''' counter is kept beside the program.
+''' and the last coupon are the Bematech printer's (stubs/Bematech), which the PDV's F10 cancels.
 ''' </summary>
 Public Module Ecf
     Private Estado As String = "estLivre"
@@ -28,7 +30,7 @@ Public Module Ecf
                 If Estado <> "estLivre" Then Return "ERRO: Cupom fiscal aberto (" & Estado & ")"
                 Itens.Clear() : Pagamentos.Clear() : Desconto = 0
                 Consumidor = Args.Trim
-                ProximoNumero("coo")
+                ProximoCOO()
                 Estado = "estVenda"
                 Return "OK"
             Case "VENDEITEM"
@@ -55,6 +57,7 @@ Public Module Ecf
                 Dim Pago = Pagamentos.Sum(Function(p) Num(p(1)))
                 If Pago < Total Then Return "ERRO: Pagamento insuficiente: " & Dec(Pago) & " de " & Dec(Total)
                 Cupom(Args.Trim, Pago).Imprimir(Impressora(), 1, "COO " & UltimoCOO())
+                CupomFechado(Total)
                 Estado = "estLivre"
                 Return "OK"
             Case "CANCELACUPOM"
@@ -63,7 +66,7 @@ Public Module Ecf
             Case "SUPRIMENTO"
                 If Estado <> "estLivre" Then Return "ERRO: Cupom fiscal aberto (" & Estado & ")"
                 If Num(a(0)) <= 0 Then Return "ERRO: Valor inválido"
-                ProximoNumero("coo")
+                ProximoCOO()
                 Dim d As New Documento
                 d.Texto("COMPROVANTE NÃO FISCAL", True, True)
                 d.Texto("COO: " & UltimoCOO().ToString("000000") & "  " & Now.ToString("dd/MM/yyyy HH:mm:ss"), True)
@@ -77,10 +80,9 @@ Public Module Ecf
     End Function
 
     Private Function UltimoCOO() As Long
-        Dim f = Path.Combine(Pasta, "coo.dat")
-        Dim n As Long = 0
-        If File.Exists(f) Then Long.TryParse(File.ReadAllText(f).Trim, n)
-        Return n
+        Dim n As String = ""
+        Bematech_FI_NumeroCupom(n)
+        Return CLng(n)
     End Function
 
     Private Function Impressora() As String

@@ -181,7 +181,7 @@ Public Module Monitor
         Return String.Join(f.DateSeparator, Ordem.Select(Function(c) d.ToString(If(c = "d"c, "dd", If(c = "m"c, "MM", "yyyy")), CultureInfo.InvariantCulture)))
     End Function
 
-    ''' <summary>A counter kept in a file beside the program (protocols, receipts, COO).</summary>
+    ''' <summary>A counter kept in a file beside the program (protocols, receipts).</summary>
     Public Function ProximoNumero(ByVal Nome As String) As Long
         Dim f = Path.Combine(Pasta, Nome & ".dat")
         Dim n As Long = 0

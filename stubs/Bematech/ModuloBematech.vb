@@ -1,40 +1,67 @@
-' Stand-in for the Bematech fiscal printer library (BemaFI32.dll): a connected printer whose paper is the file BemaFI32.txt.
+' Stand-in for the Bematech fiscal printer library (BemaFI32.dll): a connected printer, the one ACBrMonitor's ECF prints on.
+Imports System.Drawing
+Imports System.Drawing.Printing
 Imports System.IO
 Namespace Pdv
 ''' <summary>
 ''' The BemaFI32 calls the program makes, answering with the library's status codes (1 done).
-''' The printer's counters (receipt number, open receipt, day of the last Z reduction) are kept in
-''' BemaFI32.dat beside the program; what it prints is appended to BemaFI32.txt.
+''' The printer's counters (receipt number, open receipt, day of the last Z reduction, the last
+''' coupon) are kept in BemaFI32.dat in the user's ~/.local/share, one printer for the PDV and
+''' ACBrMonitor's ECF (compiled in too); what it prints goes to the default printer.
 ''' </summary>
 Module ModuloBematech
     Private PortaAberta As Boolean
 
-    Private ReadOnly Property Pasta As String
+    Private ReadOnly Property Arquivo As String
         Get
-            Return AppDomain.CurrentDomain.BaseDirectory
+            Return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData, Environment.SpecialFolderOption.Create), "BemaFI32.dat")
         End Get
     End Property
 
     ''' <summary>
     ''' 0 receipt number, 1 receipt open ("1"), 2 date of the last Z reduction (yyyyMMdd), 3 date
-    ''' of the first movement after it.
+    ''' of the first movement after it, 4 total of the last coupon while it can be cancelled.
     ''' </summary>
     Private Function Estado() As String()
         Dim Linhas As New List(Of String)
-        Dim Arquivo As String = Path.Combine(Pasta, "BemaFI32.dat")
         If File.Exists(Arquivo) Then Linhas.AddRange(File.ReadAllLines(Arquivo))
-        While Linhas.Count < 4
+        While Linhas.Count < 5
             Linhas.Add("")
         End While
         Return Linhas.ToArray()
     End Function
 
     Private Sub Gravar(ByVal Valores() As String)
-        File.WriteAllLines(Path.Combine(Pasta, "BemaFI32.dat"), Valores)
+        File.WriteAllLines(Arquivo, Valores)
     End Sub
 
     Private Sub Imprimir(ByVal ParamArray Linhas() As String)
-        File.AppendAllLines(Path.Combine(Pasta, "BemaFI32.txt"), Linhas.Concat({Now.ToString("dd/MM/yyyy HH:mm:ss"), New String("-"c, 48)}))
+        Dim Texto As String = String.Join(vbLf, Linhas.Concat({Now.ToString("dd/MM/yyyy HH:mm:ss"), New String("-"c, 48)}))
+        Using Papel As New PrintDocument, Fonte As New Font(FontFamily.GenericMonospace, 7.2F)
+            Papel.DocumentName = Linhas(0)
+            Papel.PrintController = New StandardPrintController()
+            AddHandler Papel.PrintPage, Sub(s, e) e.Graphics.DrawString(Texto, Fonte, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Top)
+            Papel.Print()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A document of ACBrMonitor's ECF takes the next COO; the coupon before it can no longer be cancelled.
+    ''' </summary>
+    Public Sub ProximoCOO()
+        Dim E() As String = Estado()
+        E(0) = (Val(E(0)) + 1).ToString()
+        E(4) = ""
+        Gravar(E)
+    End Sub
+
+    ''' <summary>
+    ''' A coupon closed by ACBrMonitor's ECF: the last document, which CancelaCupom may cancel.
+    ''' </summary>
+    Public Sub CupomFechado(ByVal Total As Decimal)
+        Dim E() As String = Estado()
+        E(4) = Total.ToString("0.00", Globalization.CultureInfo.InvariantCulture)
+        Gravar(E)
     End Sub
 
     Public Function Bematech_FI_AbrePortaSerial() As Integer
@@ -54,9 +81,10 @@ Module ModuloBematech
 
     Public Function Bematech_FI_CancelaCupom() As Integer
         Dim E() As String = Estado()
-        If Val(E(0)) = 0 Then Return 0
-        Imprimir("CUPOM FISCAL CANCELADO", "COO: " & Val(E(0)).ToString("000000"))
+        If E(1) <> "1" AndAlso E(4) = "" Then Return 0
+        Imprimir("CUPOM FISCAL CANCELADO", "COO: " & Val(E(0)).ToString("000000"), "TOTAL R$ " & E(4))
         E(1) = ""
+        E(4) = ""
         Gravar(E)
         Return 1
     End Function

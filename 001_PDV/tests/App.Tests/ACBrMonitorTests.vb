@@ -94,6 +94,27 @@ Public Class ACBrMonitorTests
         Assert.Contains("<pgto><MP><cMP>03</cMP><vMP>29.90</vMP></MP>", File.ReadAllText(NomeArquivoSat))
     End Sub
 
+    ' F8 prints the order's coupon on the ECF behind ACBrMonitor; F10 cancels it through the Bematech calls (one printer),
+    ' and a second F10 finds nothing left to cancel.
+    <Fact>
+    Public Sub CupomECFCanceladoNoF10()
+        NúmeroDoPedido = NovoPedido() : ws_cpf = ""
+        Dim antes = ImpressoraFiscal, avisos As List(Of String)
+        Try
+            ImpressoraFiscal = "Bematech"
+            Using janelas As New Avisos, tela As New FrmRecebimento
+                tela.Show()
+                Tecla(tela, Keys.F8)
+                Tecla(tela, Keys.F10)
+                Tecla(tela, Keys.F10)
+                avisos = janelas.Textos
+            End Using
+        Finally
+            ImpressoraFiscal = antes
+        End Try
+        Assert.Equal({"Último Cupom Cancelado Com Sucesso!", "Erro de Comunicação, Verifique Sua Impressora!"}, avisos.Where(Function(a) Not a.StartsWith("Confirma")))
+    End Sub
+
     ' VB-07/VB-19: the explorer on a CF-e made on the PDV: the SAT view finds its XML, F3 and "SAT e-mail" attach its
     ' PDF, and "Cancelar SAT" cancels it through the SAT module the PDV's start loads.
     <Fact>
