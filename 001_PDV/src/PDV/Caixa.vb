@@ -23,6 +23,8 @@ Public Class Caixa
             CodigoDoUsuario = args(2)
         End If
         AbreBancodeDados(CodEmpresa)
+        ' A 2ª via do cupom lê a empresa em FrmPrincipal.Empresas, como no PDV.
+        FrmPrincipal.Empresas = OEmpresa.ConsultarEmpresaPorCódigo(CódigoDaEmpresa)
         Permissões()
         Permissão()
         cmdSegundaVia.Enabled = False
@@ -627,9 +629,17 @@ Public Class Caixa
     Private Sub cmdSegundaVia_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSegundaVia.Click
         Dim Row As Integer
         Row = DataGridView1.RowCount
+        If Row = 0 Then Exit Sub
+        ' O pedido da linha selecionada, como o BtnImprimir do frmProcurarPedido.
+        NúmeroDoPedido = DataGridView1.CurrentRow.Cells(0).Value
+        Call New cImpressao_Cupom_Nao_Fiscal().ImprimirSegundaVia()
     End Sub
 
     Private Sub cmdAbreCaixa_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAbreCaixa.Click
+        ' Abertura do caixa, como no início do PDV.
+        WS_Opção = ""
+        FrmAberturaDeCaixa.Text = "Abertura de Caixa"
+        FrmAberturaDeCaixa.ShowDialog()
     End Sub
 
     Private Sub btnSair_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSair.Click
@@ -637,6 +647,7 @@ Public Class Caixa
     End Sub
 
     Private Sub btnLançamentos_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLançamentos.Click
+        Lançamentos.ShowDialog()
     End Sub
 
     Private Sub BtnECF_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSATCFe.Click

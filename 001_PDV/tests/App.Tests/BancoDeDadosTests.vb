@@ -42,6 +42,11 @@ Friend Module Programa
     Friend Sub Tecla(controle As Control, tecla As Keys)
         GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(controle, {New KeyEventArgs(tecla)})
     End Sub
+
+    ' A click on a control of a form that is not shown (PerformClick needs it visible): its Click handlers run.
+    Friend Sub Clique(controle As Control)
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(controle, {EventArgs.Empty})
+    End Sub
 End Module
 
 <SobAvisos>

@@ -101,6 +101,20 @@ Public Class CaixaSATTests
         ' The change (19,25) comes off the cash, and the stock goes out.
         Assert.Equal(30.75D, CDec(Executar(ConnectionString, "select Valor from caixa where documento = ?", número)))
         Assert.Equal(2.0, CDbl(Executar(ConnectionString, "select saídas from produtos where estoque_codigo = ?", "C" & número)))
+        ' "2° V Cupom" on it in Baixados: its second copy is printed whole (header and 2 items, then its cash rows, as
+        ' [PDV]ListaTroco=S lists them), with the company the Caixa's Load reads.
+        CType(Padrão("FrmPrincipal"), FrmPrincipal).Empresas = OEmpresa.ConsultarEmpresaPorCódigo("1")
+        Dim tela = CType(Padrão("Caixa"), Caixa)
+        Dim h = tela.Handle
+        tela.Baixados()
+        tela.DataGridView1.CurrentCell = tela.DataGridView1.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells(0).Value) = número).Cells(0)
+        ponteiro = 0
+        Using janelas As New Avisos
+            Clique(tela.cmdSegundaVia)
+            Assert.Empty(janelas.Textos)
+        End Using
+        Assert.Equal(número, NúmeroDoPedido)
+        Assert.Equal(3, ponteiro)
     End Sub
 
     ' A wrong SAT activation code: the device refuses the sale and PedidosSAT keeps it as rejected (Flag 1).

@@ -171,6 +171,18 @@ Public Class CaixaTelasTests
                 End Using
                 Assert.Equal(If(valor = "", 0, 1), Abertura())
             Next
+            ' "Abertura" of the Caixa program opens the same form (its default instance): 100,00 is a second opening.
+            Dim janela = CType(Padrão("FrmAberturaDeCaixa"), FrmAberturaDeCaixa)
+            Dim digitar As EventHandler = Sub()
+                                              If janela.Visible Then janela.BeginInvoke(Sub()
+                                                                                        janela.txtSaldoinicial.Text = "100,00"
+                                                                                        Tecla(janela.txtSaldoinicial, Keys.Enter)
+                                                                                    End Sub)
+                                          End Sub
+            AddHandler janela.VisibleChanged, digitar
+            Clique(CType(Padrão("Caixa"), Caixa).cmdAbreCaixa)
+            RemoveHandler janela.VisibleChanged, digitar
+            Assert.Equal(2, Abertura())
         End Using
     End Sub
 
@@ -255,6 +267,11 @@ Public Class CaixaTelasTests
             Assert.Equal(2, tela.DataGridViewLançamentos.Rows.Count)
             Assert.Equal("Saldo do dia R$ 42,50", tela.lblSaldo.Text)
         End Using
+        ' "Lançtos" of the Caixa program shows this screen (its default instance), which shows the day's balance.
+        Using New Avisos("Lançamentos")
+            Clique(CType(Padrão("Caixa"), Caixa).btnLançamentos)
+        End Using
+        Assert.StartsWith("Saldo do dia R$ ", CType(Padrão("Lançamentos"), Lançamentos).lblSaldo.Text)
     End Sub
 
     ' VB-13 (F12): the settings screen writes what is changed back to estoque.ini.

@@ -67,7 +67,7 @@ CREATE TABLE "pedidos" (
 CREATE TABLE "caixa" (
   "lançamento" DOUBLE,
   "Agência" TEXT(255),
-  "valorrecebido" CURRENCY,
+  "valorrecebido" CURRENCY DEFAULT 0, -- 0, as Access gives a Currency field: the Caixa program's receipt writes none, its 2nd copy reads it
   "credenciadora" TEXT(255),
   "autorização" TEXT(255),
   "Data" DATETIME,
