@@ -482,6 +482,8 @@ Partial Public Class FrmPrincipal
                         FrmValor.ShowDialog()
                         If ws_erro = 1 Then
                             TxtCódigoProduto.Text = ""
+                            ' Sem nenhum item, o cabeçalho que VerificarUltimoPedido gravou não fica.
+                            If DataGridViewItens.Rows.Count = 0 Then ExcluirCabeçalhoSemItens()
                             Exit Sub
                         End If
                         ' The typed price is rounded to two decimals, so 3,456 becomes 3,46. The
