@@ -126,6 +126,8 @@ Public Class ACBrMonitorTests
         Dim chave = CStr(Executar(ConnectionString, "select chave from pedidos where número = ? and lançamento = ?", CInt(número), 0)).Trim
         ' A PDV just started has no SAT module until its start after the licence check (IniciarVenda) loads one.
         FuncaoSAT = Nothing : TipoTerminal = "TERMINAL"
+        ' A header written before its first item has no total yet (other tests leave such orders).
+        Executar(ConnectionString, "update pedidos set valor = 0 where lançamento = 0 and valor is null")
         Dim explorador = CType(Padrão("frmProcurarPedido"), frmProcurarPedido)
         Dim avisos As List(Of String)
         Try

@@ -22,6 +22,8 @@ Public Class CaixaTelasTests
         ws_codcli = 0
         Call New FrmPrincipal().GravarHeaderDoPedido(CStr(número))
         Executar(ConnectionString, "update pedidos set obs = 'Agrupa Retira' where número = ? and lançamento = 0", número)
+        ' A header written before its first item has no total yet (other tests leave such orders).
+        Executar(ConnectionString, "update pedidos set valor = 0 where lançamento = 0 and valor is null")
         Dim tela = CType(Padrão("frmProcurarPedido"), frmProcurarPedido)
         Try
             tela.Show()

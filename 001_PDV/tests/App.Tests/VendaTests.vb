@@ -125,10 +125,11 @@ Public Class VendaTests
         Assert.Equal(1, Responder(Sub() Digitar(tela, "Z9Z9Z")))
         Assert.Equal("*** Produto Não Encontrado ***", tela.TxtDescrição1.Text)
         Assert.Equal(0, NúmeroDoPedido)
-        ' Esc on the price of a first item of price 0 leaves no order open and no header without a total.
+        ' Esc on the price of a first item of price 0 leaves no order open and no header of it.
+        Dim pedidos = CInt(Executar(ConnectionString, "select count(*) from pedidos"))
         Responder(Sub() Digitar(tela, NovoProduto(0D)), dialogo:=Sub(f) Tecla(CType(f, FrmValor).txtValor, Keys.Escape))
         Assert.Equal(0, NúmeroDoPedido)
-        Assert.Equal(0, CInt(Executar(ConnectionString, "select count(*) from pedidos where lançamento = 0 and valor is null")))
+        Assert.Equal(pedidos, CInt(Executar(ConnectionString, "select count(*) from pedidos")))
         Digitar(tela, NovoProduto(3D))
         If Executar(ConnectionString, "select count(*) from produtos where estoque_DescrReduzida = 'DV'") = 0 Then NovoProduto(0D, "DV")
         Dim caixas = Responder(Sub() Digitar(tela, "DV"), dialogo:=Sub(f)
