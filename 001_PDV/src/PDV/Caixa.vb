@@ -23,7 +23,7 @@ Public Class Caixa
             CodigoDoUsuario = args(2)
         End If
         AbreBancodeDados(CodEmpresa)
-        ' A 2ª via do cupom lê a empresa em FrmPrincipal.Empresas, como no PDV.
+        ' The receipt's second copy reads the company from FrmPrincipal.Empresas, as in the PDV.
         FrmPrincipal.Empresas = OEmpresa.ConsultarEmpresaPorCódigo(CódigoDaEmpresa)
         Permissões()
         Permissão()
@@ -630,13 +630,13 @@ Public Class Caixa
         Dim Row As Integer
         Row = DataGridView1.RowCount
         If Row = 0 Then Exit Sub
-        ' O pedido da linha selecionada, como o BtnImprimir do frmProcurarPedido.
+        ' The selected row's order, as frmProcurarPedido's BtnImprimir takes it.
         NúmeroDoPedido = DataGridView1.CurrentRow.Cells(0).Value
         Call New cImpressao_Cupom_Nao_Fiscal().ImprimirSegundaVia()
     End Sub
 
     Private Sub cmdAbreCaixa_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAbreCaixa.Click
-        ' Abertura do caixa, como no início do PDV.
+        ' The cash opening, as at the PDV's start.
         WS_Opção = ""
         FrmAberturaDeCaixa.Text = "Abertura de Caixa"
         FrmAberturaDeCaixa.ShowDialog()

@@ -482,7 +482,7 @@ Partial Public Class FrmPrincipal
                         FrmValor.ShowDialog()
                         If ws_erro = 1 Then
                             TxtCódigoProduto.Text = ""
-                            ' Sem nenhum item, o cabeçalho que VerificarUltimoPedido gravou não fica.
+                            ' With no item yet, the header VerificarUltimoPedido wrote goes, as when the last item is deleted.
                             If DataGridViewItens.Rows.Count = 0 Then ExcluirCabeçalhoSemItens()
                             Exit Sub
                         End If

@@ -93,7 +93,7 @@ Partial Public Class frmProcurarPedido
         End If
 
         WS_Opção = "ReceberRetira"
-        ' O documento do F7 nomeia só o consumidor deste pedido, como "Emitir SAT", não o CPF de uma nota anterior.
+        ' F7's document names this order's consumer only, as "Emitir SAT" does, not an earlier note's CPF.
         ws_cpf = ""
         NúmeroDoPedido = DataGridProcuraPed.SelectedRows(0).Cells("pedido").Value
         ws_DataRetira = DataGridProcuraPed.SelectedRows(0).Cells("data").Value
