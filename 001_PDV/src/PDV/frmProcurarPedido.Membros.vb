@@ -125,9 +125,10 @@ Partial Public Class frmProcurarPedido
         Dim linha = DataGridProcuraPed.SelectedRows(0)
         Dim chaveCFe = If(IsDBNull(linha.Cells("Chave").Value), "", CStr(linha.Cells("Chave").Value)).Trim
         If chaveCFe = "" Then MsgBox("Pedido sem cupom fiscal.", MsgBoxStyle.Critical) : Exit Sub
-        nomearquivoPdf = IO.Path.Combine(If(PathPDF, ""), If(Fu_le_Meuini("PDV", "UtilizarNFCe", 3).Trim.ToUpper = "S", chaveCFe & "-nfe.pdf", "AD" & chaveCFe & ".pdf"))
+        Dim nfce = Fu_le_Meuini("PDV", "UtilizarNFCe", 3).Trim.ToUpper = "S"
+        nomearquivoPdf = IO.Path.Combine(If(PathPDF, ""), If(nfce, chaveCFe & "-nfe.pdf", "AD" & chaveCFe & ".pdf"))
         ' O PDF do CF-e ainda não feito (F3) é feito antes do envio.
-        If Not IO.File.Exists(nomearquivoPdf) AndAlso Fu_le_Meuini("PDV", "UtilizarNFCe", 3).Trim.ToUpper <> "S" Then GerarPdfSat()
+        If Not nfce AndAlso Not IO.File.Exists(nomearquivoPdf) Then GerarPdfSat()
         EnvioEmail.TxtNúmeroOrçamento.Text = CStr(linha.Cells(0).Value)
         EnvioEmail.txtemail.Text = If(txtEmail, "")
         EnvioEmail.ShowDialog()
