@@ -70,7 +70,8 @@ Namespace System.Data.OleDb
         Private Shared Function Criar(nome As String) As SqliteConnection
             Dim db = Conectar(nome)
             Using c = db.CreateCommand()
-                c.CommandText = "PRAGMA journal_mode=WAL;" & File.ReadAllText(Script(nome))
+                ' Text columns compare, sort and group without regard to case, as Jet's do.
+                c.CommandText = "PRAGMA journal_mode=WAL;" & Regex.Replace(File.ReadAllText(Script(nome)), "(""\s+TEXT(\(\d+\))?)", "$1 COLLATE jettext", RegexOptions.IgnoreCase)
                 ' @pasta: the folder of the new database, as the program writes paths.
                 c.Parameters.AddWithValue("@pasta", Path.GetDirectoryName(nome).Replace("/"c, "\"c) & "\")
                 c.ExecuteNonQuery()
@@ -173,7 +174,7 @@ Namespace System.Data.OleDb
         Friend Shared Sub Registrar()
             If registrado Then Return
             For Each t In {GetType(FuncFormat), GetType(FuncInt), GetType(FuncUCase), GetType(FuncLCase), GetType(FuncLen), GetType(FuncMid),
-                           GetType(FuncConvert), GetType(FuncJetDate), GetType(FuncJetNum), GetType(FuncJetBool)}
+                           GetType(FuncConvert), GetType(FuncJetDate), GetType(FuncJetNum), GetType(FuncJetBool), GetType(FuncJetText)}
                 SqliteFunction.RegisterFunction(t)
             Next
             registrado = True
@@ -544,6 +545,14 @@ Namespace System.Data.OleDb
             If String.Equals(s, "False", StringComparison.OrdinalIgnoreCase) OrElse String.Equals(s, "No", StringComparison.OrdinalIgnoreCase) Then Return 0L
             If OleDbJet.Numero(args(0), x) Then Return If(x <> 0, -1L, 0L)
             Return args(0)
+        End Function
+    End Class
+
+    <SqliteFunction(Name:="jettext", FuncType:=FunctionType.Collation)>
+    Friend NotInheritable Class FuncJetText
+        Inherits SqliteFunction
+        Public Overrides Function Compare(param1 As String, param2 As String) As Integer
+            Return String.Compare(param1, param2, StringComparison.OrdinalIgnoreCase)
         End Function
     End Class
 
