@@ -332,7 +332,8 @@ Partial Public Class FrmPrincipal
             MyDR2 = cmd.ExecuteReader(CommandBehavior.CloseConnection)
             If MyDR2.HasRows Then
                 If MyDR2.Read Then
-                    Label1.Text = MyDR2.Item("itens") & " Itens"
+                    Itens = MyDR2.Item("itens")
+                    Label1.Text = Itens & " Itens"
                     TxtTotalPedido.Text = FormatNumber(MyDR2.Item("total"), 2)
                 End If
             End If

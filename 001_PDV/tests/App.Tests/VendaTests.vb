@@ -100,8 +100,9 @@ Public Class VendaTests
         Digitar(tela, "2")
         Digitar(tela, café)
         Dim número = NúmeroDoPedido
-        Digitar(tela, atalho)
-        Responder(Sub() Digitar(tela, "DV"), dialogo:=Sub(f)
+        ' The shortcut and the discount typed in lower case find their products, as Jet compares text.
+        Digitar(tela, atalho.ToLower())
+        Responder(Sub() Digitar(tela, "dv"), dialogo:=Sub(f)
                                                          Dim valor = CType(f, FrmValor).txtValor
                                                          valor.Text = "50"
                                                          Tecla(valor, Keys.Enter)
@@ -164,6 +165,11 @@ Public Class VendaTests
         Responder(Sub() tela.ExcluirItemNoPedido(1))
         Digitar(tela, NovoProduto(3D))
         Assert.Equal("1 Itens", tela.Label1.Text)
+        ' One of two items deleted, then another sold: the count goes on from the recount.
+        Digitar(tela, NovoProduto(4D))
+        Responder(Sub() tela.ExcluirItemNoPedido(1))
+        Digitar(tela, NovoProduto(5D))
+        Assert.Equal("2 Itens", tela.Label1.Text)
         tela.Hide()
     End Sub
 
