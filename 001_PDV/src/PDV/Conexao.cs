@@ -76,7 +76,8 @@ namespace PDV
                 cmdSQL.CommandText = string.Format("SELECT SUM({0}) FROM {1}", campoSomar, tabela);
                 if (!string.IsNullOrEmpty(filtro))
                     cmdSQL.CommandText += string.Format(" WHERE {0}", filtro);
-                return Convert.ToDecimal(cmdSQL.ExecuteScalar());
+                var resultado = cmdSQL.ExecuteScalar();
+                return resultado is DBNull ? 0m : Convert.ToDecimal(resultado);
             }
         }
 
