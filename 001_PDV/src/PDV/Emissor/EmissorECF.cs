@@ -127,13 +127,15 @@ namespace PDV.Emissor
                 }
                 catch (Exception ex)
                 {
+                    temErro = true;
+                    ecfAciona = null;
                     formInicializacao.AdicionarEtapaVerificacao("ECF: Equipamento Iniciado", StatusVerificacaoItemEnum.Erro, 
                         $"Não foi possivel inicializar a impressors ({ex.Message})");
                 }
             }
 
             formInicializacao.ConcluirVerificacao();
-            return true;
+            return !temErro;
         }
 
         public bool IniciarVenda(Venda venda, Cliente cliente = null)
