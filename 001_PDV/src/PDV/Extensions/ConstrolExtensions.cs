@@ -93,18 +93,18 @@ namespace PDV.Extensions
 
                 case TipoMascara.Placa:
                     maskType = MaskType.RegEx;
-                    editMask = @"\p{Nd}{3}\-aaa";
+                    editMask = @"[A-Za-z]{3}\-\d[A-Za-z0-9]\d{2}";
                     break;
 
                 case TipoMascara.RNTRC:
                     maskType = MaskType.RegEx;
-                    editMask = @"99999999";
+                    editMask = @"\d{8}";
                     ignoreMaskBlank = true;
                     break;
 
                 case TipoMascara.Hora:
                     maskType = MaskType.RegEx;
-                    editMask = @"99:99";
+                    editMask = @"([01]\d|2[0-3]):[0-5]\d";
                     ignoreMaskBlank = true;
                     break;
 
@@ -116,7 +116,7 @@ namespace PDV.Extensions
 
                 case TipoMascara.CNPJCPF:
                     maskType = MaskType.RegEx;
-                    editMask = @"/99.999.999/9999-99$|999.999.999-99";
+                    editMask = @"\d{2}\.\d{3}\.\d{3}/\d{4}-\d{2}|\d{3}\.\d{3}\.\d{3}-\d{2}";
                     ignoreMaskBlank = true;
                     break;
             }
