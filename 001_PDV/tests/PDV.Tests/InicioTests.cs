@@ -21,9 +21,10 @@ namespace PDV.Tests
             AppInfo.Local = "127.0.0.1";
             var configuracao = Configuracao.GetConfiguracao();
             configuracao.Telefone = "1144445555";
+            configuracao.BalancaVelocidade = 4800;
             configuracao.Salvar();
             var lida = Configuracao.GetConfiguracao();
-            Assert.Equal(("1144445555", configuracao.ImpressoraVelocidade, configuracao.BalancaTipoCaptura), (lida.Telefone, lida.ImpressoraVelocidade, lida.BalancaTipoCaptura));
+            Assert.Equal(("1144445555", configuracao.ImpressoraVelocidade, configuracao.BalancaTipoCaptura, 4800), (lida.Telefone, lida.ImpressoraVelocidade, lida.BalancaTipoCaptura, lida.BalancaVelocidade));
         }
     }
 }

@@ -129,7 +129,7 @@ namespace PDV.Modelos
                     // LIMIT 1 makes the table act as a single settings row. When several rows
                     // exist, the row returned is whichever the server reads first, because there
                     // is no ORDER BY.
-                    cmd.CommandText = @"SELECT ID,`CNPJ`,`IE`,`NomeFantasia`,`RazaoSocial`,`Logradouro`,`Numero`,`Bairro`,`UF`,`CEP`,CidadeNome,CidadeCodigo,`Telefone`,`Celular`,`RegimeTributario`,ClientePadraoID,ImpressoraModelo,ImpressoraPorta,ImpressoraTimeout,ImpressoraVelocidade,BalancaModelo,BalancaPorta,BalancaTimeout,BalancaCapturaAuto,NFCeCertificado,NFCeAmbiente,NFCeIDCSC,NFCeNumeroCSC,BalancaPrefixo,BalancaTipoCaptura,BalancaTamanhoCodigo,BalancaOrigemCodigo,VersaoDB,ConferirCaixa,ConsultarLimiteCredito,ConsultarInadimplente,DiasCarenciaInadimplencia,ExibirRetornoNFCe FROM Configuracao LIMIT 1";
+                    cmd.CommandText = @"SELECT ID,`CNPJ`,`IE`,`NomeFantasia`,`RazaoSocial`,`Logradouro`,`Numero`,`Bairro`,`UF`,`CEP`,CidadeNome,CidadeCodigo,`Telefone`,`Celular`,`RegimeTributario`,ClientePadraoID,ImpressoraModelo,ImpressoraPorta,ImpressoraTimeout,ImpressoraVelocidade,BalancaModelo,BalancaPorta,BalancaTimeout,BalancaVelocidade,BalancaCapturaAuto,NFCeCertificado,NFCeAmbiente,NFCeIDCSC,NFCeNumeroCSC,BalancaPrefixo,BalancaTipoCaptura,BalancaTamanhoCodigo,BalancaOrigemCodigo,VersaoDB,ConferirCaixa,ConsultarLimiteCredito,ConsultarInadimplente,DiasCarenciaInadimplencia,ExibirRetornoNFCe FROM Configuracao LIMIT 1";
                     MySqlDataReader r = cmd.ExecuteReader();
                     // When the table is empty, Read returns false and the caller receives a
                     // Configuracao with every property at its default: ID 0, null strings, zero
@@ -164,6 +164,7 @@ namespace PDV.Modelos
                             c.BalancaModelo = Convert.ToString(r["BalancaModelo"]);
                             c.BalancaPorta = Convert.ToString(r["BalancaPorta"]);
                             c.BalancaTimeout = Convert.ToInt32(r["BalancaTimeout"]);
+                            c.BalancaVelocidade = Convert.ToInt32(r["BalancaVelocidade"]);
                             c.BalancaCapturaAuto = Convert.ToBoolean(r["BalancaCapturaAuto"]);
                             c.NFCeCertificado = Convert.ToString(r["NFCeCertificado"]);
                             // NFCeAmbiente is stored as read. TipoAmbiente depends on its first
