@@ -48,6 +48,7 @@ SELECT p.CodigoNCM
 FROM ncm p
 WHERE CodigoNCM = (SELECT NCM_EX_NBM_ANTERIOR FROM ncm WHERE CodigoNCM LIKE @NCM);";
 
+					cmd.Parameters.AddWithValue("@NCM", NCM);
 					MySqlDataReader dataReader = cmd.ExecuteReader();
 
                     // Row order across the UNION is not set by an ORDER BY, so the row returned
