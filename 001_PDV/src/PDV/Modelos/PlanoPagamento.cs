@@ -125,7 +125,7 @@ WHERE ExigirValorEntrada = 1";
 
             // Any positive shortfall left by rounding is added to the last item. A negative
             // difference is left as it is.
-            decimal Diferenca = ValorRestante - Resultado.Sum(v => v.ValorPago);
+            decimal Diferenca = ValorRestante - Resultado.Skip(listaPagamentos == null ? 0 : listaPagamentos.Count).Sum(v => v.ValorPago);
             if (Diferenca > 0)
             {
                 VendaPag vpg = Resultado.LastOrDefault();
