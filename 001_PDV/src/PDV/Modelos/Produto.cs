@@ -83,7 +83,7 @@ namespace PDV.Modelos
                            where
 	                         p.promocaoItemID = pr.ID
 	                       and pr.inativo = 0
-	                       and PR.DataInicial = curdate()
+	                       and PR.DataInicial <= curdate()
 	                       and pr.DataFinal >= curdate()
 	                       and (select weekday(curdate()) + 1 ) in (pr.Segunda,pr.Terca,pr.Quarta,pr.Quinta,pr.Sexta,pr.Sabado,pr.Domingo)
                          ),0) as PercentualDesconto
