@@ -1,4 +1,5 @@
 using System.Net;
+using Dapper;
 using Hangfire;
 using Hangfire.MySql;
 using Microsoft.Owin.Hosting;
@@ -25,6 +26,15 @@ namespace PDV.Tests
         public void PuxadasDaPartidaNaoInterrompemOInicio()
         {
             AppInfo.Local = AppInfo.Servidor = "127.0.0.1";
+            // Each pull of the users goes on from the highest ID the last one copied.
+            using (var cn = Conexao.Inicializar(""))
+                cn.Connection.Execute("DELETE FROM usuario; DELETE FROM sincronizacao WHERE Tabela = 'usuario'; INSERT INTO usuario (ID) VALUES (5)");
+            Sincronizacao.SincronizarUsuarios(false);
+            Assert.Equal(5, Sincronizacao.CarregarSincronizacao("usuario").Sequencia);
+            using (var cn = Conexao.Inicializar(""))
+                cn.Connection.Execute("INSERT INTO usuario (ID) VALUES (7)");
+            Sincronizacao.SincronizarUsuarios(false);
+            Assert.Equal(7, Sincronizacao.CarregarSincronizacao("usuario").Sequencia);
             Sincronizacao.SincronizarConfiguracao(false);
             Sincronizacao.SincronizarProdutos(false);
             Sincronizacao.SincronizarClientes(false);

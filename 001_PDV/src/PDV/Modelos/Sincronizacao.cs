@@ -39,8 +39,8 @@ namespace PDV.Modelos
         }
 
         /// <summary>
-        /// Writes only when ID is 0, meaning the row has no record in sincronizacao yet. When ID is
-        /// set, nothing is written. On insert, ID is taken from LAST_INSERT_ID so a later call on
+        /// Inserts when ID is 0, meaning the row has no record in sincronizacao yet. When ID is
+        /// set, the stored Sequencia is updated. On insert, ID is taken from LAST_INSERT_ID so a later call on
         /// the same object does not insert a second row.
         /// </summary>
         public void Salvar(string caminhoDB)
@@ -75,6 +75,19 @@ namespace PDV.Modelos
                         {
                             ID = Convert.ToInt32(Atualizar["ID"]);
                         }
+                    }
+                }
+            }
+            else
+            {
+                using (var ConexaoBD = Conexao.Inicializar(caminhoDB))
+                {
+                    using (var Comando = ConexaoBD.Connection.CreateCommand())
+                    {
+                        Comando.CommandText = "UPDATE sincronizacao SET Sequencia = @Sequencia WHERE ID = @ID";
+                        Comando.Parameters.AddWithValue("@Sequencia", Sequencia);
+                        Comando.Parameters.AddWithValue("@ID", ID);
+                        Comando.ExecuteNonQuery();
                     }
                 }
             }
@@ -146,7 +159,7 @@ namespace PDV.Modelos
         /// <summary>
         /// Builds the column list from information_schema for the current database. MySQL's
         /// group_concat gives one comma-separated string, and grouping by TABLE_NAME gives at most
-        /// one row. The third argument picks the ".ID" suffix form. An unknown table returns "", so
+        /// one row. The third argument picks whether each name is prefixed with the table name. An unknown table returns "", so
         /// callers then work with an empty list.
         /// </summary>
         static string buscarListaColunasTabela(string nomeTabela, string caminhoDB, bool comPrefixoNomeTabela = true)
@@ -155,12 +168,12 @@ namespace PDV.Modelos
             {
                 using (var Comando = ConexaoBD.Connection.CreateCommand())
                 {
-                    Comando.CommandText = String.Format("Select group_concat({0}{1}) " +
+                    Comando.CommandText = String.Format("Select group_concat({1}COLUMN_NAME) " +
                                                         "AS listaColunas from " +
                                                         "information_schema.columns " +
                                                         "where TABLE_SCHEMA = Database() " +
                                                         "AND TABLE_NAME = '{0}' " +
-                                                        "GROUP BY TABLE_NAME", nomeTabela, comPrefixoNomeTabela ? "" : ".ID");
+                                                        "GROUP BY TABLE_NAME", nomeTabela, comPrefixoNomeTabela ? "TABLE_NAME, '.', " : "");
                     var Atualizar = Comando.ExecuteReader();
                     // No row means the table is not in the current schema.
                     if (Atualizar.Read())
@@ -231,7 +244,7 @@ namespace PDV.Modelos
                                             for (var x = 0; x <= colunas.Length - 1; x++)
                                             {
                                                 var strNome = colunas[x].Replace(nomeTabela + ".", "");
-                                                InsertUpdate.CommandText += ", @" + strNome;
+                                                InsertUpdate.CommandText += "@" + strNome;
                                                 // Values are bound by position, so the order of
                                                 // colunas must match the order of the selected
                                                 // columns.
@@ -256,7 +269,7 @@ namespace PDV.Modelos
                                     }
                                 }
                                 // When the server returns no rows, nID is still 0 here.
-                                pSincronizacao.Sequencia = nID;
+                                pSincronizacao.Sequencia = Math.Max(pSincronizacao.Sequencia, nID);
                                 pSincronizacao.Salvar("");
                                 Transacao.Commit();
                             }
@@ -634,7 +647,7 @@ namespace PDV.Modelos
                     using (var ConexaoRetaguarda = Conexao.Inicializar(AppInfo.Servidor))
                     {
                         int nIDRetaguarda = 0;
-                        // Column lists are read from the local schema with the ".ID" form. The
+                        // Column lists are read from the local schema without the table prefix. The
                         // server tables are assumed to share these columns.
                         var colunasECF_VendaCabecalho = buscarListaColunasTabela("ecf_venda", AppInfo.Local, false);
                         var colunasECF_VendaDetalhe   = buscarListaColunasTabela("ecf_venda_detalhe", AppInfo.Local, false);
@@ -662,23 +675,20 @@ namespace PDV.Modelos
                                         for (var x = 0; x <= colunas.Length - 1; x++)
                                         {
                                             // The local ID is left out, so the server generates
-                                            // its own key for the header.
-                                            if (colunas[x] == "ID")
+                                            // its own key for the header. CodigoUnicoVenda and
+                                            // VendaSincronizada are set after the loop.
+                                            if (colunas[x] == "ID" || colunas[x] == "CodigoUnicoVenda" || colunas[x] == "VendaSincronizada")
                                             {
                                                 ComandoRetaguarda.CommandText += "";
                                                 continue;
                                             }
-                                            ComandoRetaguarda.CommandText += ", " + colunas[x];
-                                            if (x < colunas.Length - 1)
-                                            {
-                                                ComandoRetaguarda.CommandText += ",";
-                                            }
+                                            ComandoRetaguarda.CommandText += colunas[x] + " = @" + colunas[x] + ",";
                                             var pParametro = ComandoRetaguarda.Parameters.AddWithValue(colunas[x], Atualizar[colunas[x]]);
                                         }
                                         // VendaSincronizada is forced to '1' on the server copy,
-                                        // and CodigoUnicoVenda is bound by name as well as through
+                                        // and CodigoUnicoVenda is bound by name instead of through
                                         // the column loop.
-                                        ComandoRetaguarda.CommandText += String.Format(",CodigoUnicoVenda = @CodigoUnicoVenda, VendaSincronizada = '1';select LAST_INSERT_ID() as ID");
+                                        ComandoRetaguarda.CommandText += String.Format("CodigoUnicoVenda = @CodigoUnicoVenda, VendaSincronizada = '1';select LAST_INSERT_ID() as ID");
                                         ComandoRetaguarda.Parameters.AddWithValue("@CodigoUnicoVenda", Atualizar["CodigoUnicoVenda"]);
 
                                         var necf_venda = ComandoRetaguarda.ExecuteNonQuery();
@@ -708,7 +718,7 @@ namespace PDV.Modelos
                                         var colunas = dividirColunas(colunasECF_VendaDetalhe.Replace("ecf_venda_detalhe.", ""));
                                         for (var x = 0; x <= colunas.Length - 1; x++)
                                         {
-                                            ComandoRetaguarda.CommandText += ", " + colunas[x];
+                                            ComandoRetaguarda.CommandText += colunas[x] + " = @" + colunas[x];
                                             if (x < colunas.Length - 1)
                                             {
                                                 ComandoRetaguarda.CommandText += ",";
@@ -747,7 +757,7 @@ namespace PDV.Modelos
                                         var colunas = dividirColunas(colunasECF_VendaReceber.Replace("ecf_venda_receber.", ""));
                                         for (var x = 0; x <= colunas.Length - 1; x++)
                                         {
-                                            ComandoRetaguarda.CommandText += ", " + colunas[x];
+                                            ComandoRetaguarda.CommandText += colunas[x] + " = @" + colunas[x];
                                             if (x < colunas.Length - 1)
                                             {
                                                 ComandoRetaguarda.CommandText += ",";
