@@ -76,7 +76,7 @@ namespace PDV.Modelos
         public static TributoTipoMovimentacaoSai BuscarPorTributoTipoMovId(int tributoTipoMovId, string uf)
         {
             string sql = @" SELECT " +
-                         "     TributoTipoMovSaiId, UF, CST_ICMS, CST_PIS, CST_COFINS, " +
+                         "     TributoTipoMovId, UF, CST_ICMS, CST_PIS, CST_COFINS, " +
                          "     CST_IPI, AliquotaEstadual, AliquotaInterestadual, ReducaoBC, CFOP, " +
                          "     ModeloDocumento, UUID FROM TributoTipoMovimentacaoSai" +
                          " WHERE TributoTipoMovId = @TributoTipoMovId" +
