@@ -259,7 +259,7 @@ namespace PDV
             txtQuantidade.Properties.BorderStyle = BorderStyles.Office2003;
             txtQuantidade.Properties.EditFormat.FormatType = DevExpress.Utils.FormatType.Numeric;
             txtQuantidade.Properties.Mask.EditMask = "0.000";
-            txtQuantidade.Properties.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.RegEx;
+            txtQuantidade.Properties.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.Numeric;
             txtQuantidade.Properties.Mask.ShowPlaceHolders = false;
             txtQuantidade.Size = new Size(168, 58);
             txtQuantidade.TabIndex = 37;
