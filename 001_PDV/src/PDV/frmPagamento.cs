@@ -266,6 +266,7 @@ namespace PDV
 						// Payments are matched by database ID, because the list passed in may be a
 						// copy.
 						pagamentos.Remove(pagamentos.SingleOrDefault((VendaPag pagamento) => pagamento.ID == vp.ID));
+						valorInformadoTotal -= vp.ValorInformado;
 					}
 					vendaAtual.ValorPago -= totalEstornado;
 					AtualizarTotais();
