@@ -437,6 +437,15 @@ namespace PDV
 					// On failure the sale is reset and the exception rethrown, so callers such as
 					// PesquisarCliente never reach AlterarCliente with a null sale.
 					transction.Rollback();
+					if (this.venda != null)
+					{
+						using (MySqlCommand comm = conn.Connection.CreateCommand())
+						{
+							comm.CommandText = @"DELETE FROM venda WHERE ID = @id";
+							comm.Parameters.AddWithValue("@id", this.venda.ID);
+							comm.ExecuteNonQuery();
+						}
+					}
 					this.venda = null;
 					throw;
 				}

@@ -7,8 +7,8 @@ using Xunit;
 
 namespace PDV.Tests
 {
-    // CS-02: a sale cancelled on the sale screen (F3, confirmed; the gerente holds op_cancelarVenda) is not
-    // reloaded when the screen opens again.
+    // CS-02: a sale cancelled on the sale screen (F3, confirmed; the gerente holds op_cancelarVenda), or one whose
+    // emitter could not start it, is not reloaded when the screen opens again.
     public class CancelarVendaTests : IClassFixture<BancoPdv>
     {
         [Fact]
@@ -42,6 +42,26 @@ namespace PDV.Tests
                 Assert.Null(campoVenda.GetValue(tela));
             using (var cn = Conexao.Inicializar(AppInfo.Local))
                 Assert.Equal("CANCELADO", cn.Connection.ExecuteScalar<string>("SELECT Status FROM venda WHERE ID = @vendaID", new { vendaID }));
+        }
+
+        [Fact]
+        public void VendaQueOEmissorNaoIniciaNaoFicaAberta()
+        {
+            using (var cn = Conexao.Inicializar(AppInfo.Local))
+            {
+                cn.Connection.Execute("INSERT INTO ecf_movimento (Operador, DataAbertura, HoraAbertura, Status) VALUES (2, CURDATE(), '08:00', 'A')");
+                AppInfo.MovimentoID = cn.Connection.ExecuteScalar<int>("SELECT LAST_INSERT_ID()");
+            }
+            AppInfo.Usuario = new Usuario { ID = 2, Nome = "Gerente" };
+            AppInfo.Configuracao = Configuracao.GetConfiguracao();
+            // A terminal with no NFC-e series: the NFC-e emitter refuses to start the sale.
+            AppInfo.Terminal = Terminal.CarregarTerminais()[0];
+            AppInfo.Terminal.NFCeSerie = 0;
+            AppInfo.Emissor = new Emissor.EmissorNFe();
+            using (var tela = new frmPrincipal())
+                Assert.Throws<TargetInvocationException>(() => typeof(frmPrincipal).GetMethod("IniciarVenda", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(tela, null));
+            using (var cn = Conexao.Inicializar(AppInfo.Local))
+                Assert.Equal(0, cn.Connection.ExecuteScalar<int>("SELECT COUNT(*) FROM venda WHERE MovimentoID = @MovimentoID", new { AppInfo.MovimentoID }));
         }
     }
 }
