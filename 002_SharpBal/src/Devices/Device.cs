@@ -30,12 +30,13 @@ namespace SharpBal.Devices
         /// </summary>
         public virtual string LerString(int timeout, int dataCount)
         {
-            // A new timer is created on every call, and earlier timers are not disposed here.
+            // A new timer is created on every call and is stopped and disposed once the wait ends.
             timeoutPeso = new System.Timers.Timer(timeout);
             timeoutPeso.Elapsed += (sender, e) =>
             {
-                _timeout = true;
-                timeoutPeso.Enabled = false;
+                if (sender == timeoutPeso)
+                    _timeout = true;
+                ((System.Timers.Timer)sender).Enabled = false;
             };
 
             timeoutPeso.Start();
@@ -45,6 +46,9 @@ namespace SharpBal.Devices
             while (!_timeout && (dataCount > 0 ? _serial.BytesToRead != dataCount : _serial.BytesToRead == 0))
             {
             }
+
+            timeoutPeso.Stop();
+            timeoutPeso.Dispose();
 
             if (_serial.BytesToRead > 0)
             {

@@ -1,3 +1,4 @@
+using System.Threading;
 using System.Threading.Tasks;
 using SharpBal;
 using SharpBal.Devices.Filizola;
@@ -27,6 +28,10 @@ public class FilizolaTests
             Task.Run(() => { if (par.Escala.ReadByte() == Const.ENQ) par.Escala.Write("\u000201500\u0003"); });
             Assert.Equal(1.5m, balanca.LerPeso());
             Assert.Equal("\u000201500\u0003", balanca.UltimaResposta);
+            // A second reading started within the first one's two seconds waits for its own reply.
+            Thread.Sleep(800);
+            Task.Run(() => { if (par.Escala.ReadByte() == Const.ENQ) { Thread.Sleep(1500); par.Escala.Write("\u000202250\u0003"); } });
+            Assert.Equal(2.25m, balanca.LerPeso());
             balanca.Desativar();
         }
     }
