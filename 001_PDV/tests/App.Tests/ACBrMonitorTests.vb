@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Pdv
 
 ' Fiscal documents through ACBrMonitor (stubs/ACBrMonitor, built beside the program and started by
-' Verificar_ACBR as at the PDV's start): the NFC-e of NFCe_Gerenciador (VB-18), the CF-e SAT of FrmRecebimento (VB-19).
+' Verificar_ACBR as at the PDV's start): the NFC-e of NFCe_Gerenciador, the CF-e SAT of FrmRecebimento.
 <SobAvisos>
 Public Class ACBrMonitorTests
     Shared Sub New()
@@ -53,7 +53,7 @@ Public Class ACBrMonitorTests
         End Using
     End Sub
 
-    ' VB-18: the order gets an authorised NFC-e: key and protocol in fatura and pedidos, DANFE PDF kept.
+    ' The order gets an authorised NFC-e: key and protocol in fatura and pedidos, DANFE PDF kept.
     <Fact>
     Public Sub PedidoRecebeNFCeAutorizada()
         Dim número = NovoPedido()
@@ -78,7 +78,7 @@ Public Class ACBrMonitorTests
         Assert.True(File.Exists(Path.Combine(PastaSistema, "NFC-e", "PDF", chave & "-nfe.pdf")))
     End Sub
 
-    ' VB-19: the SAT device behind ACBrMonitor makes the order's CF-e with the order's payment (a credit card here);
+    ' The SAT device behind ACBrMonitor makes the order's CF-e with the order's payment (a credit card here);
     ' PedidosSAT and the order keep its key, PedidosSAT its number.
     <Fact>
     Public Sub PedidoRecebeCFeSAT()
@@ -115,7 +115,7 @@ Public Class ACBrMonitorTests
         Assert.Equal({"Último Cupom Cancelado Com Sucesso!", "Erro de Comunicação, Verifique Sua Impressora!"}, avisos.Where(Function(a) Not a.StartsWith("Confirma")))
     End Sub
 
-    ' VB-07/VB-19: the explorer on a CF-e made on the PDV: the SAT view finds its XML, F3 and "SAT e-mail" attach its
+    ' The explorer on a CF-e made on the PDV: the SAT view finds its XML, F3 and "SAT e-mail" attach its
     ' PDF, and "Cancelar SAT" cancels it through the SAT module the PDV's start loads.
     <Fact>
     Public Sub CFeDoPDVNoExplorador()

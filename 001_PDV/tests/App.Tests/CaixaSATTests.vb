@@ -45,7 +45,7 @@ Friend Class SobAvisos
     End Sub
 End Class
 
-' VB-19: the Caixa program receives an order (TelaRecebimento -> cGerenciamento_de_Pagamento) and, with the SAT
+' The Caixa program receives an order (TelaRecebimento -> cGerenciamento_de_Pagamento) and, with the SAT
 ' on, classGeraVendaSAT sends its CF-e to the SAT device (stubs/SAT).
 <SobAvisos>
 Public Class CaixaSATTests
@@ -133,7 +133,7 @@ Public Class CaixaSATTests
         Assert.Equal(61.5, CDbl(Executar(ConnectionStringSAT, "select Valor from PedidosSAT where Pedido in (?, ?) and Flag = '0'", CInt(números(0)), CInt(números(1)))))
     End Sub
 
-    ' VB-21, the CF-e button on two received orders of one customer: one CF-e holds the items of both, and its
+    ' The CF-e button on two received orders of one customer: one CF-e holds the items of both, and its
     ' extract, printed, lists them (it warns of each item it prints with no tax catalogued).
     <Fact>
     Public Sub DoisPedidosDoClienteNumCFe()

@@ -12,7 +12,7 @@ Public Class CaixaTelasTests
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
     End Sub
 
-    ' VB-07 (F4): a sale with no customer (cliente 0, "Consumidor") is listed, and a click on it shows its two items;
+    ' F4: a sale with no customer (cliente 0, "Consumidor") is listed, and a click on it shows its two items;
     ' F9 on it (a grouped retira) leaves FrmRecebimento's F7 no CPF of an earlier note.
     <Fact>
     Public Sub ExploradorListaVendaSemClienteEItens()
@@ -43,7 +43,7 @@ Public Class CaixaTelasTests
         End Try
     End Sub
 
-    ' VB-07 (F4), the "Caixa" view: a day's opening, sale and sangria make the cash balance shown under the list.
+    ' F4, the "Caixa" view: a day's opening, sale and sangria make the cash balance shown under the list.
     <Fact>
     Public Sub ResumoDoCaixaDoDia()
         Dim dia = New Date(2001, 2, 3).AddDays(New Random().Next(0, 3000))
@@ -64,7 +64,7 @@ Public Class CaixaTelasTests
         End Try
     End Sub
 
-    ' VB-07 (F4), Delete on an order of the day: its cash entry and its rows go, after the confirmation.
+    ' F4, Delete on an order of the day: its cash entry and its rows go, after the confirmation.
     <Fact>
     Public Sub ExcluirPedidoComSeuCaixa()
         Dim número = CaixaSATTests.NovoPedido()
@@ -87,7 +87,7 @@ Public Class CaixaTelasTests
         Assert.Equal(0, CInt(Executar(ConnectionString, "select count(*) from caixa where documento = ?", número)))
     End Sub
 
-    ' VB-08 (F5): typing part of a name leaves only the customers whose name holds it.
+    ' F5: typing part of a name leaves only the customers whose name holds it.
     <Fact>
     Public Sub ClientesFiltradosPeloNome()
         Dim código = New Random().Next(100000, 999999)
@@ -103,7 +103,7 @@ Public Class CaixaTelasTests
         End Try
     End Sub
 
-    ' VB-08 (F5): sorted by Estado (the SELECT's UF), by Telefone and by Empresa/Nome, the order it opens with; the cantina extract (Extrato) of one opens with his sale.
+    ' F5: sorted by Estado (the SELECT's UF), by Telefone and by Empresa/Nome, the order it opens with; the cantina extract (Extrato) of one opens with his sale.
     <Fact>
     Public Sub ClientesPorEstadoETelefoneEExtrato()
         Dim código = New Random().Next(100000, 999999)
@@ -139,7 +139,7 @@ Public Class CaixaTelasTests
         End Try
     End Sub
 
-    ' VB-09 (F6): a sangria above the day's cash (opening + cash sales - sangrias) is refused; one within it is written.
+    ' F6: a sangria above the day's cash (opening + cash sales - sangrias) is refused; one within it is written.
     <Fact>
     Public Sub SangriaLimitadaAoSaldoDoDia()
         Dim dia = New Date(2001, 2, 3).AddDays(New Random().Next(0, 3000))
@@ -165,7 +165,7 @@ Public Class CaixaTelasTests
         Assert.Equal(30D, CDec(Executar(ConnectionString, "select sum(valor) from caixa where data = ? and dc = 'D' and recebimento = 'Sangria CAFE'", dia)))
     End Sub
 
-    ' VB-15: opening with no amount asks first and writes nothing when not confirmed; 100,00 writes the opening entry.
+    ' Opening with no amount asks first and writes nothing when not confirmed; 100,00 writes the opening entry.
     <Fact>
     Public Sub AberturaDeCaixa()
         CódigoDaEmpresa = 1 : CódigoOperador = New Random().Next(100000, 999999) : WS_Opção = ""
@@ -194,7 +194,7 @@ Public Class CaixaTelasTests
         End Using
     End Sub
 
-    ' VB-12 (F11): a company on its SQL server (TipoBcoDados SQL) starts with the server as the main database and its
+    ' F11: a company on its SQL server (TipoBcoDados SQL) starts with the server as the main database and its
     ' local file as the off-line copy; the day's orders kept there go to the server once; a second run copies nothing.
     <Fact>
     Public Sub MovimentoOffLineTransferidoUmaVez()
@@ -237,7 +237,7 @@ Public Class CaixaTelasTests
         Assert.Equal(1, CInt(Executar(servidor, "select count(*) from pedidos where número = ?", número)))
     End Sub
 
-    ' VB-14: an unknown code is refused; 3 units leave this store's stock and enter the other store's.
+    ' An unknown code is refused; 3 units leave this store's stock and enter the other store's.
     <Fact>
     Public Sub TransferênciaDeEstoqueEntreLojas()
         Dim loja2 = App_Path() & "loja2\emp01.mdb"
@@ -266,7 +266,7 @@ Public Class CaixaTelasTests
         Assert.Equal(3.0, CDbl(Executar(conexãoLoja2, "select entradas from produtos where estoque_codigo = ?", código)))
     End Sub
 
-    ' VB-10 (F7): this machine, the host the shipped estoque.ini names ([Conexao] HostPing), answers the ping;
+    ' F7: this machine, the host the shipped estoque.ini names ([Conexao] HostPing), answers the ping;
     ' a name that does not resolve is no reply (-1).
     <Fact>
     Public Sub LatênciaDoServidor()
@@ -274,7 +274,7 @@ Public Class CaixaTelasTests
         Assert.Equal(-1L, New FrmPrincipal().MedirPing("semservidor.invalid"))
     End Sub
 
-    ' VB-11 (F8): an entry (C) and an exit (D) of the day make the day's balance.
+    ' F8: an entry (C) and an exit (D) of the day make the day's balance.
     <Fact>
     Public Sub LançamentosFazemOSaldoDoDia()
         Using tela As New Lançamentos
@@ -293,7 +293,7 @@ Public Class CaixaTelasTests
         Assert.StartsWith("Saldo do dia R$ ", CType(Padrão("Lançamentos"), Lançamentos).lblSaldo.Text)
     End Sub
 
-    ' VB-13 (F12): the settings screen writes what is changed back to estoque.ini.
+    ' F12: the settings screen writes what is changed back to estoque.ini.
     <Fact>
     Public Sub ConfiguraçãoGravadaNoIni()
         Dim ini = App_Path() & "estoque.ini"
@@ -310,7 +310,7 @@ Public Class CaixaTelasTests
         End Try
     End Sub
 
-    ' VB-21 Config (frmConfigCaixa): "Visualizar pedido", which cGravaDados writes under "VisualizarPedido ", is read back after each save.
+    ' Config (frmConfigCaixa): "Visualizar pedido", which cGravaDados writes under "VisualizarPedido ", is read back after each save.
     <Fact>
     Public Sub ConfigDoCaixaGravadaDuasVezes()
         ArquivoIni = App_Path() & "\estoque.ini"
@@ -330,7 +330,7 @@ Public Class CaixaTelasTests
         End Try
     End Sub
 
-    ' VB-17: an amount typed in "Outros" is counted at once: received and change follow it.
+    ' An amount typed in "Outros" is counted at once: received and change follow it.
     <Fact>
     Public Sub OutrosRecalculaTroco()
         Using tela As New FrmRecebimento

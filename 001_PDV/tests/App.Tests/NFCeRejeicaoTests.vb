@@ -1,7 +1,7 @@
 ﻿Imports System.IO
 Imports Pdv
 
-' VB-18, the rejected NFC-e: NFCe_Gerenciador through ACBrMonitor (stubs/ACBrMonitor, started by Verificar_ACBR).
+' The rejected NFC-e: NFCe_Gerenciador through ACBrMonitor (stubs/ACBrMonitor, started by Verificar_ACBR).
 <SobAvisos>
 Public Class NFCeRejeicaoTests
     Shared Sub New()

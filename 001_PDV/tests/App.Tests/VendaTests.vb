@@ -2,7 +2,7 @@
 Imports System.Windows.Forms
 Imports Pdv
 
-' The sale screen FrmPrincipal (VB-01 to VB-06, VB-16) behind the licence check: its Load, which runs
+' The sale screen FrmPrincipal behind the licence check: its Load, which runs
 ' VerificarLicença (that ends a run without a licence), is not raised; the tests call what Load does
 ' around it (PrepararTela, then IniciarVenda) and type into the screen through its key handlers.
 <SobAvisos>
@@ -68,7 +68,7 @@ Public Class VendaTests
         Return Executar(ConnectionString, "select " & coluna & " from pedidos where número = ? and lançamento = ?", CInt(número), lançamento)
     End Function
 
-    ' VB-01: after the licence check the start takes the company the databases opened, the ini flags and
+    ' After the licence check the start takes the company the databases opened, the ini flags and
     ' the ACBrMonitor handshake, and leaves the terminal free.
     <Fact>
     Public Sub InícioDepoisDaLicença()
@@ -85,7 +85,7 @@ Public Class VendaTests
         tela.Hide()
     End Sub
 
-    ' VB-02: quantity 2 and a code, then a second product by its shortcut, then a discount of 0,50 on
+    ' Quantity 2 and a code, then a second product by its shortcut, then a discount of 0,50 on
     ' the last item (DV, typed in cents in FrmValor): one pedidos row each, the header holds the total.
     <Fact>
     Public Sub VendaPorCódigoAtalhoEDesconto()
@@ -143,7 +143,7 @@ Public Class VendaTests
         tela.Hide()
     End Sub
 
-    ' VB-03: an item deleted, a complement on another, then F10 clears the whole order.
+    ' An item deleted, a complement on another, then F10 clears the whole order.
     <Fact>
     Public Sub ExcluirItemComplementoELimpar()
         UtilizarDescrição = False
@@ -173,7 +173,7 @@ Public Class VendaTests
         tela.Hide()
     End Sub
 
-    ' VB-04: Enter on an empty code ends the sale; FrmTelaReceber takes 20,00 in cash for 9,00: one
+    ' Enter on an empty code ends the sale; FrmTelaReceber takes 20,00 in cash for 9,00: one
     ' caixa row of 9,00, the order received, the screen free for the next sale.
     <Fact>
     Public Sub FinalizarVendaEmDinheiro()
@@ -197,7 +197,7 @@ Public Class VendaTests
         tela.Hide()
     End Sub
 
-    ' VB-04 on a terminal: the sale gets the next comanda number; Enter on an empty code closes it and
+    ' On a terminal: the sale gets the next comanda number; Enter on an empty code closes it and
     ' FrmNúmeroComanda shows the number.
     <Fact>
     Public Sub FecharComandaNoTerminal()
@@ -219,7 +219,7 @@ Public Class VendaTests
         tela.Hide()
     End Sub
 
-    ' VB-05: the product search (F2) opens and finds a product by part of its description; a mouse
+    ' The product search (F2) opens and finds a product by part of its description; a mouse
     ' click on the first row (the current one, which Mono's CellClick meets unselected) selects it,
     ' and the list has no empty new row.
     <Fact>
@@ -240,7 +240,7 @@ Public Class VendaTests
         End Using
     End Sub
 
-    ' VB-05 (F3, Relatórios): "Produtos vendidos no período" totals money as money, as Jet does: 6 x 12,95 is 77,70.
+    ' F3, Relatórios: "Produtos vendidos no período" totals money as money, as Jet does: 6 x 12,95 is 77,70.
     <Fact>
     Public Sub ProdutosVendidosTotalEmDinheiro()
         Dim código = NovoProduto(12.95D)
@@ -254,7 +254,7 @@ Public Class VendaTests
         End Using
     End Sub
 
-    ' VB-06: F3 with the credit check on: a known customer shows the credit left; one whose open
+    ' F3 with the credit check on: a known customer shows the credit left; one whose open
     ' retiras pass the limit gets the warning; an unknown code is refused.
     <Fact>
     Public Sub ClientePorCódigoComLimite()
@@ -285,7 +285,7 @@ Public Class VendaTests
         EscreveIni("PDV", "VerificarLimiteDeCredito", "N")
     End Sub
 
-    ' VB-16: leaving the PDV warns of today's grouped retiras not yet paid.
+    ' Leaving the PDV warns of today's grouped retiras not yet paid.
     <Fact>
     Public Sub EncerrarAvisaRetirasAgrupadas()
         Executar(ConnectionString, "insert into retirada (cliente, pedido, produto, qte, valor, flag, pedidoagrupado, data) values (1, '3', 'X', 1, 5, '0', '55', ?)", Today)

@@ -3,7 +3,7 @@ using Xunit;
 
 namespace PDV.Tests
 {
-    // CS-01: the schema embedded in the PDV and its DbUp scripts give the start what it reads (MariaDB from .ci/run).
+    // The schema embedded in the PDV and its DbUp scripts give the start what it reads (MariaDB from .ci/run).
     public class BancoDeDadosTests : IClassFixture<BancoPdv>
     {
         [Fact]

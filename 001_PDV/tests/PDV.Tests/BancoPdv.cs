@@ -8,7 +8,7 @@ using Xunit;
 namespace PDV.Tests
 {
     /// <summary>
-    /// Schema pdv from the PDV's embedded script and its DbUp scripts, as the start (CS-01) makes it.
+    /// Schema pdv from the PDV's embedded script and its DbUp scripts, as the start makes it.
     /// </summary>
     public class BancoPdv
     {

@@ -7,7 +7,7 @@ using Xunit;
 
 namespace PDV.Tests
 {
-    // CS-02: a sale cancelled on the sale screen (F3, confirmed; the gerente holds op_cancelarVenda), or one whose
+    // A sale cancelled on the sale screen (F3, confirmed; the gerente holds op_cancelarVenda), or one whose
     // emitter could not start it, is not reloaded when the screen opens again.
     public class CancelarVendaTests : IClassFixture<BancoPdv>
     {

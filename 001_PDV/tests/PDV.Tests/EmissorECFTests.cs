@@ -5,7 +5,7 @@ using Xunit;
 
 namespace PDV.Tests
 {
-    // CS-06: a coupon on the fiscal printer stand-in, from the equipment check to its closing (Xvfb).
+    // A coupon on the fiscal printer stand-in, from the equipment check to its closing (Xvfb).
     public class EmissorECFTests : IClassFixture<BancoPdv>
     {
         [Fact]

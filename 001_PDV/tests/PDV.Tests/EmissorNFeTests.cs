@@ -8,7 +8,7 @@ using Xunit;
 
 namespace PDV.Tests
 {
-    // CS-05: the NFC-e EmissorNFe builds is signed with the configured certificate and authorised by the
+    // The NFC-e EmissorNFe builds is signed with the configured certificate and authorised by the
     // SEFAZ stand-in (MariaDB schema pdv with its seed, certificate and printer "PDF" from setup.sh; Xvfb).
     public class EmissorNFeTests : IClassFixture<BancoPdv>
     {

@@ -7,7 +7,7 @@ using Xunit;
 
 namespace PDV.Tests
 {
-    // CS-02: on the sale screen a code and Enter sell the product: vendaitem row, sale totals, grid line.
+    // On the sale screen a code and Enter sell the product: vendaitem row, sale totals, grid line.
     public class FrmPrincipalTests : IClassFixture<BancoPdv>
     {
         [Fact]

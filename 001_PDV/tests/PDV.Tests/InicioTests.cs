@@ -4,7 +4,7 @@ using Xunit;
 
 namespace PDV.Tests
 {
-    // CS-01: a database server that does not answer stops the start with the timeout text Program.Main shows;
+    // A database server that does not answer stops the start with the timeout text Program.Main shows;
     // the settings frmParametros saves (Configuracao.Salvar) are read back at the next start.
     public class InicioTests : IClassFixture<BancoPdv>
     {

@@ -5,7 +5,7 @@ using Xunit;
 
 namespace PDV.Tests
 {
-    // CS-01: frmLogin accepts an operator of usuarios only with the right password; frmAberturaCaixa opens his movement.
+    // frmLogin accepts an operator of usuarios only with the right password; frmAberturaCaixa opens his movement.
     public class LoginAberturaTests : IClassFixture<BancoPdv>
     {
         static void Executar(Form tela, string metodo, params (string Campo, string Texto)[] campos)

@@ -7,7 +7,7 @@ using Xunit;
 
 namespace PDV.Tests
 {
-    // CS-04: closing the register totals the session per payment type (MariaDB from .ci/run, schema pdv).
+    // Closing the register totals the session per payment type (MariaDB from .ci/run, schema pdv).
     public class MovimentoTests : IClassFixture<BancoPdv>
     {
         [Fact]

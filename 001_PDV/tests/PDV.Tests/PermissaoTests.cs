@@ -4,7 +4,7 @@ using Xunit;
 
 namespace PDV.Tests
 {
-    // CS-09: an operator without the permission asks a supervisor (frmAutorizacao); one who lacks it too, or a
+    // An operator without the permission asks a supervisor (frmAutorizacao); one who lacks it too, or a
     // cancelled dialog, refuses; the gerente grants; a user who has it is not asked.
     public class PermissaoTests : IClassFixture<BancoPdv>
     {

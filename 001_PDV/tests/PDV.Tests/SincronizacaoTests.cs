@@ -8,7 +8,7 @@ using Xunit;
 
 namespace PDV.Tests
 {
-    // CS-08: the jobs' dashboard of Program.Main (Hangfire on the hangfire database, Startup at /painel), and the
+    // The jobs' dashboard of Program.Main (Hangfire on the hangfire database, Startup at /painel), and the
     // start-up pulls, which must never stop the start.
     public class SincronizacaoTests : IClassFixture<BancoPdv>
     {

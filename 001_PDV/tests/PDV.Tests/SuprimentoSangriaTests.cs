@@ -7,7 +7,7 @@ using Xunit;
 
 namespace PDV.Tests
 {
-    // CS-04: Suprimento and Sangria typed in frmSuprimentoSangria add to the open movement with their
+    // Suprimento and Sangria typed in frmSuprimentoSangria add to the open movement with their
     // note, and the cash line of the closing counts them; a zero value is refused.
     public class SuprimentoSangriaTests : IClassFixture<BancoPdv>
     {

@@ -6,7 +6,7 @@ using Xunit;
 
 namespace PDV.Tests
 {
-    // CS-07: a card payment approved by the TEF stand-in stays pending until the sale is finished.
+    // A card payment approved by the TEF stand-in stays pending until the sale is finished.
     public class TEFTests
     {
         [Fact]
