@@ -224,11 +224,11 @@ Module CaixaModulo
 
     Public Declare Function GetSystemDirectory Lib "kernel32" Alias _
         "GetSystemDirectoryA" (ByVal lpBuffer As String, _
-        ByVal nSize As Long) As Long
+        ByVal nSize As Integer) As Integer
 
     Public Declare Function GetWindowsDirectory Lib "kernel32" Alias _
         "GetWindowsDirectoryA" (ByVal lpBuffer As String, _
-        ByVal nSize As Long) As Long
+        ByVal nSize As Integer) As Integer
 
     ''' <summary>
     ''' Reads VL_Key under VL_Sec from estoque.ini in the application folder. A missing section or
