@@ -3,7 +3,7 @@ Imports System.Data.OleDb
 Namespace Pdv
 ''' <summary>
 ''' Saves the chosen card network and authorisation code on the caixa row matching lançamento.
-''' ws_erro holds 0 after Load and "1" after Button2.
+''' ws_erro holds 0 after Load and "1" after Button2 or a failed update.
 ''' </summary>
 Public Class Credenciadora
 
@@ -40,6 +40,7 @@ Public Class Credenciadora
             cmd.ExecuteNonQuery()
         Catch ex As Exception
             MsgBox("Erro atualizando caixa. " & Err.Description)
+            ws_erro = "1"
         Finally
             Conexao.Close()
         End Try
