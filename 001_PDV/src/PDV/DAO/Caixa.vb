@@ -291,7 +291,7 @@ Public Class Caixa
 
         ' Must match the test in ConsultarCaixaPorRecebimento. If obs is read when it is not
         ' selected, the lookup fails.
-        If Fu_le_Meuini("PDV", "ListarRetiras", 3).Trim.ToUpper = "N" Then
+        If TipoBcoDados <> "SQL" AndAlso Fu_le_Meuini("PDV", "ListarRetiras", 3).Trim.ToUpper = "N" Then
             If IsDBNull(MyDR("obs")) Then
                 pr.Obs = ""
             Else
