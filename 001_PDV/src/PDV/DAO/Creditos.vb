@@ -14,8 +14,8 @@ Public Class Creditos
         ' consultarCreditoPorRGM returns twice Saldo. The comma becomes a dot so a
         ' culture-formatted 12,50 is sent as '12.50'.
         MySql = " update Creditos set saldo ='" & Saldo.ToString.Replace(",", ".") & "' where a_rgm= " & RGM
-        ' An UPDATE returns no rows, so this yields Nothing on success as well as after an error
-        ' message.
+        ' An UPDATE returns no rows, so this yields Nothing on success; an error is shown and
+        ' then raised to the caller.
         Return Consultar(MySql)
     End Function
     Private Function Consultar(mysql As String)
@@ -39,7 +39,7 @@ Public Class Creditos
 
         Catch ex As Exception
             MsgBox("Erro: " & Err.Description)
-            Return Nothing
+            Throw
         Finally
             ' Return values inside Try are read before this Finally closes the connection.
             If ConexaoSQL.State = ConnectionState.Open Then
@@ -68,7 +68,7 @@ Public Class Creditos
 
         Catch ex As Exception
             MsgBox("Erro: " & Err.Description)
-            Return Nothing
+            Throw
         Finally
             If ConexaoSQL.State = ConnectionState.Open Then
                 ConexaoSQL.Close()
