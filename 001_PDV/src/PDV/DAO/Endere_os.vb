@@ -12,8 +12,8 @@ Public Class Endereços
 
     Private Function Consultar(mysql As String, ParamArray parametros() As Object)
 
-        ' The connection is released only when MyDrEndereço is closed, because CloseConnection
-        ' ties the two together, and this method closes neither.
+        ' The connection is released when MyDrEndereço is closed, because CloseConnection
+        ' ties the two together; both are closed before this method returns.
         ConexaoGarmevio = New OleDbConnection(ConnectionString)
         cmd = New OleDbCommand(mysql, ConexaoGarmevio)
         For Each parametro As Object In parametros
@@ -37,6 +37,9 @@ Public Class Endereços
         Catch ex As Exception
             MsgBox("Erro: " & Err.Description)
             Return Nothing
+        Finally
+            If MyDrEndereço IsNot Nothing Then MyDrEndereço.Close()
+            ConexaoGarmevio.Close()
         End Try
     End Function
 
