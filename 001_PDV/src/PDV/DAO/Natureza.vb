@@ -96,13 +96,13 @@ Public Class Natureza
             End If
         End If
         If IsDBNull(MyDR("BaseCálculoICMS")) Then
-            _natureza.BaseCálculoIcms = CDec("N")
+            _natureza.BaseCálculoIcms = CDec(0)
         Else
             _natureza.BaseCálculoIcms = MyDR("BaseCálculoIcms")
         End If
 
         If IsDBNull(MyDR("BaseCálculoIPI")) Then
-            _natureza.BaseCálculoIPI = CDec("N")
+            _natureza.BaseCálculoIPI = CDec(0)
         Else
             _natureza.BaseCálculoIPI = MyDR("BaseCálculoIPI")
         End If
