@@ -43,7 +43,7 @@ Public Class Retira
             cmd.Connection.Open()
             MyDR = cmd.ExecuteReader(CommandBehavior.CloseConnection)
 
-            If MyDR.Read Then
+            If MyDR.Read AndAlso Not IsDBNull(MyDR("total")) Then
                 Return MyDR("total")
             Else
                 Return 0
