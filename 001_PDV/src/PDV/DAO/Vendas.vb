@@ -19,9 +19,9 @@ Public Class Vendas
     End Function
 
     Public Function consultarListaData(ByVal data As Date)
-        MySql = " select * from vendas where data ='" & data & "'"
+        MySql = " select * from vendas where data >= ? and data < ?"
 
-        Return ConsultarLista(MySql)
+        Return ConsultarLista(MySql, data.Date, data.Date.AddDays(1))
     End Function
     Public Function EcetutarConsulta(ByVal Mysql As String)
         Return Executar(Mysql)
@@ -68,9 +68,12 @@ Public Class Vendas
     End Function
 
 
-    Private Function ConsultarLista(ByVal mysql As String) As List(Of Model.Vendas)
+    Private Function ConsultarLista(ByVal mysql As String, ByVal ParamArray parametros() As Object) As List(Of Model.Vendas)
         ConexaoSQL = New OleDbConnection(ConnectionStringSaldo)
         cmd = New OleDbCommand(mysql, ConexaoSQL)
+        For Each parametro As Object In parametros
+            cmd.Parameters.AddWithValue("?", parametro)
+        Next
         Try
             cmd.Connection.Open()
             MyDR = cmd.ExecuteReader(CommandBehavior.CloseConnection)
