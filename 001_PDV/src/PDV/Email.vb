@@ -53,9 +53,11 @@ Public Class Email
             MsgBox("Erro Durante Envio de Email. " & Err.Description, MsgBoxStyle.Critical)
             ws_erro = 1
         Finally
-
+            Cliente.Dispose()
+            Mailmsg.Dispose()
         End Try
 
+        Return ws_erro = 0
 
     End Function
 
