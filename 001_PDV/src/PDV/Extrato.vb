@@ -53,11 +53,11 @@ Public Class Extrato
 
         Sql = " select a_rgm,pedido,produto,descrição,qtde,convert(decimal(15,2),valor)  As valor ,convert(decimal(15,2),qtde*valor)  As Total ,convert(varchar,data,103) as data "
         ' OleDb binds ? parameters by position, not by name, so the AddWithValue calls below must
-        ' stay in this order. Both date bounds are inclusive.
-        Sql = Sql & " from vendas where data >= ? and data <= ? and a_rgm = ? order by contador asc "
+        ' stay in this order. Both date bounds take in their whole day.
+        Sql = Sql & " from vendas where data >= ? and data < ? and a_rgm = ? order by contador asc "
         da = New OleDb.OleDbDataAdapter(Sql, conexaoCantina)
         da.SelectCommand.Parameters.AddWithValue("?", DataInicial.Value)
-        da.SelectCommand.Parameters.AddWithValue("?", DataFinal.Value)
+        da.SelectCommand.Parameters.AddWithValue("?", DataFinal.Value.Date.AddDays(1))
         da.SelectCommand.Parameters.AddWithValue("?", codcli)
         ds = New DataSet()
         da.Fill(ds, "vendas")
@@ -129,11 +129,11 @@ Public Class Extrato
 
         Sql = " select a_rgm,convert(varchar,data,103) as Data  ,convert(decimal(15,2),credito)  As Credito,convert(varchar,datamov,103) as DataMov "
         ' Credits start from a fixed date, not from DataInicial, so this list ignores the start
-        ' picker. The parameters are bound in order: DataFinal, then codcli.
-        Sql = Sql & "   from creditos where data >='01/01/2024' and data <= ? and a_rgm = ? order by lançamento  "
+        ' picker. The parameters are bound in order: the day after DataFinal, then codcli.
+        Sql = Sql & "   from creditos where data >='01/01/2024' and data < ? and a_rgm = ? order by lançamento  "
 
         da = New OleDb.OleDbDataAdapter(Sql, conexaoCantina)
-        da.SelectCommand.Parameters.AddWithValue("?", DataFinal.Value)
+        da.SelectCommand.Parameters.AddWithValue("?", DataFinal.Value.Date.AddDays(1))
         da.SelectCommand.Parameters.AddWithValue("?", codcli)
         ds = New DataSet()
         da.Fill(ds, "creditos")
@@ -227,6 +227,7 @@ Public Class Extrato
                     ws_Creditos = MyDR("creditos")
                 End If
             End If
+            MyDR.Close()
 
         Catch ex As Exception
             MsgBox("Erro verificando credito on line. " & ex.Message)
@@ -236,6 +237,7 @@ Public Class Extrato
         Try
 
             Sql = " Select   sum(Valor * qtde) as vendas from vendas where a_rgm = ?"
+            If ConexaoCantina IsNot Nothing Then ConexaoCantina.Close()
             ConexaoCantina = New OleDb.OleDbConnection(ConnectionStringSaldo)
             If ConexaoCantina.State = ConnectionState.Closed Then
                 ConexaoCantina.Open()
@@ -252,6 +254,7 @@ Public Class Extrato
                     ws_vendas = MyDR("vendas")
                 End If
             End If
+            MyDR.Close()
 
         Catch ex As Exception
             MsgBox("Erro verificando vendas. " & ex.Message)
