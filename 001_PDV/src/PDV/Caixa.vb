@@ -306,6 +306,7 @@ Public Class Caixa
                 MsgBox("Caixa não inicializado!", MsgBoxStyle.Information, "GARMEVIO")
                 CaixaAberto = False
             End If
+            MyDrVerificar.Close()
         Catch ex As Exception
             MsgBox(Err.Description)
         End Try

@@ -72,7 +72,7 @@ Public Class FrmAberturaDeCaixa
 
         Try
             cmd = New OleDb.OleDbCommand(MySql, Conexao)
-            MyDR = cmd.ExecuteReader(CommandBehavior.CloseConnection)
+            MyDR = cmd.ExecuteReader()
             If MyDR.HasRows Then
 
                 If MyDR.Read Then
@@ -89,6 +89,7 @@ Public Class FrmAberturaDeCaixa
             Else
                 CodigoMax = 1
             End If
+            MyDR.Close()
         Catch ex As Exception
             ' If this read fails, CodigoMax keeps its default of 0, and 0 is the number that gets
             ' written.
@@ -199,7 +200,7 @@ Public Class FrmAberturaDeCaixa
 
         Try
             cmd = New OleDb.OleDbCommand(MySql, Conexao)
-            MyDR = cmd.ExecuteReader(CommandBehavior.CloseConnection)
+            MyDR = cmd.ExecuteReader()
             If MyDR.HasRows Then
 
                 If MyDR.Read Then
@@ -216,6 +217,7 @@ Public Class FrmAberturaDeCaixa
             Else
                 CodigoMax = 1
             End If
+            MyDR.Close()
         Catch ex As Exception
             MsgBox("Erro Durante Leitura da Tabela: " & Err.Description & "", MsgBoxStyle.Critical)
 
@@ -328,6 +330,7 @@ Public Class FrmAberturaDeCaixa
                     txtSaldoinicial.Text = 0
 
                 End If
+                MyDrVerificar.Close()
             Catch ex As Exception
                 ' If this sum fails, the box keeps whatever it held, and the subtraction below
                 ' still runs.
@@ -358,6 +361,7 @@ Public Class FrmAberturaDeCaixa
                         End If
                     End If
                 End If
+                MyDrVerificar.Close()
             Catch ex As Exception
                 MsgBox(Err.Description)
 
