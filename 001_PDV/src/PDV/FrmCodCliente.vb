@@ -78,6 +78,9 @@ Public Class FrmCodCliente
                     MsgBox("Atenção, Erro ao conectar banco de dados Cantina no servidor, Saldo não verificado. " & Err.Description, MsgBoxStyle.Critical)
                     MeuLog.log(String.Format(Now & " - PDV Erro na leitura do saldo cliente: " & ws_codcli & " " & Err.Description), App_Path() & "LOGPDV.dat")
                     Saldo = 0
+                Finally
+                    If MyDR IsNot Nothing AndAlso Not MyDR.IsClosed Then MyDR.Close()
+                    If conexaoCantina IsNot Nothing AndAlso conexaoCantina.State = ConnectionState.Open Then conexaoCantina.Close()
                 End Try
             End If
 
