@@ -53,7 +53,7 @@ Public Class FrmComanda
             End If
             ' The text is converted to a number for this test, so 100 is accepted; on failure the
             ' form stays open for retyping.
-            If TxtComanda.Text > 100 Then
+            If Not IsNumeric(TxtComanda.Text) OrElse CDbl(TxtComanda.Text) > 100 Then
                 MsgBox("Número Inválido.", MsgBoxStyle.Critical)
                 ws_erro = 1
                 Exit Sub
