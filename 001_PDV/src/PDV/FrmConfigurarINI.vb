@@ -271,7 +271,10 @@ Public Class FrmConfigurarINI
         '--------------------------------------
         'grava a data de atualização de produtos para OffLine
         If CheckOffLine.Checked = True Then
+            EscreveIni("pdv", "UtilizarOFFLine", "S")
             EscreveIni("pdv", "DataOFFLine", CStr(DataAtualizaçãoOFFLine.Value))
+        Else
+            EscreveIni("pdv", "UtilizarOFFLine", "N")
         End If
 
 
