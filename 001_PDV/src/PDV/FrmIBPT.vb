@@ -139,6 +139,9 @@ Public Class FrmIBPT
                     End If
                 Catch ex As Exception
                     MsgBox("Erro Verificando Imposto IBPT. " + Err.Description)
+                Finally
+                    If MyDR IsNot Nothing Then MyDR.Close()
+                    ConexaoImposto.Close()
                 End Try
             End If
         Next i
@@ -166,10 +169,12 @@ Public Class FrmIBPT
                 msg += " " + Chr(13) + Chr(10)
             Next
         End If
-        EscreveIni("Produtos", "ValidadeIBPT", Validade)
-        EscreveIni("Produtos", "VersaoIBPT", Versao)
-        EscreveIni("Produtos", "chave", Strchave)
-        EscreveIni("Produtos", "fonte", StrFonte)
+        If atualizados > 0 Then
+            EscreveIni("Produtos", "ValidadeIBPT", Validade)
+            EscreveIni("Produtos", "VersaoIBPT", Versao)
+            EscreveIni("Produtos", "chave", Strchave)
+            EscreveIni("Produtos", "fonte", StrFonte)
+        End If
         ' The report file is only written when there is something to check.
         If Trim(msg) <> "" Then
             MsgBox("Operação Concluída, Valido até: " + Validade + ",foram atualizados " + CStr(atualizados) + " ncm's, Atenção! *** Verificar Inconsistências ***", vbCritical)
