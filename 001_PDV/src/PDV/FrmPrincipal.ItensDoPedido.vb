@@ -54,6 +54,7 @@ Partial Public Class FrmPrincipal
             MsgBox("Erro Durante Abertura de pedidos. " & Err.Description)
             End
         End Try
+        Conexao.Close()
 
         DataGridViewItens.DataSource = ds.Tables("Pedidos")
 
@@ -132,13 +133,13 @@ Partial Public Class FrmPrincipal
                 UltimoValor = FormatNumber(CDbl(DataGridViewItens.Rows(NumeroPedido).Cells("total").Value), 2)
             End If
 
-            ' ws_DescontoTotal is set, not added to, so it ends with the last negative line total
-            ' as a positive value. Example: -5,00 gives 5,00.
+            ' ws_DescontoTotal adds up the negative line totals as a positive value. Example: -5,00
+            ' gives 5,00.
             If CDbl(DataGridViewItens.Rows(NumeroPedido).Cells("total").Value) < 0 Then
                 If TipoBcoDados = "SQL" Then
-                    ws_DescontoTotal = FormatNumber(DataGridViewItens.Rows(NumeroPedido).Cells("total").Value.ToString.Replace(".", ",") * -1, 2)
+                    ws_DescontoTotal = FormatNumber(CDbl(ws_DescontoTotal) + DataGridViewItens.Rows(NumeroPedido).Cells("total").Value.ToString.Replace(".", ",") * -1, 2)
                 Else
-                    ws_DescontoTotal = FormatNumber(CDbl(DataGridViewItens.Rows(NumeroPedido).Cells("total").Value) * -1, 2)
+                    ws_DescontoTotal = FormatNumber(CDbl(ws_DescontoTotal) + CDbl(DataGridViewItens.Rows(NumeroPedido).Cells("total").Value) * -1, 2)
                 End If
             End If
 
