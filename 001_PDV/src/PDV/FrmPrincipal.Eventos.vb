@@ -66,10 +66,10 @@ Partial Public Class FrmPrincipal
 
             ' This new connection serves only the read. cmdTransaction2 keeps the connection and
             ' transaction opened above, so the creditos update still runs inside that transaction.
-            conexaoCantina = New System.Data.OleDb.OleDbConnection(ConnectionStringSaldo)
-            cmd = New System.Data.OleDb.OleDbCommand(MySql, conexaoCantina)
+            Dim conexaoLeitura As New System.Data.OleDb.OleDbConnection(ConnectionStringSaldo)
+            cmd = New System.Data.OleDb.OleDbCommand(MySql, conexaoLeitura)
             cmd.Parameters.AddWithValue("?", ws_codcli)
-            If conexaoCantina.State = 0 Then conexaoCantina.Open()
+            If conexaoLeitura.State = 0 Then conexaoLeitura.Open()
             MyDR = cmd.ExecuteReader(CommandBehavior.CloseConnection)
 
             If MyDR.HasRows Then
@@ -106,10 +106,12 @@ Partial Public Class FrmPrincipal
                 ErroDe_Transacao = True
                 MeuLog.log($"{Now} - PDV Erro ao atualizar limite de crédito {ws_codcli}, pedido: {NúmeroDoPedido} {Err.Description}", App_Path() & "LOGPDV.dat")
             End If
+            MyDR.Close()
         Catch ex As Exception
             MsgBox("Atenção, Erro ao conectar banco de dados Cantina no servidor, Saldo não verificado. " & Err.Description, MsgBoxStyle.Critical)
-            ' This catch does not set ErroDe_Transacao. Saldo becomes 0, so the movimento row
-            ' below records 0 as the previous balance and 0 minus the total as the new one.
+            ' This catch sets ErroDe_Transacao, so the debit in clientes is rolled back as well.
+            ' Saldo becomes 0.
+            ErroDe_Transacao = True
             Saldo = 0
         End Try
 
@@ -142,6 +144,8 @@ Partial Public Class FrmPrincipal
         If ErroDe_Transacao Then
             trans.Rollback()
             MeuLog.log($"{Now} - PDV Erro de Transacao ao atualizar saldo para o cliente {ws_codcli}, pedido: {NúmeroDoPedido}", App_Path() & "LOGPDV.dat")
+            Me.Cursor = Cursors.Default
+            Exit Sub
         Else
             trans.Commit()
         End If
