@@ -445,17 +445,21 @@ Partial Public Class FrmPrincipal
                         End If
                     End If
 
+                    Dim imagemAnterior As Image = PictureBox1.Image
                     If System.IO.File.Exists(PastaSistema + "imagens\" + Produtos.estoque_figura) Then
                         If Dir(PastaSistema + "imagens\" + Produtos.estoque_figura, FileAttribute.Normal) <> "" Then
-                            ' The file stays open while the image is in use (read as a stream, which also takes the Windows path under Mono).
-                            PictureBox1.Image = Image.FromStream(IO.File.OpenRead(PastaSistema + "imagens\" + Produtos.estoque_figura))
+                            ' The file is read whole into memory, so it is not held open (read this way, it also takes the Windows path under Mono).
+                            PictureBox1.Image = Image.FromStream(New IO.MemoryStream(IO.File.ReadAllBytes(PastaSistema + "imagens\" + Produtos.estoque_figura)))
                         End If
                     Else
                         If Dir(PastaSistema + "imagens\logoempresa.jpg", FileAttribute.Normal) <> "" Then
-                            PictureBox1.Image = Image.FromStream(IO.File.OpenRead(PastaSistema + "imagens\logoempresa.jpg"))
+                            PictureBox1.Image = Image.FromStream(New IO.MemoryStream(IO.File.ReadAllBytes(PastaSistema + "imagens\logoempresa.jpg")))
                         Else
                             PictureBox1.Image = Nothing
                         End If
+                    End If
+                    If imagemAnterior IsNot Nothing AndAlso PictureBox1.Image IsNot imagemAnterior Then
+                        imagemAnterior.Dispose()
                     End If
 
                     ' Only the first entry on an order with no number yet calls
