@@ -115,6 +115,11 @@ Partial Public Class FrmRecebimento
             End If
         Catch ex As Exception
             MsgBox("Erro Durante Leitura da Tabela: " & NomeTabela & " " & Err.Description, 16)
+        Finally
+            If mydrcombo IsNot Nothing Then mydrcombo.Close()
+            If Conexao.State = ConnectionState.Open Then
+                Conexao.Close()
+            End If
         End Try
     End Sub
     ''' <summary>
@@ -138,6 +143,11 @@ Partial Public Class FrmRecebimento
             End If
         Catch ex As Exception
             MsgBox("Erro Durante Leitura da Tabela: " & NomeTabela & " " & Err.Description, 16)
+        Finally
+            If mydrcombo IsNot Nothing Then mydrcombo.Close()
+            If Conexao.State = ConnectionState.Open Then
+                Conexao.Close()
+            End If
         End Try
 
     End Sub
@@ -166,16 +176,16 @@ Partial Public Class FrmRecebimento
         ' Key code 38 is Up and 40 is Down. These move between fields without reformatting the
         ' current value.
         If e.KeyCode = "38" Then
-            If TxtOutros.Text.Trim = ""
-                TxtOutros.Text = 0
+            If TxtDinheiro.Text.Trim = ""
+                TxtDinheiro.Text = 0
             End If
 
             recalcularRecebimento()
             TxtOutros.Focus()
         End If
         If e.KeyCode = "40" Then
-            If TxtCheque.Text.Trim = ""
-                TxtCheque.Text = 0
+            If TxtDinheiro.Text.Trim = ""
+                TxtDinheiro.Text = 0
             End If
 
             recalcularRecebimento()
