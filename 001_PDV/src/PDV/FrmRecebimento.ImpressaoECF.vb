@@ -17,7 +17,9 @@ Partial Public Class FrmRecebimento
 
         Cursor = Cursors.WaitCursor
         Button3.Enabled = False
+        Dim Button1Habilitado As Boolean = Button1.Enabled
         Button1.Enabled = False
+        Try
 
         ' Entry 0 is the order header, whose valor is the order total and whose desconto is the
         ' order discount. Items start at index 1, which is why every loop here begins at 1.
@@ -40,6 +42,7 @@ Partial Public Class FrmRecebimento
             ' This records every line whose value times quantity is negative. These lines are
             ' removed below and never sent with VendeItem.
             If ListadePedidos(k).valor * ListadePedidos(k).qte < 0 Then ws_lctoDesconto.Add(k)
+            If ListadePedidos(k).qte < 0 And ListadePedidos(k).valor > 0 Then ws_descontoTroca = ws_descontoTroca + (ListadePedidos(k).valor * (ListadePedidos(k).qte * -1))
             ' A negative item price is accepted only when its description is "DESCONTO". Any other
             ' one aborts before the receipt is opened.
             If ListadePedidos(k).valor < 0 And Not (ListadePedidos(k).Descrição.ToUpper = "DESCONTO") Then
@@ -126,7 +129,10 @@ Partial Public Class FrmRecebimento
             ' when the receipt closes.
             If ListadePedidos(k).valor >= 0 Then
                 Produto = Oprodutos.ConsultarProdutoPorCódigo(ListadePedidos(k).produto)
-                If Produto Is Nothing Then : MsgBox("Produto não encontrado.", vbInformation) : End If
+                If Produto Is Nothing Then
+                    MsgBox("Produto não encontrado.", vbInformation)
+                Else
+                ws_TotItem = ListadePedidos(k).valor * ListadePedidos(k).qte
                 Select Case Mid(Produto.SitTributária, 1, 1)
                     Case 0    '¦ ICMS00 ¦
                         ' All three branches compute the same value, Tributo percent of
@@ -138,6 +144,7 @@ Partial Public Class FrmRecebimento
                         ws_imposto = FormatNumber(Produto.Tributo * ws_TotItem / 100, 2)
                 End Select
                 ws_TotalImposto = ws_TotalImposto + ws_imposto
+                End If
             End If
             If ListadePedidos(k).qte < 0 Then
                 ws_descontoTroca = ws_descontoTroca + (ListadePedidos(k).valor * (ListadePedidos(k).qte * -1))
@@ -376,6 +383,11 @@ Partial Public Class FrmRecebimento
         FrmPrincipal.Focus()
         Button3.Enabled = True
         Cursor = Cursors.Default
+        Finally
+            Button1.Enabled = Button1Habilitado
+            Button3.Enabled = True
+            Cursor = Cursors.Default
+        End Try
 
     End Function
 
