@@ -12,6 +12,7 @@ Partial Public Class FrmRecebimento
     ''' </summary>
     Sub ThreadDeConexaoECFBematech()
         Dim Imagem As New PictureBox
+        Me.Invoke(New MethodInvoker(Sub() Me.Controls.Add(Imagem)))
         Label1.Text = "Iniciando Conexão Com a Impressora Fiscal..."
         retorno = Bematech_FI_AbrePortaSerial
         Label1.Text = "Verificando Impressora..."
