@@ -63,7 +63,7 @@ Public Module Ecf
             Case "CANCELACUPOM"
                 Estado = "estLivre"
                 Return "OK"
-            Case "SUPRIMENTO"
+            Case "SUPRIMENTO", "SANGRIA"
                 If Estado <> "estLivre" Then Return "ERRO: Cupom fiscal aberto (" & Estado & ")"
                 If Num(a(0)) <= 0 Then Return "ERRO: Valor inválido"
                 ProximoCOO()
@@ -71,9 +71,9 @@ Public Module Ecf
                 d.Texto("COMPROVANTE NÃO FISCAL", True, True)
                 d.Texto("COO: " & UltimoCOO().ToString("000000") & "  " & Now.ToString("dd/MM/yyyy HH:mm:ss"), True)
                 d.Traco()
-                d.Par("SUPRIMENTO", Dec(Num(a(0))), True)
+                d.Par(Metodo, Dec(Num(a(0))), True)
                 If a.Length > 1 Then d.Texto(String.Join(",", a.Skip(1)))
-                d.Imprimir(Impressora(), 1, "Suprimento")
+                d.Imprimir(Impressora(), 1, StrConv(Metodo, VbStrConv.ProperCase))
                 Return "OK"
         End Select
         Return "ERRO: Comando não reconhecido: ECF." & Metodo

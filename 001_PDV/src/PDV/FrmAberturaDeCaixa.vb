@@ -182,6 +182,7 @@ Public Class FrmAberturaDeCaixa
     Private Sub txtSaldoinicial_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtSaldoinicial.KeyPress
 
         SoNumeros(Asc(e.KeyChar))
+        If Not Char.IsDigit(e.KeyChar) AndAlso Not Char.IsControl(e.KeyChar) AndAlso e.KeyChar <> ","c AndAlso e.KeyChar <> "."c Then e.Handled = True
 
     End Sub
     ''' <summary>

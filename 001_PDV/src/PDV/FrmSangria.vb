@@ -6,6 +6,7 @@ Namespace Pdv
 Public Class FrmSangria
     Public oEmpresa As New Pdv.BLL.Empresa
     Public Empresa As New Pdv.Model.Empresa
+    Private SangriaGravada As Boolean
     Private Sub TextBox1_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles txtSaldoInicial.KeyDown
         If e.KeyCode = Keys.Escape Then
             ValidaSenha = False
@@ -15,6 +16,7 @@ Public Class FrmSangria
     End Sub
     Private Sub SaldoInicial()
         Dim MyxRST As Integer
+        SangriaGravada = False
         CaixaModulo.log(Now & " Inserindo sangria ", App_Path() & "LOGPDV.dat")
         Conexao = New OleDbConnection(ConnectionString)
         If Conexao.State = ConnectionState.Closed Then Conexao.Open()
@@ -37,6 +39,8 @@ Public Class FrmSangria
             End If
         Catch ex As Exception
             MsgBox("Erro Durante Leitura da Tabela: " + Err.Description & "", MsgBoxStyle.Critical)
+            Conexao.Close()
+            Exit Sub
         End Try
         If txtSaldoInicial.Text = "" Then txtSaldoInicial.Text = 0
         If TipoBcoDados = "SQL" Then
@@ -56,6 +60,7 @@ Public Class FrmSangria
             cmd.Parameters.AddWithValue("@Recebimento", "Sangria " & txtDescrição.Text.Trim)
             cmd.Parameters.AddWithValue("@obs", txtDescrição.Text.Trim)
             cmd.ExecuteNonQuery()
+            SangriaGravada = True
             MsgBox("Operação concluída.", vbInformation)
             CaixaModulo.log(Now & " Sangria : " & txtSaldoInicial.Text, App_Path() & "LOGPDV.dat")
         Catch ex As Exception
@@ -73,6 +78,7 @@ Public Class FrmSangria
     End Sub
     Private Sub txtSaldoinicial_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs) Handles txtSaldoInicial.KeyPress
         SoNumeros(Asc(e.KeyChar))
+        If Not Char.IsDigit(e.KeyChar) AndAlso Not Char.IsControl(e.KeyChar) AndAlso e.KeyChar <> ","c AndAlso e.KeyChar <> "."c Then e.Handled = True
     End Sub
 
     Private Sub txtDescrição_TextChanged(sender As System.Object, e As System.EventArgs) Handles txtDescrição.TextChanged
@@ -122,6 +128,7 @@ Public Class FrmSangria
             Else
                 SaldoCaixa = 0
             End If
+            MyDR.Close()
         Catch ex As Exception
             MsgBox("Erro Durante Leitura da Tabela: " + Err.Description & "", MsgBoxStyle.Critical)
         End Try
@@ -132,6 +139,7 @@ Public Class FrmSangria
             MySql = " select sum(valor) as saldo from caixa where ucase(recebimento) like '%SALDO%'  and  data =#" & ConverteData(Mid(txtData.Value, 1, 10)) & "#"
         End If
         Try
+            If Conexao.State = ConnectionState.Closed Then Conexao.Open()
             cmd = New OleDbCommand(MySql, Conexao)
             MyDR = cmd.ExecuteReader(CommandBehavior.CloseConnection)
             If MyDR.HasRows = True Then
@@ -141,6 +149,7 @@ Public Class FrmSangria
                     End If
                 End If
             End If
+            MyDR.Close()
         Catch ex As Exception
             MsgBox("Erro Durante Leitura da Tabela: " + Err.Description & "", MsgBoxStyle.Critical)
         End Try
@@ -151,6 +160,7 @@ Public Class FrmSangria
             MySql = " select sum(valor) as saldo from caixa where ucase(recebimento) like '%SANGRIA%'  and  data =#" & ConverteData(Mid(txtData.Value, 1, 10)) & "#"
         End If
         Try
+            If Conexao.State = ConnectionState.Closed Then Conexao.Open()
             cmd = New OleDbCommand(MySql, Conexao)
             MyDR = cmd.ExecuteReader(CommandBehavior.CloseConnection)
             If MyDR.HasRows = True Then
@@ -160,8 +170,10 @@ Public Class FrmSangria
                     End If
                 End If
             End If
+            MyDR.Close()
         Catch ex As Exception
             MsgBox("Erro Durante Leitura da Tabela: " + Err.Description & "", MsgBoxStyle.Critical)
+            Exit Sub
         End Try
         If SaldoCaixa < txtSaldoInicial.Text Then
             MsgBox("Saldo de caixa: " & FormatNumber(SaldoCaixa, 2) & " é insuficiente para Sangria de " & txtSaldoInicial.Text, MsgBoxStyle.Critical)
@@ -171,13 +183,14 @@ Public Class FrmSangria
         If Resp = vbNo Then Exit Sub
         txtDescrição.Text = txtDescrição.Text.ToUpper.Replace("DINHEIRO", "DINH.")
         SaldoInicial()
+        If Not SangriaGravada Then Exit Sub
         Caixa.VerificarAberturaCaixa()
         If txtSaldoInicial.Text > 0 Then
             If Trim(Fu_le_Meuini("PDV", "ImprimirECFACBR", 10)) = "S" Then
                 ws_ok = False
                 ws_função = "Status"
                 LimparLog.logEvento(PathSaiNfe)
-                MeuLog.log("ECF.Suprimento(" & FormatNumber(txtSaldoInicial.Text, 2).Replace(",", ".") & "," & txtDescrição.Text.Trim & ")", PathEntNfe)
+                MeuLog.log("ECF.Sangria(" & FormatNumber(txtSaldoInicial.Text, 2).Replace(",", ".") & "," & txtDescrição.Text.Trim & ")", PathEntNfe)
                 Do While Dir(PathSaiNfe) = ""
                     System.Threading.Thread.Sleep(1000)
                 Loop
