@@ -9,12 +9,12 @@ Public Class FrmSenha
 
         If e.KeyCode = Keys.Enter Then
 
-            Dim net As String = "MASTER"
+            Dim net As String = ""
             If Fu_le_Meuini("PDV", "SenhaMaster", 50).Trim <> "" Then
                 net = Fu_le_Meuini("PDV", "SenhaMaster", 50).Trim
             End If
 
-            If txtSenha.Text.Trim <> net Then
+            If net = "" OrElse txtSenha.Text.Trim <> net Then
                 MsgBox("Senha não confere.", MsgBoxStyle.Critical)
                 ValidaSenha = False
                 txtSenha.Text = ""

@@ -1,7 +1,7 @@
 Namespace Pdv
 ''' <summary>
 ''' Password before the Caixa program's settings (Config button of Caixa).
-''' The password is [PDV]SenhaMaster, "MASTER" when the ini has none, as in FrmSenha.
+''' The password is [PDV]SenhaMaster; with none in the ini, no password opens them, as in FrmSenha.
 ''' </summary>
 Public Class SenhaConfigCaixa
 
@@ -12,11 +12,11 @@ Public Class SenhaConfigCaixa
         End If
 
         If e.KeyCode = Keys.Enter Then
-            Dim Senha As String = "MASTER"
+            Dim Senha As String = ""
             If Fu_le_Meuini("PDV", "SenhaMaster", 50).Trim <> "" Then
                 Senha = Fu_le_Meuini("PDV", "SenhaMaster", 50).Trim
             End If
-            If txtSenha.Text.Trim = Senha Then
+            If Senha <> "" AndAlso txtSenha.Text.Trim = Senha Then
                 txtSenha.Text = ""
                 Me.Close()
                 frmConfigCaixa.ShowDialog()
