@@ -10,11 +10,11 @@ Public Class FrmSenhaADM
         End If
         If e.KeyCode = Keys.Enter Then
             If Fu_le_Meuini("PDV", "PermitirExcluirPedidos", 3).Trim.ToUpper = "N" Then
-                wsSenha = "MASTER"
+                wsSenha = ""
                 If Fu_le_Meuini("PDV", "SenhaMaster", 50).Trim <> "" Then
                     wsSenha = Fu_le_Meuini("PDV", "SenhaMaster", 50).Trim
                 End If
-                If TxtSenha.Text.Trim <> wsSenha Then
+                If wsSenha = "" OrElse TxtSenha.Text.Trim <> wsSenha Then
                     MsgBox("Senha não confere.", MsgBoxStyle.Critical)
                     ValidaSenha = False
                     TxtSenha.Text = ""
