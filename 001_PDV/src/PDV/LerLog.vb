@@ -26,6 +26,7 @@ Public Class LerLog
         If File.Exists(nomearquivo) Then
 
             ler = New StreamReader(nomearquivo)
+            Try
 
             'Este loop irá ler todas as linhas no arquivo
             Do While Not ler.EndOfStream
@@ -76,12 +77,12 @@ Public Class LerLog
                 End If
 
                 ' Lines are skipped until one contains "OK" or "ERRO". Reading the last line of
-                ' the file ends the sub before that line is examined.
+                ' the file ends the sub unless that line contains "ERRO".
                 If ws_função = "CriarEnviarCFe" Then
 
                         Do
                             x = ler.ReadLine()
-                            If ler.EndOfStream = True Then
+                            If ler.EndOfStream = True AndAlso Not x.Contains("ERRO") Then
                                 ler.Close()
                                 Exit Sub
                             End If
@@ -165,7 +166,7 @@ Public Class LerLog
 
                     Do
                         x = ler.ReadLine()
-                        If ler.EndOfStream = True Then
+                        If ler.EndOfStream = True AndAlso Not x.Contains("ERRO") Then
                             ler.Close()
                             Exit Sub
                         End If
@@ -522,6 +523,9 @@ Public Class LerLog
             ler.Close()
 
             Exit Sub
+            Finally
+                ler.Close()
+            End Try
         End If
 
         MessageBox.Show("Arquivo não existe")
