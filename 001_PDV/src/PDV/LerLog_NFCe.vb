@@ -13,7 +13,7 @@ Public Class LerLog_NFCe
         Xmotivo = ""
         If System.IO.File.Exists(nomearquivo) Then
             ' An empty file skips the loop, so nothing except Xmotivo changes.
-            Dim objReader As New System.IO.StreamReader(nomearquivo)
+            Using objReader As New System.IO.StreamReader(nomearquivo)
             Dim line As String
             ' Most branches read to the end and return. The single-line branches (Certificado,
             ' CNPJ, GerarPDF, Ativo, SetVersao, FormaEmissao, and Encerrar without OK) fall
@@ -46,7 +46,7 @@ Public Class LerLog_NFCe
                         ' and keeps the three-digit code, e.g. "CStat=100" gives "100".
                         If InStr(line, "CStat") Then Status = Mid(line, 7, 3)
                         If InStr(line.ToUpper, "DESCRICAO") Then Xmotivo = Mid(line, 11, Len(line))
-                        If InStr(line, "Protocolo") Then Protocolo = Mid(line, 7, Len(line))
+                        If InStr(line, "Protocolo") Then Protocolo = Mid(line, 11, Len(line))
                         ' Skips "Recibo=" (7 characters) and keeps 14 characters.
                         If InStr(line, "Recibo") Then Recibo = Mid(line, 8, 14)
                     Loop Until objReader.EndOfStream
@@ -416,10 +416,10 @@ Public Class LerLog_NFCe
                                 If InStr(line.ToUpper, "[NFE" & Val(Mid(ws_nota, 3, 6)) & "]") Then
                                     ' Discards the line right after the section header.
                                     line = objReader.ReadLine
+                                    ws_erro = 0
                                     Do
-                                        ' ws_erro is cleared on every line and set only by a CStat
+                                        ' ws_erro is cleared once before this loop and set only by a CStat
                                         ' other than 100. Only 100 sets Autorizado.
-                                        ws_erro = 0
                                         line = objReader.ReadLine
                                         If objReader.EndOfStream Then
                                             objReader.Close()
@@ -456,8 +456,8 @@ Public Class LerLog_NFCe
                         Loop
                         ' This loop ends only at end of stream. Because that check comes before
                         ' parsing, the final line is not parsed.
+                        ws_erro = 0
                         Do
-                            ws_erro = 0
                             line = objReader.ReadLine
                             If objReader.EndOfStream Then
                                 objReader.Close()
@@ -634,6 +634,7 @@ Public Class LerLog_NFCe
             Loop
             objReader.Close()
             Exit Sub
+            End Using
 
         Else
             ' Only a message is shown. Results other than Xmotivo keep their previous values.
