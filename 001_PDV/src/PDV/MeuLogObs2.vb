@@ -1,8 +1,6 @@
 Namespace Pdv
 Public Class MeuLogObs2
 
-    Private Const Defaultlogfile As String = ""
-
     Public Shared Sub log(ByVal msg As String, ByVal nomearquivo As String)
         Try
             Dim sw As IO.StreamWriter
@@ -16,7 +14,7 @@ Public Class MeuLogObs2
                 sw = IO.File.CreateText(nomearquivo)
             Else
 
-                sw = IO.File.AppendText(Defaultlogfile)
+                sw = IO.File.AppendText(CaixaModulo.App_Path() & "Pedidositelog.dat")
             End If
 
             sw.WriteLine(msg)
