@@ -145,7 +145,7 @@ Partial Public Class NFCe_Gerenciador
             ' The two-hour shift applies only when Horasaida is also S; otherwise Saida is the
             ' current time.
             If CaixaModulo.Fu_le_Meuini("NotaFiscal", "AtrasarDuasHorasNaSaida", 3).Trim.ToUpper = "S" Then '-------------------   NO GOVERNO FEDERAL HORÁRIO DE BRASILIA
-                ws_linha = ws_linha & "Saida=" & Today & " " & TimeOfDay.AddHours(-2) & vbCrLf
+                ws_linha = ws_linha & "Saida=" & Now.AddHours(-2) & vbCrLf
             Else
                 ws_linha = ws_linha & "Saida=" & Today & " " & TimeOfDay & vbCrLf
             End If
@@ -155,6 +155,7 @@ Partial Public Class NFCe_Gerenciador
         ws_linha = ws_linha & "tpNF=" & tipo & vbCrLf
         ws_linha = ws_linha & "idDest=" & IdDest & vbCrLf
 
+        ws_finnfe = 1
         ws_linha = ws_linha & "finNFe=" & ws_finnfe & vbCrLf
         ws_linha = ws_linha & "indFinal=" & IndFinal & vbCrLf
         ' In contingency the emission type is 9, with a fixed justification and the start time
@@ -180,8 +181,10 @@ Partial Public Class NFCe_Gerenciador
         ws_linha = ws_linha & "procEmi=0" & vbCrLf
         ws_linha = ws_linha & "verProc=" & ws_verProc & vbCrLf
 
-        ws_linha = ws_linha & "dhCont=0" & vbCrLf
-        ws_linha = ws_linha & "xJust=" & vbCrLf
+        If Contingencia = False Then
+            ws_linha = ws_linha & "dhCont=0" & vbCrLf
+            ws_linha = ws_linha & "xJust=" & vbCrLf
+        End If
 
 
         If UCase(Trim(CaixaModulo.Fu_le_Meuini("notafiscal", "Homologacao", 3))) = "S" Then
@@ -299,9 +302,8 @@ Partial Public Class NFCe_Gerenciador
             ws_linha = ws_linha & "cPais = " + Endereço.CodMunicípio & vbCrLf
             ws_linha = ws_linha & "xPais = " + Endereço.Complemento & vbCrLf
         Else
-            ' Domestic customers always get this municipality code; only the city name comes from
-            ' the address.
-            ws_linha = ws_linha & "cMun =3550308" & vbCrLf
+            ' Domestic customers get the municipality code and the city name from the address.
+            ws_linha = ws_linha & "cMun =" & Trim(Endereço.CodMunicípio) & vbCrLf
             ws_linha = ws_linha & "xMun=" & Mid(Trim(SubstituiAcentos(Endereço.Cidade)), 1, 60) & vbCrLf
             ws_linha = ws_linha & "UF=" & UCase(Trim(Endereço.Estado)) & vbCrLf
             ws_linha = ws_linha & "CEP =" & PdvModulo.RetornaNúmero(Trim(Endereço.CEP)) & vbCrLf
@@ -471,9 +473,9 @@ Partial Public Class NFCe_Gerenciador
                 Cod_Prod = Produto.estoque_CodBarras
             End If
 
-            ' This blanks only the product record in memory; the CEST line below takes the item's
-            ' own CEST.
-            If UCase(Trim(CaixaModulo.Fu_le_Meuini("NotaFiscal", "cest", 3))) = "N" Then Produto.Cest = ""
+            ' This blanks the product record and the item's CEST in memory; the CEST line below
+            ' takes the item's own CEST.
+            If UCase(Trim(CaixaModulo.Fu_le_Meuini("NotaFiscal", "cest", 3))) = "N" Then Produto.Cest = "" : ListaItensNota.Item(ws_l).CEST = ""
 
             ' Every per-item section uses the same three-digit suffix (index 0 gives 001), so the
             ' Produto, ICMS, IPI, PIS, COFINS and IBSCBS sections of one item match. Past 999
@@ -588,7 +590,7 @@ Partial Public Class NFCe_Gerenciador
                     End If
                     '---------------------------
                 Case "202"
-                    ws_TotalBcIcms = ws_TotalBcIcms + (ListaItensNota.Item(ws_l).ValorIcmsSubst)
+                    ws_TotalBcIcms = ws_TotalBcIcms + (ListaItensNota.Item(ws_l).BaseIcmsSubst)
 
                 Case "203"
                     ws_TotalBcIcms = ws_TotalBcIcms + (ListaItensNota.Item(ws_l).BaseIcmsSubst)
@@ -882,6 +884,7 @@ Partial Public Class NFCe_Gerenciador
 
         Next
 
+        If Fatura.TotalNota = 0 Then Fatura.TotalNota = Fatura.TotalProdutos
         ws_linha = ws_linha & "[total]" & vbCrLf
 
         ' Totals come from the invoice record, not from sums of the item lines. The ICMS base is
@@ -1119,22 +1122,18 @@ Partial Public Class NFCe_Gerenciador
             ws_linha = ws_linha & "fone = 1100000000" & vbCrLf
         End If
 
-        ' This runs after vNF has already been written, so it changes only the in-memory invoice,
-        ' not the file.
-        If Fatura.TotalNota = 0 Then Fatura.TotalNota = Fatura.TotalProdutos
-
         ws_TotalNota = 0
         ws_TotalDoIcmsParaExp = ws_TotalDoIcmsParaExp + ws_calcbasedeICMS
         i = i + 1
 
-        ' The file goes to App_Path\NFE\<number>.txt. A write failure only shows a message;
-        ' ws_erro is reset to 0 in every case.
+        ' The file goes to App_Path\NFE\<number>.txt. A write failure shows a message and leaves
+        ' ws_erro at 1.
         Try
+            ws_erro = 0
             LogSefaz.log(ws_linha, CaixaModulo.App_Path() & "\NFE\" & Trim(NúmeroDaNota) & ".txt")
         Catch ex As Exception
             MsgBox("Erro Gerando Arquivo Txt. " & Err.Description)
-        Finally
-            ws_erro = 0
+            ws_erro = 1
 
         End Try
 
