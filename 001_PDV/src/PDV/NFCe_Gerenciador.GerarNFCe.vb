@@ -96,6 +96,7 @@ Partial Public Class NFCe_Gerenciador
             cmd.ExecuteNonQuery()
         Catch ex As Exception
             MsgBox("Erro Limpando fatura. " & Err.Description)
+            Exit Sub
         Finally
             If Conexao.State = ConnectionState.Open Then Conexao.Close()
         End Try
@@ -121,6 +122,7 @@ Partial Public Class NFCe_Gerenciador
             cmd.ExecuteNonQuery()
         Catch ex As Exception
             MsgBox("Erro Limpando Itens da Nota. " & Err.Description)
+            Exit Sub
         Finally
             If Conexao.State = ConnectionState.Open Then Conexao.Close()
         End Try
@@ -187,6 +189,7 @@ Partial Public Class NFCe_Gerenciador
             End If
 
             Dim teste As String = Mid(Produto.SitTributária, 1, 1)
+            Ws_impostoIBPT = 0
 
             Select Case teste
                 Case "0", "3", "4", "5"
@@ -270,7 +273,7 @@ Partial Public Class NFCe_Gerenciador
                     Else
                         BaseIcms = 0
                         VrIcms = 0
-                        ws_TotalICMS = 0
+                        ws_TotalICMS = ws_TotalICMS + VrIcms
                     End If
                 Else
                     BaseIcms = 0
@@ -304,13 +307,13 @@ Partial Public Class NFCe_Gerenciador
             End If
 
             If Produto.IBS_CST.Trim = "" Then
-                Produto.IBS_CST = "000"
+                IBS_CST = "000"
             Else
                 IBS_CST = Produto.IBS_CST
             End If
 
             If Produto.IBS_cClassTrib.Trim = "" Then
-                Produto.IBS_cClassTrib = "000001"
+                IBScClassTrib = "000001"
             Else
                 IBScClassTrib = Produto.IBS_cClassTrib
             End If
@@ -569,6 +572,7 @@ Partial Public Class NFCe_Gerenciador
                 Me.Show()
             Catch ex As Exception
                 MsgBox("Erro Inserindo Itens da Nota: " & Err.Description)
+                Exit Sub
             Finally
                 If Conexao.State = ConnectionState.Open Then Conexao.Close()
             End Try
@@ -671,6 +675,8 @@ Partial Public Class NFCe_Gerenciador
         Catch ex As Exception
             MsgBox("Erro durante atualização do número da nota em pedidos: " & Err.Description)
             ws_erro = 1
+        Finally
+            If Conexao.State = ConnectionState.Open Then Conexao.Close()
         End Try
 
 
