@@ -55,8 +55,11 @@ Partial Public Class NFCe_Gerenciador
             Else
                 MsgBox("Erro Durante Leitura da Tabela Fatura.", vbCritical)
             End If
+            MyDR.Close()
         Catch ex As Exception
             MsgBox("Erro Durante Leitura da Tabela Fatura: " & Err.Description, vbCritical)
+        Finally
+            Conexao.Close()
         End Try
 
 
@@ -73,7 +76,7 @@ Partial Public Class NFCe_Gerenciador
         Contador = 0
         txtMensagens.Text = txtMensagens.Text + " - Imprimindo Danfe..." & vbCrLf
         LimparLog2.log(PathSaiNfe)
-        MeuLog.log("NFE.ImprimirDanfe(" & Fu_le_Meuini("NotaFiscal", "PathAcBrNfeMonitor", 200).Trim & "\RespostasDanfe\Autorizadas\" & chave & "-nfe.xml", PathEntNfe)
+        MeuLog.log("NFE.ImprimirDanfe(" & Fu_le_Meuini("NotaFiscal", "PathAcBrNfeMonitor", 200).Trim & "\RespostasDanfe\Autorizadas\" & chave & "-nfe.xml)", PathEntNfe)
         'esperar criar
         While Dir(PathSaiNfe) = ""
             Threading.Thread.Sleep(1000)
@@ -139,7 +142,7 @@ Partial Public Class NFCe_Gerenciador
         ' successful.
         ws_ok = False
         LimparLog2.logEvento(PathSaiNfe)
-        MeuLog.log("NFE.AssinarNfe(" & PathLogs & "\" & ws_chave & "-nfe.xml", PathEntNfe)
+        MeuLog.log("NFE.AssinarNfe(" & PathLogs & "\" & ws_chave & "-nfe.xml)", PathEntNfe)
         'esperar criar
         While Dir(PathSaiNfe) = ""
             System.Threading.Thread.Sleep(1000)
@@ -160,7 +163,7 @@ Partial Public Class NFCe_Gerenciador
         txtMensagens.Text = txtMensagens.Text + " - Validando XML.." & vbCrLf
         ws_ok = False
         LimparLog2.logEvento(PathSaiNfe)
-        MeuLog.log("NFE.ValidarNfe(" & PathLogs & "\" & ws_chave & "-nfe.xml", PathEntNfe)
+        MeuLog.log("NFE.ValidarNfe(" & PathLogs & "\" & ws_chave & "-nfe.xml)", PathEntNfe)
         While Dir(PathSaiNfe) = ""
             System.Threading.Thread.Sleep(1000)
         End While
@@ -271,6 +274,7 @@ Partial Public Class NFCe_Gerenciador
             ' updates or printing.
             Dim MeuEmail As New Email
             MeuEmail.EnviaEmail("suporte@empresa.example", Empresa.Fantasia & " - NFC-e com erro", "NFC-e " & Fatura.Número & " com erro: <br><br>" & vbCrLf & vbCrLf & Xmotivo, "", "", "")
+            Conexao.Close()
             Exit Sub
         End If
         If ws_ok Then
