@@ -31,8 +31,8 @@ Partial Public Class NFCe_Gerenciador
         ' The response file is cleared before each command so the wait loop below cannot pick up
         ' an answer left by an earlier command.
         LimparLog2.logEvento(PathSaiNfe)
-        ' "S" prints the simplified receipt on the configured printer; any other value asks for
-        ' the PDF instead.
+        ' Both modes ask for the PDF here; the receipt itself is printed further below, only when
+        ' the ImprimirDanfe setting allows it.
         If Fu_le_Meuini("NotaFiscal", "ImprimirDanfeSimplificado", 3).Trim.ToUpper = "S" Then
             Dim impcupom As String = Fu_le_Meuini("NotaFiscal", "ImpressoraCupom", 300).Trim
 
@@ -43,7 +43,7 @@ Partial Public Class NFCe_Gerenciador
                 cupomvias = CInt(Val(Fu_le_Meuini("NotaFiscal", "cupomvias", 10).Trim))
             End If
 
-            MeuLog.log("NFE.ImprimirDanfe(" & PdvModulo.NomeArquivo & "," & impcupom & "," & cupomvias & ",,,,,1)", PathEntNfe)
+            MeuLog.log("NFE.ImprimirDanfepdf(" & PdvModulo.NomeArquivo & ")", PathEntNfe)
         Else
             MeuLog.log("NFE.ImprimirDanfepdf(" & PdvModulo.NomeArquivo & ")", PathEntNfe)
         End If
@@ -98,7 +98,7 @@ Partial Public Class NFCe_Gerenciador
 
                 MeuLog.log("NFE.ImprimirDanfe(" & PathResposta & "\" & ws_chave & "-nfe.xml," & impcupom & "," & cupomvias & ",,,,,1)", PathEntNfe)
             Else
-                MeuLog.log("NFE.ImprimirDanfe(" & PathResposta & "\" & ws_chave & "-nfe.xml", PathEntNfe)
+                MeuLog.log("NFE.ImprimirDanfe(" & PathResposta & "\" & ws_chave & "-nfe.xml)", PathEntNfe)
             End If
 
             Thread.Sleep(2000)
