@@ -53,15 +53,21 @@ Module PdvModulo
     ''' <summary>
     ''' EAN-13 check. The first 12 digits are weighted 1,3,1,3… and the check digit is what brings
     ''' the sum up to the next multiple of ten. Returns the text "True" or "False", which callers
-    ''' use as a Boolean. Each of the first 12 characters must be a digit, or the multiplications
-    ''' throw.
+    ''' use as a Boolean. A 12-digit code is checked with a leading 0, and a 14-digit one weighs its
+    ''' first digit 3 and checks the other 13. Each of the first 12 characters must be a digit, or
+    ''' the multiplications throw.
     ''' </summary>
     Function Ean13(ByVal NUM As String) As String
 
 
         Dim C1 As Integer
+        If NUM.Length = 12 Then NUM = "0" & NUM
+        If NUM.Length = 14 Then
+            C1 = Mid(NUM, 1, 1) * 3
+            NUM = Mid(NUM, 2)
+        End If
 
-        C1 = (Mid(NUM, 1, 1) * 1)
+        C1 = (Mid(NUM, 1, 1) * 1) + C1
         C1 = (Mid(NUM, 2, 1) * 3) + C1
         C1 = (Mid(NUM, 3, 1) * 1) + C1
         C1 = (Mid(NUM, 4, 1) * 3) + C1
@@ -79,7 +85,7 @@ Module PdvModulo
         ' Counts down in tens from 300 until the gap to C1 is 10 or less; a gap of exactly 10
         ' means the sum is already a multiple of ten, so the digit is 0. Example: 590123412345
         ' weighs to 83, and 90 − 83 = 7, so 5901234123457 passes. Twelve weighted digits never
-        ' exceed 216, so starting at 300 always leaves room.
+        ' exceed 216 (243 with a 14-digit code's first digit), so starting at 300 always leaves room.
         For C2 = 300 To 10 Step -10
 
             '----------- Se o resultado for 10, será 0
@@ -423,10 +429,10 @@ Module PdvModulo
     Public ConnectionStringOFF As String = "Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & PastaSistema & NomeDoBancodeDados & ";User Id=admin;Password=;"
     Public ConnectionStringSAT As String = "Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & PastaSistema & "sat.mdb" & ";User Id=admin;Password=;"
     Public ConnectionStringSaldo As String = "Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & PastaSistema & NomeDoBancodeDados & ";User Id=admin;Password=;"
-    Public ConnectionStringEmpresa As String = "Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & PathSistema & "empresa.mdb" & ";User Id=admin;Password=;"
-    Public ConnectionStringMovto As String = "Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & PathSistema & "movto01.mdb" & ";User Id=admin;Password=;"
+    Public ConnectionStringEmpresa As String = "Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & App_Path() & "empresa.mdb" & ";User Id=admin;Password=;"
+    Public ConnectionStringMovto As String = "Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & PastaSistema & "movto01.mdb" & ";User Id=admin;Password=;"
     Public ConnectionStringEstoque As String = "Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & PastaSistema & "estoque01.mdb" & ";User Id=admin;Password=;"
-    Public ConnectionStringReceber As String = "Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & PathSistema & "Receber01.mdb" & ";User Id=admin;Password=;"
+    Public ConnectionStringReceber As String = "Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & PastaSistema & "Receber01.mdb" & ";User Id=admin;Password=;"
     Public ConnectionStringNFe As String = "Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & PastaSistema & "Nfe01.mdb" & ";User Id=admin;Password=;"
     Public ConexaoGarmevio As OleDbConnection
     Public ConexaoSQL As OleDbConnection
@@ -471,8 +477,11 @@ Module PdvModulo
                     creditoVirtual = MyDR("creditos")
                 End If
             End If
+            MyDR.Close()
         Catch erro As Exception
             MsgBox("Erro verificando credito on line. " & erro.Message)
+        Finally
+            If conexaoCantina IsNot Nothing Then conexaoCantina.Close()
         End Try
         Try
             Sql = " Select   sum(Valor * qtde) as vendas from vendas where a_rgm =  " & cliente
@@ -489,8 +498,11 @@ Module PdvModulo
                     VendasVirtual = MyDR("vendas")
                 End If
             End If
+            MyDR.Close()
         Catch erro As Exception
             MsgBox("Erro verificando vendas. " & erro.Message)
+        Finally
+            If conexaoCantina IsNot Nothing Then conexaoCantina.Close()
         End Try
         Return creditoVirtual - VendasVirtual
     End Function
@@ -600,10 +612,15 @@ Module PdvModulo
             Else
                 MsgBox("Erro Durante Leitura da Tabela Fatura.", MsgBoxStyle.Critical)
             End If
+            MyDR.Close()
             Exit Sub
         Catch ex As Exception
             MsgBox("Erro Durante Leitura da Tabela Fatura: " & Err.Description, MsgBoxStyle.Critical)
             Exit Sub
+        Finally
+            If Conexao.State = ConnectionState.Open Then
+                Conexao.Close()
+            End If
         End Try
 
     End Sub
@@ -625,7 +642,7 @@ Module PdvModulo
         Dim ws_versao As String
         Dim nNaturezaDaOperação As Integer
 
-        Dim CódigoDeVenda As Integer
+        Dim CódigoDeVenda As Integer = 1
         Dim s As String
         Dim ws_indpag As String
         Dim ws_indicador As String
@@ -637,6 +654,10 @@ Module PdvModulo
         If Fatura Is Nothing Then
             MsgBox("Nota Fiscal Não Localizada.", MsgBoxStyle.Critical)
             Exit Function
+        End If
+        ' A zero TotalNota falls back to TotalProdutos before any text is built.
+        If Fatura.TotalNota = 0 Then
+            Fatura.TotalNota = Fatura.TotalProdutos
         End If
 
         ListaItensNota = OItensDaNota.ConsultarItensNota(NúmeroDaNota, s)
@@ -739,10 +760,10 @@ Module PdvModulo
         ws_linha = ws_linha & "serie=" & SerieDaNota & vbCrLf
         ws_linha = ws_linha & "Emissao=" & Now() & vbCrLf
         ws_linha = ws_linha & "dhEmi=" & Now() & vbCrLf
-        ' Only the time part moves back two hours; the date written stays Today.
+        ' Saida moves back two hours, to the day before when that crosses midnight.
         If Fu_le_Meuini("NotaFiscal", "Horasaida", 3) = "S" Then
             If Fu_le_Meuini("NotaFiscal", "AtrasarDuasHorasNaSaida", 3).Trim.ToUpper = "S" Then
-                ws_linha = ws_linha & "Saida=" & Today & " " & TimeOfDay.AddHours(-2) & vbCrLf
+                ws_linha = ws_linha & "Saida=" & Now.AddHours(-2) & vbCrLf
             Else
                 ws_linha = ws_linha & "Saida=" & Today & " " & TimeOfDay & vbCrLf
             End If
@@ -993,6 +1014,7 @@ Module PdvModulo
 
             If UCase(Trim(Fu_le_Meuini("NotaFiscal", "cest", 3))) = "N" Then
                 Produto.Cest = ""
+                ListaItensNota(indice).CEST = ""
             End If
             ws_linha = ws_linha & "[Produto" & Format(indice + 1, "000") & "]" & vbCrLf
             ws_linha = ws_linha & "cProd=" & ws_cProd & vbCrLf
@@ -1078,7 +1100,7 @@ Module PdvModulo
                         ws_TotalBase = FormatNumber(ws_TotalBase + ListaItensNota(indice).ValorIcmsSubst, 2)
                     End If
                 Case "202"
-                    vBaseOpPropria = vBaseOpPropria + ListaItensNota(indice).ValorIcmsSubst
+                    vBaseOpPropria = vBaseOpPropria + ListaItensNota(indice).BaseIcmsSubst
                 Case "203"
                     vBaseOpPropria = vBaseOpPropria + ListaItensNota(indice).BaseIcmsSubst
                     ws_TotalBase = FormatNumber(ws_TotalBase + ListaItensNota(indice).ValorIcmsSubst, 2)
@@ -1426,25 +1448,19 @@ Module PdvModulo
             ws_linha = ws_linha & "fone = 1100000000" & vbCrLf
         End If
 
-        ' This runs after ws_linha is finished, so a zero TotalNota is still what vNF and vPag
-        ' carry in the file. Only the in-memory Fatura gets TotalProdutos.
-        If Fatura.TotalNota = 0 Then
-            Fatura.TotalNota = Fatura.TotalProdutos
-        End If
         Try
 
             ' The whole INI text goes out in one call, to NFE\<NúmeroDaNota>.txt under the
             ' application folder. Nothing is written when an earlier check leaves the function.
+            ws_erro = 0
             LogSefaz.log(ws_linha, App_Path() & "\NFE\" & Trim(NúmeroDaNota) & ".txt")
 
         Catch ex As Exception
             MsgBox("Erro Gerando Arquivo Txt. " & Err.Description)
 
-        Finally
-
-            ' Finally also runs after the Catch, so ws_erro ends at 0 whether or not the file was
-            ' written. The early Exit Function paths above leave ws_erro untouched.
-            ws_erro = 0
+            ' ws_erro ends at 1 when the file was not written. The early Exit Function paths
+            ' above leave ws_erro untouched.
+            ws_erro = 1
 
         End Try
     End Function
