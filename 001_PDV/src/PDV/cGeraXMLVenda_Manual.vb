@@ -5,6 +5,7 @@ Public Class cGeraXMLVenda_Manual
     Public TotalImposto As Decimal
     Private BuscaFormasPagtoTotais As New cTotais_e_FormasPagto
     Public Sub OrganizandoPedidos()
+        ListaPedidos.Clear()
         For Each Linha As DataGridViewRow In Caixa.DataGridView1.SelectedRows
             ' Only a row whose Status (column 6) holds "1" counts as invoiced. One such row failing
             ' aborts the whole selection, so a receipt never covers only part of it.
@@ -25,6 +26,7 @@ Public Class cGeraXMLVenda_Manual
         IO.Directory.CreateDirectory(PastaSistema & "SAT")
         System.IO.File.Delete(PastaSistema & "SAT\xmlTempVenda.xml")
         objLogFile = System.IO.File.CreateText(PastaSistema & "SAT\xmlTempVenda.xml")
+        Try
         XML = "<?xml version=" & Chr(34) & "1.0" & Chr(34) & "?>"
         objLogFile.WriteLine(XML)
         XML = "<CFe>"
@@ -52,10 +54,12 @@ Public Class cGeraXMLVenda_Manual
         ' an incomplete document.
         objLogFile.Flush()
         objLogFile.Close()
+        Finally
+            objLogFile.Close()
+        End Try
         XML = ""
         ' Reloading drops the line breaks between elements and returns one compact string. It
-        ' throws if any section wrote malformed XML, such as an unescaped & in a product
-        ' description.
+        ' throws if any section wrote malformed XML, such as an unescaped &.
         Dim novoxml As Xml.XmlDocument = New Xml.XmlDocument
         ' && lê o arquivo para uma string
         novoxml.Load(PastaSistema & "SAT\xmlTempVenda.xml")
@@ -99,10 +103,9 @@ Public Class cGeraXMLVenda_Manual
         objLogFile.WriteLine(XML)
         If ImpCpfCnpj <> "" Then
 
-            ' The stripped value replaces ImpCpfCnpj itself. Only hyphens and dots are removed.
-            ImpCpfCnpj = Replace(ImpCpfCnpj, "-", "").Replace(".", "")
-            ' 11 digits are written as CPF and 14 as CNPJ. Any other length, such as a CNPJ still
-            ' holding its slash, leaves <dest> empty.
+            ' The stripped value replaces ImpCpfCnpj itself. Hyphens, dots and slashes are removed.
+            ImpCpfCnpj = Replace(ImpCpfCnpj, "-", "").Replace(".", "").Replace("/", "")
+            ' 11 digits are written as CPF and 14 as CNPJ. Any other length leaves <dest> empty.
             If Len(ImpCpfCnpj) = 11 Then
                 XML = "<CPF>" & ImpCpfCnpj & "</CPF>"
                 objLogFile.WriteLine(XML)
@@ -142,7 +145,7 @@ Public Class cGeraXMLVenda_Manual
         objLogFile.WriteLine(XML)
         XML = "<cProd>" & Produtos.Codigo & "</cProd>"
         objLogFile.WriteLine(XML)
-        XML = "<xProd>" & Produtos.Descricao & "</xProd>"
+        XML = "<xProd>" & System.Security.SecurityElement.Escape(Produtos.Descricao) & "</xProd>"
         objLogFile.WriteLine(XML)
         XML = "<NCM>" & Produtos.NCM & "</NCM>"
         objLogFile.WriteLine(XML)
@@ -150,16 +153,16 @@ Public Class cGeraXMLVenda_Manual
         objLogFile.WriteLine(XML)
         XML = "<uCom>" & Trim(Produtos.Unidade) & "</uCom>"
         objLogFile.WriteLine(XML)
-        XML = "<qCom>" & Replace(Format(PedidoItens.qte, "#.###0"), ",", ".") & "</qCom>"
+        XML = "<qCom>" & Replace(Format(PedidoItens.qte, "0.###0"), ",", ".") & "</qCom>"
         objLogFile.WriteLine(XML)
         ' The Replace turns a decimal comma into the point the XML needs. For example, 12.5
         ' formats as "12,500" and becomes "12.500".
-        XML = "<vUnCom>" & Replace(Format(PedidoItens.valor, "###.##0"), ",", ".") & "</vUnCom>"
+        XML = "<vUnCom>" & Replace(Format(PedidoItens.valor, "##0.##0"), ",", ".") & "</vUnCom>"
         objLogFile.WriteLine(XML)
         XML = "<indRegra>A</indRegra>"
         objLogFile.WriteLine(XML)
         If Not PedidoItens.desconto = 0 Then
-            XML = "<vDesc>" & Replace(Format(PedidoItens.desconto, "##,##0.00"), ",", ".") & "</vDesc>"
+            XML = "<vDesc>" & Replace(Format(PedidoItens.desconto, "##0.00"), ",", ".") & "</vDesc>"
             objLogFile.WriteLine(XML)
             ' The round trip through Format rounds the discount to two places, so TotalDesc adds
             ' the same amount written in vDesc.
@@ -241,7 +244,7 @@ Public Class cGeraXMLVenda_Manual
             objLogFile.WriteLine(XML)
             XML = "<CST>" & Fu_le_Meuini("Geral", "CSTPis", 3) & "</CST>"
             objLogFile.WriteLine(XML)
-            XML = "<vBC>" & Replace(Format(PedidoItens.valor, "###,##0.00"), ",", ".") & "</vBC>"
+            XML = "<vBC>" & Replace(Format(PedidoItens.valor, "###0.00"), ",", ".") & "</vBC>"
             objLogFile.WriteLine(XML)
             XML = "<pPIS>" & Pis & "</pPIS>"
             objLogFile.WriteLine(XML)
@@ -252,7 +255,7 @@ Public Class cGeraXMLVenda_Manual
             objLogFile.WriteLine(XML)
             XML = "<CST>" & Fu_le_Meuini("Geral", "CSTPis", 3) & "</CST>"
             objLogFile.WriteLine(XML)
-            XML = "<vBC>" & Replace(Format(PedidoItens.valor, "###,##0.00"), ",", ".") & "</vBC>"
+            XML = "<vBC>" & Replace(Format(PedidoItens.valor, "###0.00"), ",", ".") & "</vBC>"
             objLogFile.WriteLine(XML)
             XML = "<pPIS>" & Pis & "</pPIS>"
             objLogFile.WriteLine(XML)
@@ -281,11 +284,11 @@ Public Class cGeraXMLVenda_Manual
             objLogFile.WriteLine(XML)
         End If
         If Fu_le_Meuini("Geral", "CSTPis", 3) = "49" Then
-            XML = "<PISNT>"
+            XML = "<PISSN>"
             objLogFile.WriteLine(XML)
             XML = "<CST>" & Fu_le_Meuini("Geral", "CSTPis", 3) & "</CST>"
             objLogFile.WriteLine(XML)
-            XML = "</PISNT>"
+            XML = "</PISSN>"
             objLogFile.WriteLine(XML)
         End If
         ' In VB a string compared with Nothing equals "", so an empty CSTPis also writes PISOutr
@@ -295,7 +298,7 @@ Public Class cGeraXMLVenda_Manual
             objLogFile.WriteLine(XML)
             XML = "<CST>99</CST>"
             objLogFile.WriteLine(XML)
-            XML = "<vBC>" & Replace(Format(PedidoItens.valor, "###,##0.00"), ",", ".") & "</vBC>"
+            XML = "<vBC>" & Replace(Format(PedidoItens.valor, "###0.00"), ",", ".") & "</vBC>"
             objLogFile.WriteLine(XML)
             XML = "<pPIS>" & Pis & "</pPIS>"
             objLogFile.WriteLine(XML)
@@ -306,7 +309,7 @@ Public Class cGeraXMLVenda_Manual
         objLogFile.WriteLine(XML)
         XML = "<PISST>"
         objLogFile.WriteLine(XML)
-        XML = "<vBC>" & Replace(Format(PedidoItens.valor, "###,##0.00"), ",", ".") & "</vBC>"
+        XML = "<vBC>" & Replace(Format(PedidoItens.valor, "###0.00"), ",", ".") & "</vBC>"
         objLogFile.WriteLine(XML)
         XML = "<pPIS>" & Pis & "</pPIS>"
         objLogFile.WriteLine(XML)
@@ -327,7 +330,7 @@ Public Class cGeraXMLVenda_Manual
             objLogFile.WriteLine(XML)
             XML = "<CST>" & Fu_le_Meuini("Geral", "CSTCofins", 3) & "</CST>"
             objLogFile.WriteLine(XML)
-            XML = "<vBC>" & Replace(Format(PedidoItens.valor, "###,##0.00"), ",", ".") & "</vBC>"
+            XML = "<vBC>" & Replace(Format(PedidoItens.valor, "###0.00"), ",", ".") & "</vBC>"
             objLogFile.WriteLine(XML)
             XML = "<pCOFINS>" & Cofins & "</pCOFINS>"
             objLogFile.WriteLine(XML)
@@ -335,7 +338,7 @@ Public Class cGeraXMLVenda_Manual
             objLogFile.WriteLine(XML)
         End If
         If Fu_le_Meuini("Geral", "CSTCofins", 3) = "03" Then
-            XML = "<COFINSAliq>"
+            XML = "<COFINSQtde>"
             objLogFile.WriteLine(XML)
             XML = "<CST>" & Fu_le_Meuini("Geral", "CSTCofins", 3) & "</CST>"
             objLogFile.WriteLine(XML)
@@ -345,10 +348,10 @@ Public Class cGeraXMLVenda_Manual
             ' reformatted to four places.
             XML = "<vAliqProd>" & Replace(Trim(Fu_le_Meuini("Geral", "Cofins", 6)), ",", ".") & "</vAliqProd>"
             objLogFile.WriteLine(XML)
-            XML = "</COFINSAliq>"
+            XML = "</COFINSQtde>"
             objLogFile.WriteLine(XML)
         End If
-        If Fu_le_Meuini("Geral", "CSTCofins", 3) = "04" Or Fu_le_Meuini("Geral", "CSTCofins", 3) = "06" Or Fu_le_Meuini("Geral", "CSTCofins", 3) = "07" Or Fu_le_Meuini("Geral", "CSTCofins", 3) = "08" Or Fu_le_Meuini("Geral", "CSTCofins", 3) = "09" Then
+        If Fu_le_Meuini("Geral", "CSTCofins", 3) = "04" Or Fu_le_Meuini("Geral", "CSTCofins", 3) = "05" Or Fu_le_Meuini("Geral", "CSTCofins", 3) = "06" Or Fu_le_Meuini("Geral", "CSTCofins", 3) = "07" Or Fu_le_Meuini("Geral", "CSTCofins", 3) = "08" Or Fu_le_Meuini("Geral", "CSTCofins", 3) = "09" Then
             XML = "<COFINSNT>"
             objLogFile.WriteLine(XML)
             XML = "<CST>" & Fu_le_Meuini("Geral", "CSTCofins", 3) & "</CST>"
@@ -369,7 +372,7 @@ Public Class cGeraXMLVenda_Manual
             objLogFile.WriteLine(XML)
             XML = "<CST>99</CST>"
             objLogFile.WriteLine(XML)
-            XML = "<vBC>" & Replace(Format(PedidoItens.valor, "###,##0.00"), ",", ".") & "</vBC>"
+            XML = "<vBC>" & Replace(Format(PedidoItens.valor, "###0.00"), ",", ".") & "</vBC>"
             objLogFile.WriteLine(XML)
             XML = "<pCOFINS>" & Cofins & "</pCOFINS>"
             objLogFile.WriteLine(XML)
@@ -380,7 +383,7 @@ Public Class cGeraXMLVenda_Manual
         objLogFile.WriteLine(XML)
         XML = "<COFINSST>"
         objLogFile.WriteLine(XML)
-        XML = "<vBC>" & Replace(Format(PedidoItens.valor, "###,##0.00"), ",", ".") & "</vBC>"
+        XML = "<vBC>" & Replace(Format(PedidoItens.valor, "###0.00"), ",", ".") & "</vBC>"
         objLogFile.WriteLine(XML)
         XML = "<pCOFINS>" & Cofins & "</pCOFINS>"
         objLogFile.WriteLine(XML)
@@ -390,8 +393,8 @@ Public Class cGeraXMLVenda_Manual
         objLogFile.WriteLine(XML)
         ' These are percentages of the unit value, not of qte * valor. For example, valor 10 at
         ' rate 0.65 adds 0.065.
-        TotalPIS += PedidoItens.valor / 100 * Trim(Fu_le_Meuini("Geral", "Pis", 6))
-        TotalCOFINS += PedidoItens.valor / 100 * Trim(Fu_le_Meuini("Geral", "Cofins", 6))
+        TotalPIS += PedidoItens.valor / 100 * Val(Replace(Trim(Fu_le_Meuini("Geral", "Pis", 6)), ",", "."))
+        TotalCOFINS += PedidoItens.valor / 100 * Val(Replace(Trim(Fu_le_Meuini("Geral", "Cofins", 6)), ",", "."))
         ' The tax is TributoST percent of qte * valor, rounded to two places per item. For
         ' example, qte 2, valor 10 and TributoST 13.45 add 2.69.
         TotalImposto = Format(TotalImposto + (Produtos.TributoST * (PedidoItens.qte * PedidoItens.valor) / 100), "0.00")
@@ -416,6 +419,7 @@ Public Class cGeraXMLVenda_Manual
         objLogFile.WriteLine(XML)
         ' Cleared after writing so the next receipt's tax total starts from zero.
         TotalImposto = 0
+        TotalDesc = 0
         XML = "</total>"
         objLogFile.WriteLine(XML)
     End Sub
