@@ -30,16 +30,18 @@ Public Class cGerenciamento_de_Pagamento
             ' Nothing.
             cmd.Parameters.AddWithValue("@descricao", "" & .DataGridViewTelaRecebimento.CurrentRow.Cells(0).Value)
             MyDR = cmd.ExecuteReader(CommandBehavior.CloseConnection)
-            If MyDR.Read AndAlso Trim(MyDR("tipo")) = "" Then
+            If MyDR.Read AndAlso Trim("" & MyDR("tipo")) = "" Then
                 ' The message depends on whether Documento is blank as well as Tipo. Both paths
                 ' reset TipoDocumento to 0.
-                If Trim(MyDR("Documento")) = "" Then
+                If Trim("" & MyDR("Documento")) = "" Then
                     MsgBox("Por Favor Selecionar o  ""Tipo"" e ""Documento"" de Pagamento em Formas De Pagamentos!", vbInformation + vbOKOnly + vbDefaultButton1, "Atenção")
                     TipoDocumento = 0
+                    MyDR.Close()
                     Return False
                 Else
                     MsgBox("Por Favor Selecionar o  ""Tipo"" de Pagamento em Formas De Pagamentos!", vbInformation + vbOKOnly + vbDefaultButton1, "Atenção")
                     TipoDocumento = 0
+                    MyDR.Close()
                     Return False
                 End If
             Else
@@ -64,12 +66,17 @@ Public Class cGerenciamento_de_Pagamento
             MyDrCódigo = cmd.ExecuteReader()
             If MyDrCódigo.Read Then
                 ' With a highest Lançamento of 157, the new entry is 158. On an empty table MAX
-                ' gives NULL, the addition throws, and Contador keeps whatever value it already
-                ' had.
-                Contador = MyDrCódigo("CodigoMax") + 1
+                ' gives NULL, which counts as 0, so the new entry is 1.
+                If IsDBNull(MyDrCódigo("CodigoMax")) Then
+                    Contador = 1
+                Else
+                    Contador = MyDrCódigo("CodigoMax") + 1
+                End If
             End If
+            MyDrCódigo.Close()
         Catch ex As Exception
             MsgBox(ex.Message)
+            Exit Sub
         End Try
 
 
@@ -149,6 +156,8 @@ Public Class cGerenciamento_de_Pagamento
 
         Catch ex As Exception
             MsgBox(ex.Message)
+        Finally
+            If ConexaoOutEMP.State = ConnectionState.Open Then ConexaoOutEMP.Close()
         End Try
     End Sub
     'Método da baixa do Estoque
@@ -191,6 +200,8 @@ Public Class cGerenciamento_de_Pagamento
                 'Efetua a baixa de estoque da outra empresa
                 BaixaEstoqueOutEMP(NumProd, qteSaida)
                 SaidaStoq = ""
+            Else
+                MyDrEstoque.Close()
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -230,6 +241,8 @@ Public Class cGerenciamento_de_Pagamento
         Catch ex As Exception
             log(Now & " Erro ao gravar movimento Empresa 2 - Produto: " & produto & " | Pedido: " & numPed, App_Path() & "LOGPDV.dat")
             MsgBox(ex.Message)
+        Finally
+            If ConexaoOutEMP.State = ConnectionState.Open Then ConexaoOutEMP.Close()
         End Try
     End Sub
     ''' <summary>
@@ -274,10 +287,14 @@ Public Class cGerenciamento_de_Pagamento
 
                     If ConexaoOutEMP.State = ConnectionState.Open Then ConexaoOutEMP.Close()
                     SaidaStoq = ""
+                Else
+                    MyDrEstoque.Close()
                 End If
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
+        Finally
+            If ConexaoOutEMP.State = ConnectionState.Open Then ConexaoOutEMP.Close()
         End Try
     End Sub
     ''' <summary>
@@ -305,6 +322,8 @@ Public Class cGerenciamento_de_Pagamento
 
         Catch ex As Exception
             MsgBox(ex.Message)
+        Finally
+            If ConexaoOutEMP.State = ConnectionState.Open Then ConexaoOutEMP.Close()
         End Try
     End Sub
 
