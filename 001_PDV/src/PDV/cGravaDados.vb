@@ -120,9 +120,8 @@ Public Class cGravaDados
                 .gbSAT.Enabled = False
             End If
 
-            ' Only a text of a single space is skipped. Any other text, including an empty one, is
-            ' saved as the module name.
-            If .cboxModuloSat.Text <> " " Then
+            ' An empty or blank text is skipped. Any other text is saved as the module name.
+            If .cboxModuloSat.Text.Trim() <> "" Then
                 WritePrivateProfileString("SAT", "ModuloSAT", .cboxModuloSat.Text, ArquivoIni)
 
                 ' Após GRAVAR o Modulo Para trabalhar, deve se instaciar a Dll
