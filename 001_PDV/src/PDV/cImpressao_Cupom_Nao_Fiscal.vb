@@ -19,7 +19,7 @@ Public Class cImpressao_Cupom_Nao_Fiscal
     Public caixa As New List(Of Model.Caixa)
     ''' <summary>
     ''' These totals live across PrintPage calls. TCompra is reset after the total line, TDesconto
-    ''' at the end of the job, and ContraValeLoja only in the voucher branch.
+    ''' at the end of the job, and ContraValeLoja at the start of each job and in the voucher branch.
     ''' </summary>
     Public TCompra, TDesconto, ContraValeLoja, Troco, ValorRecebido As Decimal
     Dim obs As String
@@ -67,15 +67,18 @@ Public Class cImpressao_Cupom_Nao_Fiscal
     ''' </summary>
     Public Sub Begin_Print2Via(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintEventArgs)
         'conta o número de Pedidos a serem impressos
+        ContraValeLoja = Nothing
         ListaDePedidos = OListadePedidos.ConsultarPedidoItens(NúmeroDoPedido)
-        If ListaDePedidos Is Nothing Then
+        If ListaDePedidos Is Nothing OrElse ListaDePedidos.Count = 0 Then
             MsgBox("Itens do pedido não localizados.", MsgBoxStyle.Critical)
+            e.Cancel = True
             Exit Sub
         End If
 
         Vendedor = oVendedor.ConsultarvendedorPorCódigo(ListaDePedidos(0).vendedor)
         If Vendedor Is Nothing Then
             MsgBox("Vendedor não localizado: " & ListaDePedidos(0).vendedor, MsgBoxStyle.Critical)
+            e.Cancel = True
             Exit Sub
         End If
         ' ponteiro is the first list index the page loop reads, and ContaRegistros is the loop's
@@ -107,6 +110,8 @@ Public Class cImpressao_Cupom_Nao_Fiscal
         Dim minhaFont5 As New Font("Arial", 7, FontStyle.Regular)
         Dim minhaFont6 As New Font("Lucida Sans Unicode", 8, FontStyle.Regular)
         Dim minhaFont7 As New Font("Lucida Sans Unicode", 10, FontStyle.Regular)
+        Dim minhaFont8 As New Font("Lucida Sans Unicode", 9, FontStyle.Regular)
+        Dim minhaFont9 As New Font("Lucida Sans Unicode", 11, FontStyle.Regular)
         Dim Linha As String = "---------------------------------------------------------------------------------"
 
         '------------------------------Cabeçalho----------------------------------
@@ -181,6 +186,7 @@ Public Class cImpressao_Cupom_Nao_Fiscal
                         MsgBox("Vendedor não localizado: " & ListaDePedidos(0).vendedor, MsgBoxStyle.Critical)
                         ' Leaving here draws nothing more on this page. HasMorePages stays false,
                         ' so the job ends.
+                        Liberar(oSF, oSF1, oSF2, oPen, minhaFont1, minhaFont2, minhaFont3, minhaFont4, minhaFont5, minhaFont6, minhaFont7, minhaFont8, minhaFont9)
                         Exit Sub
                     End If
                     e.Graphics.DrawString("Vendedor: " & Vendedor.Nome, minhaFont6, Brushes.Black, 5, espaco, New StringFormat)
@@ -270,8 +276,8 @@ Public Class cImpressao_Cupom_Nao_Fiscal
             Contador = Contador + 1
             ponteiro = ponteiro + 1
             ' Contador starts at 1 and is bumped after each row, so a page holds 40 rows. The 40th
-            ' row makes it 41 and asks for another page, which resumes at ponteiro.
-            If Contador > 40 Then
+            ' row makes it 41 and, when rows remain, asks for another page, which resumes at ponteiro.
+            If Contador > 40 AndAlso ponteiro < ContaRegistros Then
                 e.HasMorePages = True
                 Exit For
             End If
@@ -287,11 +293,11 @@ Public Class cImpressao_Cupom_Nao_Fiscal
             ' The sub-total and discount rows appear when the summed discount is non-zero or the
             ' first row has a positive discount.
             If Convert.ToDouble(TDesconto) <> CDbl("0,00") Or ListaDePedidos(0).desconto > 0 Then
-                e.Graphics.DrawString("Sub Total", New Font("Lucida Sans Unicode", 10, FontStyle.Regular), Brushes.Black, 5, espaco + 13, New StringFormat)
-                e.Graphics.DrawString(Format(TCompra, "###,##0.00").ToString(), New Font("Lucida Sans Unicode", 9, FontStyle.Regular), Brushes.Black, 284, espaco + 13, oSF2)
+                e.Graphics.DrawString("Sub Total", minhaFont7, Brushes.Black, 5, espaco + 13, New StringFormat)
+                e.Graphics.DrawString(Format(TCompra, "###,##0.00").ToString(), minhaFont8, Brushes.Black, 284, espaco + 13, oSF2)
 
-                e.Graphics.DrawString("Desconto", New Font("Lucida Sans Unicode", 10, FontStyle.Regular), Brushes.Black, 5, espaco + 28, New StringFormat)
-                e.Graphics.DrawString(Format(TDesconto, "###,##0.00").ToString(), New Font("Lucida Sans Unicode", 9, FontStyle.Regular), Brushes.Black, 284, espaco + 28, oSF2)
+                e.Graphics.DrawString("Desconto", minhaFont7, Brushes.Black, 5, espaco + 28, New StringFormat)
+                e.Graphics.DrawString(Format(TDesconto, "###,##0.00").ToString(), minhaFont8, Brushes.Black, 284, espaco + 28, oSF2)
                 e.Graphics.DrawString(Linha, minhaFont6, Brushes.Black, 5, espaco, oSF)
 
                 ' This step of 48 clears the sub-total and discount rows, drawn at offsets 13 and
@@ -302,15 +308,15 @@ Public Class cImpressao_Cupom_Nao_Fiscal
             End If
 
 
-            e.Graphics.DrawString("TOTAL", New Font("Lucida Sans Unicode", 11, FontStyle.Regular), Brushes.Black, 5, espaco, New StringFormat)
-            ' Both branches take the size of TDesconto off TCompra. With TCompra at 50.00 and
-            ' TDesconto at 5.00 or -5.00, the total is 45.00.
+            e.Graphics.DrawString("TOTAL", minhaFont9, Brushes.Black, 5, espaco, New StringFormat)
+            ' An item's positive desconto is already off TCompra. A DESCONTO row (valor = desconto < 0)
+            ' adds 0 to TCompra, so its amount comes off through TDesconto.
             If TDesconto > 0 Then
-                e.Graphics.DrawString(Format(TCompra - TDesconto, "###,##0.00").ToString, New Font("Lucida Sans Unicode", 11, FontStyle.Regular), Brushes.Black, 286, espaco, oSF2)
+                e.Graphics.DrawString(Format(TCompra, "###,##0.00").ToString, minhaFont9, Brushes.Black, 286, espaco, oSF2)
             ElseIf TDesconto < 0 Then
-                e.Graphics.DrawString(Format(TCompra + TDesconto, "###,##0.00").ToString, New Font("Lucida Sans Unicode", 11, FontStyle.Regular), Brushes.Black, 286, espaco, oSF2)
+                e.Graphics.DrawString(Format(TCompra + TDesconto, "###,##0.00").ToString, minhaFont9, Brushes.Black, 286, espaco, oSF2)
             Else
-                e.Graphics.DrawString(Format(TCompra, "###,##0.00").ToString, New Font("Lucida Sans Unicode", 11, FontStyle.Regular), Brushes.Black, 286, espaco, oSF2)
+                e.Graphics.DrawString(Format(TCompra, "###,##0.00").ToString, minhaFont9, Brushes.Black, 286, espaco, oSF2)
             End If
             ' Setting TCompra to Nothing resets it to zero. A later run, such as printing from the
             ' preview window, then starts its sum from zero. TDesconto is reset in End_Print2Via
@@ -339,7 +345,7 @@ Public Class cImpressao_Cupom_Nao_Fiscal
                     espaco = espaco + 15
                     ' Only the first non-blank obs among the payment rows is kept for the note
                     ' line.
-                    If obs.Trim = "" Then obs = leitor.Item("obs")
+                    If obs.Trim = "" Then obs = leitor.Item("obs").ToString()
                     ' Change is taken only from DINHEIRO rows where the amount received differs
                     ' from the amount charged. If several rows match, the last one sets Troco and
                     ' ValorRecebido.
@@ -348,6 +354,7 @@ Public Class cImpressao_Cupom_Nao_Fiscal
                         ValorRecebido = leitor.Item("valorrecebido")
                     End If
                 Loop
+                leitor.Close()
                 ' A reprint from the order search uses the change computed from the database. Any
                 ' other screen shows the change from the receiving form's txtTroco text instead.
                 If Tela = "procurarpedido" Then
@@ -367,7 +374,7 @@ Public Class cImpressao_Cupom_Nao_Fiscal
                     End If
                 End If
                 espaco = espaco + 15
-                e.Graphics.DrawString(obs, New Font("Lucida Sans Unicode", 11, FontStyle.Regular), Brushes.Black, 5, espaco, New StringFormat)
+                e.Graphics.DrawString(obs, minhaFont9, Brushes.Black, 5, espaco, New StringFormat)
             Else
                 Sql = "select * from caixa where caixa.documento = ?"
                 cmd = New OleDbCommand(Sql, Conexao)
@@ -384,10 +391,11 @@ Public Class cImpressao_Cupom_Nao_Fiscal
                     ' The match ignores case. If more than one payment row mentions the voucher,
                     ' the last one wins.
                     If leitor.Item("Recebimento").ToString().ToUpper().Contains("CONTRA VALE LOJA") Then ContraValeLoja = leitor.Item("Valor")
-                    If obs.Trim = "" Then obs = leitor.Item("obs")
+                    If obs.Trim = "" Then obs = leitor.Item("obs").ToString()
                 Loop
+                leitor.Close()
                 espaco = espaco + 15
-                e.Graphics.DrawString(obs, New Font("Lucida Sans Unicode", 11, FontStyle.Regular), Brushes.Black, 5, espaco, New StringFormat)
+                e.Graphics.DrawString(obs, minhaFont9, Brushes.Black, 5, espaco, New StringFormat)
             End If
 
             espaco = espaco + 12
@@ -456,7 +464,12 @@ Public Class cImpressao_Cupom_Nao_Fiscal
         End If
         '------------------------------------------------------------------------
 
-
+        Liberar(oSF, oSF1, oSF2, oPen, minhaFont1, minhaFont2, minhaFont3, minhaFont4, minhaFont5, minhaFont6, minhaFont7, minhaFont8, minhaFont9)
+    End Sub
+    Private Sub Liberar(ByVal ParamArray itens() As IDisposable)
+        For Each item As IDisposable In itens
+            item.Dispose()
+        Next
     End Sub
     Private Sub End_Print2Via(ByVal sender As Object, ByVal byvale As System.Drawing.Printing.PrintEventArgs)
         TDesconto = Nothing
