@@ -16,9 +16,8 @@ Public Class cTotais_e_FormasPagto
                 Conexao.Open()
             End If
 
-            ' DISTINCT collapses rows with the same method, amount and type, so two equal payments
-            ' by one method count once.
-            Sql = "SELECT Distinct Recebimento, c.valor as valor, Tipo " _
+            ' Every payment row is read, so two equal payments by one method both count.
+            Sql = "SELECT Recebimento, c.valor as valor, Tipo " _
             & "FROM caixa c, formapagto WHERE pedidos = ? " _
             & " And DescriçãoPagto = Recebimento"
 
