@@ -161,7 +161,7 @@ Public Class classGeraCancelamentoSAT
                     cmd.Parameters.AddWithValue("?", NumPedido)
                     MyDR = cmd.ExecuteReader
                     If MyDR.Read Then
-                        CpfCnpjCFeCan = MyDR("CgcCpf")
+                        CpfCnpjCFeCan = MyDR("CgcCpf").ToString()
                         If CpfCnpjCFeCan <> Nothing Then
                             CpfCnpjCFeCan = Replace(CpfCnpjCFeCan, ".", "").Replace("-", "")
                             If Len(CpfCnpjCFeCan) = 11 Then
@@ -176,7 +176,8 @@ Public Class classGeraCancelamentoSAT
                 End If
             End If
         Catch ex As Exception
-            MsgBox(ex.Message)
+            objLogFile.Close()
+            Throw
         Finally
             If Conexao.State = 1 Then
                 Conexao.Close()
@@ -286,7 +287,7 @@ Public Class classGeraCancelamentoSAT
         Else
             RetornoEx = Marshal.PtrToStringAnsi(Retorno)
             frmSATExplore.rtxtRetorno.Text = Replace(RetornoEx, "RejeiÃ§Ã£o", "Rejeição").Replace("nÃ£o", "não").Replace("validaÃ§Ã£o", "validação").Replace("conteÃºdo", "conteúdo").Replace("emissÃ£o", "emissão").Replace("Ã©", "é")
-            MsgBox(Replace(PIPES(3), "RejeiÃ§Ã£o", "Rejeição").Replace("nÃ£o", "não").Replace("destinatÃ¡rio", "Destinatário").Replace("emissÃ£o", "emissão").Replace("Ã©", "é"), vbCritical, "Atenção!")
+            MsgBox(Replace(If(PIPES.Length > 3, PIPES(3), RetornoEx), "RejeiÃ§Ã£o", "Rejeição").Replace("nÃ£o", "não").Replace("destinatÃ¡rio", "Destinatário").Replace("emissÃ£o", "emissão").Replace("Ã©", "é"), vbCritical, "Atenção!")
             log(Now & " Rejeição no Cancelameto do Cupom SAT, Pedido: " & NumPedido, App_Path() + "LOGPDV.dat")
             log(Now & Space(1) & frmSATExplore.rtxtRetorno.Text & " - " & NumPedido, (App_Path() + "logRetornoSAT.dat"))
         End If
