@@ -216,6 +216,7 @@ Public Class classGeraVendaSAT
             MsgBox("Pedido não encontrado: " & NumPedido, MsgBoxStyle.Critical)
             Exit Sub
         End If
+        cCNPJCPF = ""
         ' "0" and "00000" mark the anonymous consumer; no client lookup is done for them.
         If PedidoTotais.cliente <> "0" And PedidoTotais.cliente <> "00000" Then
             'Então traz somente CNPJ OU CPF DO CLIENTE'
@@ -285,7 +286,7 @@ Public Class classGeraVendaSAT
             ' The CPF/CNPJ typed at checkout is used only when the client record gave none, and in
             ' that case no xNome is written.
             If ImpCpfCnpj <> "" Then 'Caso informe o Cpf no momento do recebimento
-                ImpCpfCnpj = Replace(ImpCpfCnpj, "-", "").Replace(".", "")
+                ImpCpfCnpj = Replace(ImpCpfCnpj, "-", "").Replace(".", "").Replace("/", "")
                 If Len(ImpCpfCnpj) = 11 Then
                     XML = "<CPF>" & ImpCpfCnpj & "</CPF>"
                     objLogFile.WriteLine(XML)
@@ -371,7 +372,7 @@ Public Class classGeraVendaSAT
     End Sub
     ''' <summary>
     ''' cont is a position counter, not an item count: each flagged DESCONTO or FRETE/POSTAGEM row
-    ''' adds one up front, then every list row adds one. The rounding correction in
+    ''' adds one up front, then every product row written adds one. The rounding correction in
     ''' MontandoxmlProdutos therefore lands on the row where cont reaches ListaItensDoPedido.Count.
     ''' Example: 5 rows (3 products, DESCONTO, FRETE) start cont at 2, and it reaches 5 on the third
     ''' product.
@@ -388,7 +389,6 @@ Public Class classGeraVendaSAT
             cont += 1
         End If
         For i As Integer = 0 To ListaItensDoPedido.Count - 1
-            cont += 1
             Dim codProd As String = ListaItensDoPedido(i).produto
             ModelProdutos = BLLProdutos.ConsultarProdutos(codProd)
             ' Only an exact DESCONTO, FRETE or POSTAGEM description is skipped; their amounts
@@ -396,6 +396,7 @@ Public Class classGeraVendaSAT
             ' characters, so descriptions that only start with DESCONTO are skipped here only if
             ' they equal it.
             If Trim(ModelProdutos.Descricao.ToUpper) <> "DESCONTO" And Trim(ModelProdutos.Descricao.ToUpper) <> "FRETE" And Trim(ModelProdutos.Descricao.ToUpper) <> "POSTAGEM" Then
+                cont += 1
                 MontandoxmlProdutos(ModelProdutos, ListaItensDoPedido(i))
             End If
         Next
@@ -468,8 +469,8 @@ Public Class classGeraVendaSAT
             ' Each share was added to totalRateio already rounded, so the difference here is
             ' exactly the cents lost to rounding, and the row at the cont position absorbs it.
             ' Example: 10.00 over three equal items gives 3.33 each, totalRateio 9.99, so this
-            ' item gets 3.3333 + 0.01, written as 3.34. If that position falls on a skipped
-            ' DESCONTO/FRETE row, no item gets the correction.
+            ' item gets 3.3333 + 0.01, written as 3.34. That position is the last product
+            ' written.
             If ListaItensDoPedido.Count = cont Then
                 If totalRateio < rVDesc Then
                     valorRateioDescontoItem = valorRateioDescontoItem + (rVDesc - totalRateio)
@@ -480,16 +481,16 @@ Public Class classGeraVendaSAT
 
             ' An item's own discount is added on top of its share of the order discount.
             If PedidoItens.desconto <> 0 Then
-                XML = "<vDesc>" & Replace(Format(PedidoItens.desconto + valorRateioDescontoItem, "##,##0.00"), ",", ".") & "</vDesc>"
+                XML = "<vDesc>" & Replace(Format(PedidoItens.desconto + valorRateioDescontoItem, "##0.00"), ",", ".") & "</vDesc>"
                 objLogFile.WriteLine(XML)
             Else
-                XML = "<vDesc>" & Replace(Format(valorRateioDescontoItem, "##,##0.00"), ",", ".") & "</vDesc>"
+                XML = "<vDesc>" & Replace(Format(valorRateioDescontoItem, "##0.00"), ",", ".") & "</vDesc>"
                 objLogFile.WriteLine(XML)
             End If
 
         Else
             If PedidoItens.desconto <> 0 Then
-                XML = "<vDesc>" & Replace(Format(PedidoItens.desconto, "##,##0.00"), ",", ".") & "</vDesc>"
+                XML = "<vDesc>" & Replace(Format(PedidoItens.desconto, "##0.00"), ",", ".") & "</vDesc>"
                 objLogFile.WriteLine(XML)
             End If
         End If
@@ -510,7 +511,7 @@ Public Class classGeraVendaSAT
                 End If
             End If
 
-            XML = "<vOutro>" & Replace(Format(valorRateioFreteItem, "##,##0.00"), ",", ".") & "</vOutro>"
+            XML = "<vOutro>" & Replace(Format(valorRateioFreteItem, "##0.00"), ",", ".") & "</vOutro>"
             objLogFile.WriteLine(XML)
         End If
 
@@ -533,11 +534,11 @@ Public Class classGeraVendaSAT
         objLogFile.WriteLine(XML)
     End Sub
     Public Function ValidaDescricao(Descri As String) As String
-        Dim Desc As String = Nothing
+        Dim Desc As String = String.Empty
         Dim EnodingOrigem As Encoding = Encoding.GetEncoding("windows-1252")
         Dim EnodingDestino As Encoding = Encoding.GetEncoding("utf-8")
 
-        Descri = EnodingOrigem.GetString(Encoding.Convert(EnodingDestino, EnodingOrigem, Encoding.Default.GetBytes(Descri)))
+        Descri = EnodingOrigem.GetString(Encoding.Convert(EnodingDestino, EnodingOrigem, EnodingDestino.GetBytes(Descri)))
 
         Dim comAcento As String = "áàãâäéèêëíìîïóòõôöúùûüçÁÀÃÂÄÉÈÊËÍÌÎÏÓÒÕÖÔÚÙÛÜÇ*°,/.&º"
         Dim semAcento As String = "aaaaaeeeeiiiiooooouuuucAAAAAEEEEIIIIOOOOOUUUUC  .  e "
@@ -752,7 +753,7 @@ Public Class classGeraVendaSAT
         End If
 
 
-        ' CST 04 to 09, and 49 below, are written as PISNT. Any CST not handled in this sequence
+        ' CST 04 to 09 are written as PISNT, and 49 below as PISSN. Any CST not handled in this sequence
         ' leaves the PIS element empty.
         If Fu_le_Meuini("Geral", "CSTPis", 3) = "04" Or Fu_le_Meuini("Geral", "CSTPis", 3) = "05" Or Fu_le_Meuini("Geral", "CSTPis", 3) = "06" Or Fu_le_Meuini("Geral", "CSTPis", 3) = "07" Or Fu_le_Meuini("Geral", "CSTPis", 3) = "08" Or Fu_le_Meuini("Geral", "CSTPis", 3) = "09" Then
             XML = "<PISNT>"
@@ -766,13 +767,13 @@ Public Class classGeraVendaSAT
         End If
 
         If Fu_le_Meuini("Geral", "CSTPis", 3) = "49" Then
-            XML = "<PISNT>"
+            XML = "<PISSN>"
             objLogFile.WriteLine(XML)
 
             XML = "<CST>" & Fu_le_Meuini("Geral", "CSTPis", 3) & "</CST>"
             objLogFile.WriteLine(XML)
 
-            XML = "</PISNT>"
+            XML = "</PISSN>"
             objLogFile.WriteLine(XML)
         End If
 
@@ -843,7 +844,7 @@ Public Class classGeraVendaSAT
         End If
 
         If Fu_le_Meuini("Geral", "CSTCofins", 3) = "03" Then
-            XML = "<COFINSAliq>"
+            XML = "<COFINSQtde>"
             objLogFile.WriteLine(XML)
 
             XML = "<CST>" & Fu_le_Meuini("Geral", "CSTCofins", 3) & "</CST>"
@@ -855,11 +856,11 @@ Public Class classGeraVendaSAT
             XML = "<vAliqProd>" & Replace(Trim(Fu_le_Meuini("Geral", "Cofins", 6)), ",", ".") & "</vAliqProd>"
             objLogFile.WriteLine(XML)
 
-            XML = "</COFINSAliq>"
+            XML = "</COFINSQtde>"
             objLogFile.WriteLine(XML)
         End If
 
-        If Fu_le_Meuini("Geral", "CSTCofins", 3) = "04" Or Fu_le_Meuini("Geral", "CSTCofins", 3) = "06" Or Fu_le_Meuini("Geral", "CSTCofins", 3) = "07" Or Fu_le_Meuini("Geral", "CSTCofins", 3) = "08" Or Fu_le_Meuini("Geral", "CSTCofins", 3) = "09" Then
+        If Fu_le_Meuini("Geral", "CSTCofins", 3) = "04" Or Fu_le_Meuini("Geral", "CSTCofins", 3) = "05" Or Fu_le_Meuini("Geral", "CSTCofins", 3) = "06" Or Fu_le_Meuini("Geral", "CSTCofins", 3) = "07" Or Fu_le_Meuini("Geral", "CSTCofins", 3) = "08" Or Fu_le_Meuini("Geral", "CSTCofins", 3) = "09" Then
 
             XML = "<COFINSNT>"
             objLogFile.WriteLine(XML)
@@ -920,8 +921,8 @@ Public Class classGeraVendaSAT
         XML = "</imposto>"
         objLogFile.WriteLine(XML)
 
-        TotalPIS += (PedidoItens.valor / 100) * Pis
-        TotalCOFINS += (PedidoItens.valor / 100) * cofins
+        TotalPIS += (PedidoItens.valor / 100) * Val(Pis)
+        TotalCOFINS += (PedidoItens.valor / 100) * Val(cofins)
         ' TributoST is a percentage of qte*valor, rounded per item. Example: 13.45% of 2 × 10.00
         ' gives 2.69 added to TotalImposto.
         TotalImposto = Format(TotalImposto + ((Produtos.TributoST * (PedidoItens.qte * PedidoItens.valor)) / 100), "0.00")
@@ -1165,7 +1166,7 @@ Public Class classGeraVendaSAT
 
             ' Observations are cleaned and cut to 5000 characters; a blank observation writes no
             ' infAdic.
-            XML = "<infCpl>" & Mid(Trim(ValidaDescricao(PedidoTotais.obs)), 1, 5000) & "</infCpl>"
+            XML = "<infCpl>" & System.Security.SecurityElement.Escape(Mid(Trim(ValidaDescricao(PedidoTotais.obs)), 1, 5000)) & "</infCpl>"
             objLogFile.WriteLine(XML)
 
             XML = "</infAdic>"
@@ -1360,11 +1361,14 @@ Public Class classGeraVendaSAT
                 cmd.Parameters.AddWithValue("@valor", VendaBruta)
                 cmd.Parameters.AddWithValue("@pedido", NumPedido)
                 cmd.ExecuteNonQuery()
+                MyDR.Close()
+                ConexaoSAT.Close()
                 Exit Sub
             End If
 
         Catch ex As Exception
             MsgBox(ex.Message)
+            If ConexaoSAT IsNot Nothing AndAlso ConexaoSAT.State = ConnectionState.Open Then ConexaoSAT.Close()
             Exit Sub
         End Try
         '--------------------------------------------------------------------------------------------
@@ -1400,6 +1404,8 @@ Public Class classGeraVendaSAT
             cmd.ExecuteNonQuery()
         Catch ex As Exception
             MsgBox(ex.Message)
+        Finally
+            If ConexaoSAT.State = ConnectionState.Open Then ConexaoSAT.Close()
         End Try
     End Sub
 #End Region
