@@ -106,6 +106,9 @@ Public Class classImpressaoCancelamentoSAT
         preview.Text = "Cancelamento"
         ' ShowDialog blocks until the preview is closed.
         preview.ShowDialog()
+        preview.Dispose()
+        doc.Dispose()
+        doc2.Dispose()
     End Sub
 
     Public Sub Cabecalho_Print(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintEventArgs)
@@ -134,6 +137,7 @@ Public Class classImpressaoCancelamentoSAT
 
             eEndereco = MyDR!Endereço & " " & MyDR!numero & " " & MyDR!bairro & " " & MyDR!cidade
         End If
+        MyDR.Close()
     End Sub
 
     ''' <summary>
@@ -143,8 +147,9 @@ Public Class classImpressaoCancelamentoSAT
     Public Sub Corpo_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         'Logo marca
         If CaminhoLogoMarca <> "" Then
-            Dim img As Bitmap = Bitmap.FromFile(CaminhoLogoMarca)
-            e.Graphics.DrawImage(img, 110, 2, 80, 70)
+            Using img As Bitmap = Bitmap.FromFile(CaminhoLogoMarca)
+                e.Graphics.DrawImage(img, 110, 2, 80, 70)
+            End Using
         End If
 
         e.Graphics.DrawString(eFantasia, FonteCupomGrande, Brushes.Black, 145, 65, Centralizado)
@@ -174,7 +179,13 @@ Public Class classImpressaoCancelamentoSAT
 
         '=======================================================================================================================================================================
         'RECARREGAR O XML DO CFe AUTORIZADO ANTERIORMENTE
-        Dim filedoc As XDocument = XDocument.Load(CaixaModulo.PastaSistema & "\SAT\Autorizadas\" & Format(Today.Month, "#00") & "-" & Today.Year & "\CFe" & ChaveCFeCancelar & ".xml")
+        Dim hoje As Date = Today
+        Dim arquivoCFe As String = CaixaModulo.PastaSistema & "\SAT\Autorizadas\" & Format(hoje.Month, "#00") & "-" & hoje.Year & "\CFe" & ChaveCFeCancelar & ".xml"
+        If Not System.IO.File.Exists(arquivoCFe) Then
+            Dim mesAnterior As Date = hoje.AddMonths(-1)
+            arquivoCFe = CaixaModulo.PastaSistema & "\SAT\Autorizadas\" & Format(mesAnterior.Month, "#00") & "-" & mesAnterior.Year & "\CFe" & ChaveCFeCancelar & ".xml"
+        End If
+        Dim filedoc As XDocument = XDocument.Load(arquivoCFe)
 
 
         Dim dEmi, hEmi, QRCode As String
@@ -222,6 +233,7 @@ Public Class classImpressaoCancelamentoSAT
         tipo = BarcodeLib.TYPE.CODE128C
 
         ChaveCFeFormatada = Replace(ChaveCFeFormatada, " ", "")
+        If CBarras IsNot Nothing Then CBarras.Dispose()
         CBarras = b.Encode(tipo, ChaveCFeFormatada, Color.Black, Color.White)
         e.Graphics.DrawImage(CBarras, -2, 315, 290, 40)
         'CODIGO DE BARRAS------------
@@ -229,12 +241,13 @@ Public Class classImpressaoCancelamentoSAT
         Dim encoderQR As New QRCodeEncoder
 
         If CpfCnpjConsumidor <> "" Then
-            ' Only dots and hyphens are removed, so a CNPJ keeps its "/" in the QR text.
-            CpfCnpjConsumidor = Replace(CpfCnpjConsumidor, ".", "").Replace("-", "")
+            ' Dots, hyphens and the "/" are removed, so only digits go in the QR text.
+            CpfCnpjConsumidor = Replace(CpfCnpjConsumidor, ".", "").Replace("-", "").Replace("/", "")
         End If
 
         Dim qrCode1 As Image = encoderQR.Encode(ChaveCFeFormatada & "|" & dEmi & hEmi & "|" & VlrTotal & "|" & CpfCnpjConsumidor & "|" & QRCode)
         e.Graphics.DrawImage(qrCode1, 70, 380, 150, 150)
+        qrCode1.Dispose()
 
 
         '=========================================================================================================================================================================================================================================================
@@ -268,12 +281,14 @@ Public Class classImpressaoCancelamentoSAT
         tipo = BarcodeLib.TYPE.CODE128C
 
         ChaveCanceladaFormatada = Replace(ChaveCanceladaFormatada, " ", "")
+        If CBarras IsNot Nothing Then CBarras.Dispose()
         CBarras = b.Encode(tipo, ChaveCanceladaFormatada, Color.Black, Color.White)
         e.Graphics.DrawImage(CBarras, -2, 635, 290, 40)
         'CODIGO DE BARRAS------------
 
         Dim qrCode2A As Image = encoderQR.Encode(ChaveCanceladaFormatada & "|" & dEmi2 & "|" & VlrTotal2 & "|" & CPFCNPJ2 & "|" & QRCode2)
         e.Graphics.DrawImage(qrCode2A, 70, 700, 150, 150)
+        qrCode2A.Dispose()
     End Sub
 
 End Class
