@@ -128,6 +128,10 @@ Public Class classImpressaoVendaSAT
 
         End If
 
+        preview.Dispose()
+        thedocument.Dispose()
+        pd.Dispose()
+
     End Sub
     ''' <summary>
     ''' Runs once before the pages and leaves Conexao open. The item and customer queries in
@@ -164,6 +168,7 @@ Public Class classImpressaoVendaSAT
             eEndereco = MyDR("Endereço") & " " & MyDR("numero") & " " & MyDR("bairro") & " " & MyDR("cidade")
             eRazaoSocial = MyDR("Empresa")
         End If
+        MyDR.Close()
 
         BuscaCPFCNPJ()
 
@@ -198,6 +203,7 @@ Public Class classImpressaoVendaSAT
                     Sql = "SELECT cgccpf FROM clientes WHERE codigoCliente = ?"
                     cmd = New OleDbCommand(Sql, Conexao)
                     cmd.Parameters.AddWithValue("@cliente", Val(MyDR("cliente")))
+                    MyDR.Close()
                     MyDR = cmd.ExecuteReader
 
                     If MyDR.Read Then
@@ -213,6 +219,7 @@ Public Class classImpressaoVendaSAT
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, "Erro BuscaCPFCNPJ")
         End Try
+        MyDR.Close()
 
     End Sub
 
@@ -229,6 +236,7 @@ Public Class classImpressaoVendaSAT
 
             Dim LogoMarca As Bitmap = Image.FromFile(CaminhoLogoMarca)
             e.Graphics.DrawImage(LogoMarca, 15, Linha, 80, 70)
+            LogoMarca.Dispose()
 
             Linha += 13
             e.Graphics.DrawString(eFantasia, FonteCupomGrande, Brushes.Black, 102, Linha, CresceDireita)
@@ -302,7 +310,7 @@ Public Class classImpressaoVendaSAT
                 Prod = BLLProdutos.ConsultarProdutos(MyDR("produto"))
                 ' Verifica se é registro é diferente dos pseudo produtos
                 If Trim(Prod.Descricao).ToUpper = "DESCONTO" Then
-                    Desconto = MyDR("desconto")
+                    Desconto = Desconto + MyDR("desconto")
                 Else
                     e.Graphics.DrawString(Prod.Codigo, FonteNormal, Brushes.Black, 2, Linha, CresceDireita)
                     ' The description is split at 40 characters. The second part shares its line
@@ -349,10 +357,19 @@ Public Class classImpressaoVendaSAT
                     End If
                 End If
             End While
+            MyDR.Close()
             Next
 
         Catch ex As Exception
             MsgBox("Erro ao Inserir Produtos" & Err.Description, MsgBoxStyle.Critical, "Err")
+            e.Cancel = True
+            Linha = 0
+            TOTALCUPOM = 0
+            Desconto = 0
+            TotalImpostoIBPT = 0
+            Exit Sub
+        Finally
+            MyDR.Close()
         End Try
 
         ' With a discount, the subtotal, discount and net total are printed. Without one, a single
@@ -474,6 +491,7 @@ Public Class classImpressaoVendaSAT
             e.Graphics.DrawString(LinhaPontilhada, FonteCupomNegrito, Brushes.Black, 5, Linha, CresceDireita)
             Linha += 5
         End If
+        MyDR.Close()
 
         Dim Msg1, Msg2, Msg3 As String
         Msg1 = ""
@@ -550,6 +568,14 @@ Public Class classImpressaoVendaSAT
         If Reimpressao = "S" Then
             Dim rsult As New ArrayList
             rsult = BuscandoDadosXML()
+            If rsult.Count < 5 Then
+                e.Cancel = True
+                Linha = 0
+                TOTALCUPOM = 0
+                Desconto = 0
+                TotalImpostoIBPT = 0
+                Exit Sub
+            End If
 
             A1 = rsult(0)
             A2 = rsult(1)
@@ -673,8 +699,8 @@ Public Class classImpressaoVendaSAT
             MsgBox(ex.Message)
         End Try
 
-        ' On a load or parse failure the list comes back short or empty, and the caller reads
-        ' indices 0 to 4 without checking.
+        ' On a load or parse failure the list comes back short or empty, and the caller cancels
+        ' the page when it holds fewer than five entries.
         Return lista
 
     End Function
