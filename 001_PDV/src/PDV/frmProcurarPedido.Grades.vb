@@ -8,6 +8,7 @@ Partial Public Class frmProcurarPedido
             Conexao = New OleDb.OleDbConnection(PdvModulo.ConnectionString)
             Conexao.Open()
         End If
+        Try
 
         If cboxFiltroClass.Text = "Data" Then
             Dim DataIni As Date = dtDataInicialFiltro.Text
@@ -29,8 +30,8 @@ Partial Public Class frmProcurarPedido
         If RadioResumo.Checked = True Then
 
 
-            Sql = "  Select sum(qte) As Qtde,format(sum(valor*qte),'0.00') as Valor,produto,descrição  from pedidos "
-            Sql = Sql & " where   Pedidos.data >=#" & Format(CDate(dtDataInicialFiltro.Text), ("MM/dd/yyyy")) & "# and Pedidos.data <= #" & Format(CDate(dtDataFinalFiltro.Text), ("MM/dd/yyyy")) & "# "
+            Sql = "  Select sum(qte) As Qtde,format(sum(valor*qte),'0.00') as Valor,produto,descrição  from pedidos " & If(cboxFiltroClass.Text = "Nome Cliente", ", clientes ", "")
+            Sql = Sql & " where   Pedidos.data >=#" & Format(CDate(dtDataInicialFiltro.Text), ("MM/dd/yyyy")) & "# and Pedidos.data <= #" & Format(CDate(dtDataFinalFiltro.Text), ("MM/dd/yyyy")) & "# " & If(cboxFiltroClass.Text = "Nome Cliente", FiltroCliente, "")
             Sql = Sql & " and lançamento >0 " & ClassifiPedido & "  group by produto,descrição "
 
         Else
@@ -44,11 +45,13 @@ Partial Public Class frmProcurarPedido
 
         CarregaDataGridviewPedido()
 
+        Finally
         Me.Cursor = Cursors.Default
 
         If Conexao.State = ConnectionState.Open Then
             Conexao.Close()
         End If
+        End Try
 
     End Sub
     Sub chamaDataGridComandasAberto() 'MOSTRA COMANDAS EM ABERTO
@@ -149,8 +152,8 @@ Partial Public Class frmProcurarPedido
         If RadioResumo.Checked = True Then
 
 
-            Sql = "  select sum(qte) as Qtde,format(sum(valor*qte),'0.00') as Valor,produto,descrição  from pedidos "
-            Sql = Sql & " where   Pedidos.data >=#" & Format(CDate(dtDataInicialFiltro.Text), ("MM/dd/yyyy")) & "# and Pedidos.data <= #" & Format(CDate(dtDataFinalFiltro.Text), ("MM/dd/yyyy")) & "# and valor <0 "
+            Sql = "  select sum(qte) as Qtde,format(sum(valor*qte),'0.00') as Valor,produto,descrição  from pedidos " & If(cboxFiltroClass.Text = "Nome Cliente", ", clientes ", "")
+            Sql = Sql & " where   Pedidos.data >=#" & Format(CDate(dtDataInicialFiltro.Text), ("MM/dd/yyyy")) & "# and Pedidos.data <= #" & Format(CDate(dtDataFinalFiltro.Text), ("MM/dd/yyyy")) & "# and valor <0 " & If(cboxFiltroClass.Text = "Nome Cliente", FiltroCliente, "")
             Sql = Sql & " and lançamento >0 " & ClassifiPedido & "  group by produto,descrição "
 
         Else
@@ -177,6 +180,7 @@ Partial Public Class frmProcurarPedido
             Conexao = New OleDb.OleDbConnection(PdvModulo.ConnectionString)
             Conexao.Open()
         End If
+        Try
 
         If cboxFiltroClass.Text = "Data" Then
             Dim DataIni As Date = dtDataInicialFiltro.Text
@@ -294,11 +298,13 @@ Partial Public Class frmProcurarPedido
         LblSangria.Text = ("Sangrias R$ " & FormatNumber(ws_sangria, 2))
         LblSdoCaixa.Text = ("Sdo Caixa R$ " & FormatNumber(SaldoInicial + TotalVenda + TotalDevol - ws_sangria, 2))
 
+        Finally
         Me.Cursor = Cursors.Default
 
         If Conexao.State = ConnectionState.Open Then
             Conexao.Close()
         End If
+        End Try
 
 
     End Sub
@@ -323,7 +329,7 @@ Partial Public Class frmProcurarPedido
         Me.Cursor = Cursors.WaitCursor
 
 
-        Sql = "select  descrição,sum(qte) as Qtde from pedidos where data >=#" & Mid((dtDataInicialFiltro.Text), 7, 4) & "/" & Mid((dtDataInicialFiltro.Text), 4, 2) & "/" & Mid((dtDataInicialFiltro.Text), 1, 2) & "# and data <=#" & Mid((dtDataFinalFiltro.Text), 7, 4) & "/" & Mid((dtDataFinalFiltro.Text), 4, 2) & "/" & Mid((dtDataFinalFiltro.Text), 1, 2) & "#  and lançamento >0 group by descrição,qte  "
+        Sql = "select  descrição,sum(qte) as Qtde from pedidos where data >=#" & Mid((dtDataInicialFiltro.Text), 7, 4) & "/" & Mid((dtDataInicialFiltro.Text), 4, 2) & "/" & Mid((dtDataInicialFiltro.Text), 1, 2) & "# and data <=#" & Mid((dtDataFinalFiltro.Text), 7, 4) & "/" & Mid((dtDataFinalFiltro.Text), 4, 2) & "/" & Mid((dtDataFinalFiltro.Text), 1, 2) & "#  and lançamento >0 group by descrição  "
 
         DataGridProcuraPed.DataSource = Nothing
         da = New OleDb.OleDbDataAdapter(Sql, Conexao)
