@@ -24,6 +24,7 @@ Namespace Pdv
 
             ' Cell 0 of the selected row holds the order number.
             Dim NumeroPedido As Double
+            Dim PedidoExcluido As Boolean = False
             NumeroPedido = DataGridProcuraPed.CurrentRow.Cells(0).Value
             ' Every deletion step runs only when VerificarDataDoCaixa returns True. Otherwise the
             ' sub ends after the confirmation with no message.
@@ -46,6 +47,8 @@ Namespace Pdv
                     End If
                 Catch ex As Exception
                     MsgBox(Err.Description)
+                Finally
+                    CaixaModulo.MyDR.Close()
                 End Try
 
 
@@ -57,6 +60,7 @@ Namespace Pdv
                 ' cliente and status drive the refund, the status check and the customer code used
                 ' later.
                 CaixaModulo.Sql = "select * from pedidos where número = ? order by lançamento"
+                If CaixaModulo.Conexao.State = ConnectionState.Closed Then CaixaModulo.Conexao.Open()
                 CaixaModulo.cmd = New OleDb.OleDbCommand(CaixaModulo.Sql, CaixaModulo.Conexao)
                 CaixaModulo.cmd.Parameters.AddWithValue("?", NumeroPedido)
                 CaixaModulo.MyDR = CaixaModulo.cmd.ExecuteReader(CommandBehavior.CloseConnection)
@@ -121,6 +125,7 @@ Namespace Pdv
                                     CaixaModulo.cmd.Parameters.AddWithValue("?", NumeroPedido)
                                     CaixaModulo.cmd.ExecuteNonQuery()
                                     MeuLog.log(String.Format(Now & " - PDV - Pedido excluido: " & NumeroPedido), App_Path() & "LOGPDV.dat")
+                                    PedidoExcluido = True
 
                                 Catch ex As Exception
                                     ws_erro = "1"
@@ -128,7 +133,7 @@ Namespace Pdv
                                     MsgBox("Erro excluindo registro em pedidos: " & Err.Description)
                                 End Try
 
-                                MsgBox("Registro excluído.", MsgBoxStyle.Information)
+                                If ws_erro = "0" Then MsgBox("Registro excluído.", MsgBoxStyle.Information)
                             End If
 
 
@@ -166,14 +171,16 @@ Namespace Pdv
                 Catch ex As Exception
                     MsgBox("erroL490PP " & Err.Description, MsgBoxStyle.OkOnly, "")
 
+                Finally
+                    CaixaModulo.MyDR.Close()
                 End Try
 
                 'somar o valor do pedido cancelado no saldo
                 If ws_erro = "0" AndAlso
-                    Cantina AndAlso PdvModulo.ws_codcli > 0 Then
+                    PedidoExcluido AndAlso Cantina AndAlso PdvModulo.ws_codcli > 0 Then
                     Try
                         ' The refund runs only for canteen customers with a code above zero and
-                        ' only when no earlier step set ws_erro. It reads the current online
+                        ' only when the order was deleted and no earlier step set ws_erro. It reads the current online
                         ' balance first so the sum is based on the server value.
                         PdvModulo.Saldo = oCreditos.consultarCreditoPorRGM(PdvModulo.ws_codcli)
                         ' The new balance is the online balance plus the order value. For example,
@@ -254,8 +261,9 @@ Namespace Pdv
                 DataGridProcuraPed.CurrentRow.Cells("recebimento").Value.ToString.ToUpper.Contains("SALDO") Then
 
 
-                ' Replaces the shared connection with a new one, so any earlier reader on it is no
-                ' longer used.
+                ' Closes the shared connection and replaces it with a new one, so any earlier reader
+                ' on it is no longer used.
+                CaixaModulo.Conexao.Close()
                 CaixaModulo.Conexao = New OleDb.OleDbConnection(PdvModulo.ConnectionString)
 
                 If CaixaModulo.Conexao.State = ConnectionState.Closed Then CaixaModulo.Conexao.Open()
@@ -273,7 +281,7 @@ Namespace Pdv
                     MeuLog.log(String.Format(Now & " - PDV - excluido documento: " & NumeroPedido), App_Path() & "LOGPDV.dat")
 
                 Catch ex As Exception
-                    MeuLog.log(String.Format(Now & " - PDV - excluindo documento: " & NumeroPedido & " " & Err.Description & " " & CaixaModulo.MySql), App_Path() & "LOGPDV.dat")
+                    MeuLog.log(String.Format(Now & " - PDV - excluindo documento: " & NumeroPedido & " " & Err.Description & " " & CaixaModulo.Sql), App_Path() & "LOGPDV.dat")
 
                     MsgBox("Erro excluindo registro no caixa." & Err.Description)
                     Exit Sub
@@ -298,6 +306,7 @@ Namespace Pdv
             End If
 
             '''EXCLUIR CAIXA-------------------------------------
+            CaixaModulo.Conexao.Close()
             CaixaModulo.Conexao = New OleDb.OleDbConnection(PdvModulo.ConnectionString)
 
             If CaixaModulo.Conexao.State = ConnectionState.Closed Then CaixaModulo.Conexao.Open()
@@ -307,7 +316,7 @@ Namespace Pdv
                 Else
                     ' On Access the entry is matched by recebimento. On SQL it is matched by
                     ' documento, both within the row's date.
-                    CaixaModulo.Sql = "delete * from caixa where data =#" & DataGridProcuraPed.CurrentRow.Cells("data").Value & "# and  recebimento =?"
+                    CaixaModulo.Sql = "delete * from caixa where data =#" & PdvModulo.ConverteData(DataGridProcuraPed.CurrentRow.Cells("data").Value) & "# and  recebimento =?"
                 End If
 
                 CaixaModulo.cmd = New OleDb.OleDbCommand(CaixaModulo.Sql, CaixaModulo.Conexao)
@@ -317,7 +326,7 @@ Namespace Pdv
                 MeuLog.log(String.Format(Now & " - PDV - excluido documento: " & NumeroPedido), App_Path() & "LOGPDV.dat")
 
             Catch ex As Exception
-                MeuLog.log(String.Format(Now & " - PDV - excluindo documento: " & NumeroPedido & " " & Err.Description & " " & CaixaModulo.MySql), App_Path() & "LOGPDV.dat")
+                MeuLog.log(String.Format(Now & " - PDV - excluindo documento: " & NumeroPedido & " " & Err.Description & " " & CaixaModulo.Sql), App_Path() & "LOGPDV.dat")
 
                 MsgBox("Erro excluindo registro no caixa." & Err.Description)
                 ' Exit here keeps the receipts when the cash deletion fails.
