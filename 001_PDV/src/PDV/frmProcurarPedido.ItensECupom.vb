@@ -36,7 +36,7 @@ Partial Public Class frmProcurarPedido
         Me.DataGridViewItens.DataSource = ds.Tables("Pedido")
         ' layout dos dados 
 
-        With DataGridProcuraPed.RowTemplate
+        With DataGridViewItens.RowTemplate
             .Height = 20
             .MinimumHeight = 20
         End With
@@ -223,6 +223,10 @@ Partial Public Class frmProcurarPedido
         Catch ex As Exception
             MsgBox(ex.Message)
             MeuLog.log(String.Format(Now & " - PDV - Erro verificando ultimo pedido: " & Err.Description & " " & MySql), App_Path() & "LOGPDV.dat")
+            Exit Sub
+        Finally
+            If MyDrCódigo IsNot Nothing Then MyDrCódigo.Close()
+            Conexao.Close()
         End Try
 
         'grava itens 
@@ -307,6 +311,7 @@ Partial Public Class frmProcurarPedido
                 MeuLog.log(String.Format(Now & " - PDV - estorno - Erro Inserindo itens no pedido: " & Err.Description & " " & MySql), App_Path() & "LOGPDV.dat")
             End Try
         Next
+        Conexao.Close()
     End Sub
 
 End Class
