@@ -195,8 +195,8 @@ Partial Public Class frmProcurarPedido
                 TipoEmissaoSAT = "Busca"
                 WS_Opção = "ProcurarPedidos"
                 ws_cpf = ""
-                ' Only a null key counts as missing, so a row with an empty key is skipped.
-                If Not IsDBNull(Row.Cells("chave").Value()) Then
+                ' A null or empty key counts as missing, so only a row with a filled key is skipped.
+                If Not IsDBNull(Row.Cells("chave").Value()) AndAlso Convert.ToString(Row.Cells("chave").Value()).Trim <> "" Then
                     ' quando Mudar o motivo para Autorizado o uso da NF-e
                     If Row.Cells("Motivo").Value = "Autorizado o uso da NF-e" Then
                         MsgBox("Atenção! Cupom Fiscal já emitido para o pedido: " & Row.Cells(0).Value, MsgBoxStyle.Information)
