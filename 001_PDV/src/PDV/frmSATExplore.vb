@@ -56,6 +56,8 @@ Public Class frmSATExplore
             dgvPedidosSAT.DataSource = dt
         Catch ex As Exception
             MsgBox(ex.Message)
+        Finally
+            If ConexaoSAT IsNot Nothing Then ConexaoSAT.Close()
         End Try
         With dgvPedidosSAT
             .GridColor = Color.Red
@@ -215,8 +217,13 @@ Public Class frmSATExplore
                 ' CUP_ECF stays 0 when no row has this key.
                 CUP_ECF = MyDR!nCFE
             End If
+            MyDR.Close()
         Catch ex As Exception
             MsgBox(ex.Message + "")
+            If ConexaoSAT IsNot Nothing AndAlso ConexaoSAT.State = ConnectionState.Open Then
+                ConexaoSAT.Close()
+            End If
+            Return "N"
         End Try
         ' A cancelled row ('2') for the same order and nCFe overrides the flag taken from the
         ' grid.
@@ -257,22 +264,27 @@ Public Class frmSATExplore
 
     Private Sub cmdCancelarCupom_Click(sender As Object, e As EventArgs) Handles cmdCancelarCupom.Click
         ' Passes Pedido and Chave from the selected row. The reload afterwards lists every status.
+        If dgvPedidosSAT.CurrentRow Is Nothing Then Exit Sub
         GeraCancel.GeraCancelamentoSAT(dgvPedidosSAT.CurrentRow.Cells(0).Value, dgvPedidosSAT.CurrentRow.Cells(5).Value)
         QueryDataGridView()
     End Sub
 
     Private Sub cmdReimprimirCFe_Click(sender As Object, e As EventArgs) Handles cmdReimprimirCFe.Click
         Dim Pedido, Flag As String
+        If dgvPedidosSAT.CurrentRow Is Nothing Then Exit Sub
         Pedido = dgvPedidosSAT.CurrentRow.Cells(0).Value
         Flag = dgvPedidosSAT.CurrentRow.Cells(3).Value
         Select Case Flag
             Case "0"
-                ' The print code runs while Reimpressao is "S". If ParametrosImpressao throws, the
-                ' flag stays "S".
+                ' The print code runs while Reimpressao is "S". The flag returns to "N" even if
+                ' ParametrosImpressao throws.
                 ModuloSAT.Reimpressao = "S"
-                Dim ImprimirCFe As New classImpressaoVendaSAT
-                ImprimirCFe.ParametrosImpressao(Pedido, PIPES)
-                ModuloSAT.Reimpressao = "N"
+                Try
+                    Dim ImprimirCFe As New classImpressaoVendaSAT
+                    ImprimirCFe.ParametrosImpressao(Pedido, PIPES)
+                Finally
+                    ModuloSAT.Reimpressao = "N"
+                End Try
             Case "1"
                 MsgBox("Não é Possível Reimprimir Um CFe Rejeitado", vbCritical, "ATENÇÃO")
             Case "2"
