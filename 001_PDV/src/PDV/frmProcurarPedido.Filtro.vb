@@ -177,7 +177,7 @@ Partial Public Class frmProcurarPedido
             ' of the method.
             WS_Opção = ""
             For Each oRow As DataGridViewRow In DataGridProcuraPed.Rows
-                If DataGridProcuraPed.Rows(oRow.Index).Cells("obs").Value <> "Cancelado" Then
+                If DataGridProcuraPed.Rows(oRow.Index).Cells("obs").Value.ToString <> "Cancelado" Then
                     TotalizaCupomEmitido += DataGridProcuraPed.Rows(oRow.Index).Cells("valor").Value
                     ' The folder is the four-digit year and two-digit month of today, not of the
                     ' row. Issued receipts use the AD prefix and cancelled ones use ADC, both
