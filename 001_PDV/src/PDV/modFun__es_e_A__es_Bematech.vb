@@ -77,8 +77,8 @@ Module modFunções_e_Ações_Bematech
         Retorno = ModuloBematech.Bematech_FI_VerificaZPendente(lStringReturn)
         ' The flag is compared with 0 and 1; any other value leaves Mensagem unchanged.
         Select Case lStringReturn
-            Case 0 : Mensagem = "PRODUÇÃO"
-            Case 1 : Mensagem = "FAZER REDUÇÃO"
+            Case "0" : Mensagem = "PRODUÇÃO"
+            Case "1" : Mensagem = "FAZER REDUÇÃO"
         End Select
 
         'StatusImpressoraMFD
