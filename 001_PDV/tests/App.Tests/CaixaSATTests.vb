@@ -141,6 +141,8 @@ Public Class CaixaSATTests
         Dim cliente = New Random().Next(100000, 999999)
         Executar(ConnectionString, "insert into clientes (codigoCliente, RazaoSocial, Pessoa) values (?, 'JOSE', 'F')", cliente)
         Dim números = {NovoPedido(cliente), NovoPedido(cliente)}
+        ' A description with "&" goes into the CF-e as text.
+        Executar(ConnectionString, "update produtos set estoque_descrição = 'SUCO & CIA' where estoque_codigo = ?", "C" & números(0))
         For Each n In números
             ' As receiving leaves the order (with the seller 0 of the shipped ResponsavelPedido=N).
             Executar(ConnectionString, "update pedidos set status = '1' where número = ?", CInt(n))

@@ -103,7 +103,7 @@ Public Class CaixaTelasTests
         End Try
     End Sub
 
-    ' F5: sorted by Estado (the SELECT's UF), by Telefone and by Empresa/Nome, the order it opens with; the cantina extract (Extrato) of one opens with his sale.
+    ' F5: sorted by Estado (the SELECT's UF), by Telefone and by Empresa/Nome, the order it opens with; the cantina extract (Extrato) of one opens with his sales, to the end of the end day.
     <Fact>
     Public Sub ClientesPorEstadoETelefoneEExtrato()
         Dim código = New Random().Next(100000, 999999)
@@ -129,10 +129,13 @@ Public Class CaixaTelasTests
         ConnectionStringSaldo = "Provider=SQLOLEDB;Data Source=127.0.0.1;Initial Catalog=cantina" : codcli = código
         conexaoCantina = Activator.CreateInstance(GetType(Caixa).Assembly.GetType("System.Data.OleDb.OleDbConnection"), {ConnectionStringSaldo})
         Executar(ConnectionStringSaldo, "insert into vendas (a_rgm, pedido, produto, descrição, qtde, valor, data, contador) values (?, 1, 'P1', 'SUCO', 2, 4.5, ?, 1)", código, Today)
+        ' A sale later in the day than the time the end picker holds is still the end day's.
+        Executar(ConnectionStringSaldo, "insert into vendas (a_rgm, pedido, produto, descrição, qtde, valor, data, contador) values (?, 2, 'P2', 'AGUA', 1, 2, ?, 2)", código, Today.AddMinutes(1439))
         Try
             Using janelas As New Avisos, extrato As New Extrato
                 extrato.Show()
                 Assert.Equal("SUCO", CStr(extrato.DataGridView1.Rows(0).Cells("descrição").Value))
+                Assert.Equal("AGUA", CStr(extrato.DataGridView1.Rows(1).Cells("descrição").Value))
             End Using
         Finally
             ConnectionStringSaldo = cantina
@@ -302,9 +305,11 @@ Public Class CaixaTelasTests
             Using tela As New FrmConfigurarINI
                 tela.Show()
                 tela.txtNCMpadrão.Text = "21069090"
+                tela.CheckOffLine.Checked = True
                 tela.Button1.PerformClick()
             End Using
             Assert.Equal("21069090", Fu_le_Meuini("PDV", "NCMPadrao", 20))
+            Assert.Equal("S", Fu_le_Meuini("PDV", "UtilizarOFFLine", 3).Trim)
         Finally
             IO.File.WriteAllBytes(ini, antes)
         End Try
@@ -340,6 +345,10 @@ Public Class CaixaTelasTests
             tela.TxtOutros.Text = "15,00"
             Assert.Equal(15D, CDec(tela.TxtRecebido.Text))
             Assert.Equal(4D, CDec(tela.txtTroco.Text))
+            ' Up from an emptied cash field counts it as zero.
+            tela.TxtDinheiro.Text = ""
+            Tecla(tela.TxtDinheiro, Keys.Up)
+            Assert.Equal(15D, CDec(tela.TxtRecebido.Text))
         End Using
     End Sub
 End Class
