@@ -50,6 +50,8 @@ Public Module Monitor
         For i = 1 To 50
             Try
                 Texto = File.ReadAllText(Ent)
+                ' The program creates ent.txt and then writes its line: a file not yet ending in one is read again later.
+                If Not Texto.EndsWith(vbLf) Then Return
                 File.Delete(Ent)
                 Exit For
             Catch ex As IOException
