@@ -180,11 +180,9 @@ Public Class classImpressaoCancelamentoSAT
         '=======================================================================================================================================================================
         'RECARREGAR O XML DO CFe AUTORIZADO ANTERIORMENTE
         Dim hoje As Date = Today
-        Dim arquivoCFe As String = CaixaModulo.PastaSistema & "\SAT\Autorizadas\" & Format(hoje.Month, "#00") & "-" & hoje.Year & "\CFe" & ChaveCFeCancelar & ".xml"
-        If Not System.IO.File.Exists(arquivoCFe) Then
-            Dim mesAnterior As Date = hoje.AddMonths(-1)
-            arquivoCFe = CaixaModulo.PastaSistema & "\SAT\Autorizadas\" & Format(mesAnterior.Month, "#00") & "-" & mesAnterior.Year & "\CFe" & ChaveCFeCancelar & ".xml"
-        End If
+        Dim arquivoDoMês = Function(dia As Date) CaixaModulo.PastaSistema & "\SAT\Autorizadas\" & Format(dia.Month, "#00") & "-" & dia.Year & "\CFe" & ChaveCFeCancelar & ".xml"
+        Dim arquivoCFe As String = arquivoDoMês(hoje)
+        If Not System.IO.File.Exists(arquivoCFe) Then arquivoCFe = arquivoDoMês(hoje.AddMonths(-1))
         Dim filedoc As XDocument = XDocument.Load(arquivoCFe)
 
 

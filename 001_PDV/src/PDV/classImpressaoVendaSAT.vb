@@ -363,10 +363,7 @@ Public Class classImpressaoVendaSAT
         Catch ex As Exception
             MsgBox("Erro ao Inserir Produtos" & Err.Description, MsgBoxStyle.Critical, "Err")
             e.Cancel = True
-            Linha = 0
-            TOTALCUPOM = 0
-            Desconto = 0
-            TotalImpostoIBPT = 0
+            ZerarTotais()
             Exit Sub
         Finally
             MyDR.Close()
@@ -570,10 +567,7 @@ Public Class classImpressaoVendaSAT
             rsult = BuscandoDadosXML()
             If rsult.Count < 5 Then
                 e.Cancel = True
-                Linha = 0
-                TOTALCUPOM = 0
-                Desconto = 0
-                TotalImpostoIBPT = 0
+                ZerarTotais()
                 Exit Sub
             End If
 
@@ -632,11 +626,15 @@ Public Class classImpressaoVendaSAT
         ' PrintPage can run more than once for the same document, for example when printing from
         ' the preview window. These totals are class fields that only ever grow, so they are
         ' zeroed here or the next rendering would double them.
+        ZerarTotais()
+
+    End Sub
+
+    Private Sub ZerarTotais()
         Linha = 0
         TOTALCUPOM = 0
         Desconto = 0
         TotalImpostoIBPT = 0
-
     End Sub
 
     Private Sub Final_Print(ByVal sender As System.Object, ByVal byvale As System.Drawing.Printing.PrintEventArgs)
