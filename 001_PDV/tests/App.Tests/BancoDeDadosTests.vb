@@ -8,22 +8,19 @@ Friend Module Programa
     Friend Sub AbrirBancos()
         SyncLock GetType(Programa)
             If aberto Then Return
-            BaseDoPrograma()
+            ' App_Path() is the AppDomain's base folder, which ends in a separator when the program
+            ' runs; xunit's test domain leaves it out. Mono runs PdvModulo's initialiser, which reads
+            ' it, as soon as it compiles a method that uses the module, so it runs again here.
+            Dim setup = CType(GetType(AppDomain).GetProperty("SetupInformationNoCopy", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(AppDomain.CurrentDomain), AppDomainSetup)
+            If Not setup.ApplicationBase.EndsWith("/") Then
+                setup.ApplicationBase &= "/"
+                GetType(PdvModulo).TypeInitializer.Invoke(Nothing, Nothing)
+            End If
             Using New Avisos
                 Call New Caixa().AbreBancodeDados("1")
             End Using
             aberto = True
         End SyncLock
-    End Sub
-
-    ' App_Path() is the AppDomain's base folder, which ends in a separator when the program runs;
-    ' xunit's test domain leaves it out. Mono runs PdvModulo's initialiser, which reads it, as soon as
-    ' it compiles a method that uses the module, so the initialiser runs again once it is set.
-    Friend Sub BaseDoPrograma()
-        Dim setup = CType(GetType(AppDomain).GetProperty("SetupInformationNoCopy", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(AppDomain.CurrentDomain), AppDomainSetup)
-        If setup.ApplicationBase.EndsWith("/") Then Return
-        setup.ApplicationBase &= "/"
-        GetType(PdvModulo).TypeInitializer.Invoke(Nothing, Nothing)
     End Sub
 
     ' Runs one statement the way the program does, through its System.Data.OleDb, with positional ? values.

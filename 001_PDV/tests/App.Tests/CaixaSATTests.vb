@@ -37,7 +37,6 @@ Friend Class SobAvisos
     Private Janelas As Avisos
 
     Public Overrides Sub Before(Teste As Reflection.MethodInfo)
-        BaseDoPrograma()
         Janelas = New Avisos With {.Espera = 10}
     End Sub
 
