@@ -335,7 +335,7 @@ Module ModuloGeral
 
 
             ws_erro = 0
-            ' Contador is not reset here, so it continues from its value after the first wait.
+            Contador = 0
             Do While Dir(PathSaiNfe) = ""
                 Threading.Thread.Sleep(1000)
                 Contador += 1
@@ -381,9 +381,15 @@ Module ModuloGeral
             LimparLog.logEvento(PathSaiNfe)
             ' 28-06-2018
             MeuLog.log("SAT.Inicializar", PathEntNfe)
-            ' Waits with no retry limit until the monitor writes sai.txt.
+            ' Waits about 20 seconds, as for the monitor above, for sai.txt.
+            Contador = 0
             Do While Dir(PathSaiNfe) = ""
                 Threading.Thread.Sleep(1000)
+                Contador += 1
+                If Contador > 20 Then
+                    ws_ok = False
+                    Exit Do
+                End If
             Loop
 
             Threading.Thread.Sleep(1000)
@@ -401,8 +407,14 @@ Module ModuloGeral
             LimparLog.logEvento(PathSaiNfe)
             '28-06-2018
             MeuLog.log("SAT.ConsultarSAT", PathEntNfe)
+            Contador = 0
             Do While Dir(PathSaiNfe) = ""
                 Threading.Thread.Sleep(1000)
+                Contador += 1
+                If Contador > 20 Then
+                    ws_ok = False
+                    Exit Do
+                End If
             Loop
             Threading.Thread.Sleep(1000)
             LerLog.log(ws_nota, PathSaiNfe)
@@ -420,8 +432,14 @@ Module ModuloGeral
             LimparLog.logEvento(PathSaiNfe)
             '28-06-2018
             MeuLog.log("SAT.ConsultarStatusOperacional", PathEntNfe)
+            Contador = 0
             Do While Dir(PathSaiNfe) = ""
                 Threading.Thread.Sleep(1000)
+                Contador += 1
+                If Contador > 20 Then
+                    ws_ok = False
+                    Exit Do
+                End If
             Loop
 
             Threading.Thread.Sleep(1000)

@@ -110,10 +110,13 @@ Partial Public Class NFCe_Gerenciador
         ws_função = "CriarSefaz"
         MeuLog.log("NFE.CriarNFe(" & App_Path() & "nfe\" & ws_Nota & ".txt)", PathEntNfe)
         System.Threading.Thread.Sleep(1000)
-        ' This wait ends only when the monitor writes a response. There is no attempt counter
-        ' here, unlike the print routine.
+        ' Each wait below ends when the monitor writes a response, or after 100 tries as in the
+        ' print routine; ws_ok then stays False.
+        Contador = 0
         While Dir(PathSaiNfe) = ""
             System.Threading.Thread.Sleep(1000)
+            Contador = Contador + 1
+            If Contador > 100 Then Exit While
         End While
         ' The reader sets ws_ok, Xmotivo and the other globals from the response. It also sets
         ' ws_chave, which the sign, validate and send commands use.
@@ -144,8 +147,11 @@ Partial Public Class NFCe_Gerenciador
         LimparLog2.logEvento(PathSaiNfe)
         MeuLog.log("NFE.AssinarNfe(" & PathLogs & "\" & ws_chave & "-nfe.xml)", PathEntNfe)
         'esperar criar
+        Contador = 0
         While Dir(PathSaiNfe) = ""
             System.Threading.Thread.Sleep(1000)
+            Contador = Contador + 1
+            If Contador > 100 Then Exit While
         End While
         LerLog_NFCe.log(ws_Nota, PathSaiNfe)
         If Not ws_ok Then
@@ -164,8 +170,11 @@ Partial Public Class NFCe_Gerenciador
         ws_ok = False
         LimparLog2.logEvento(PathSaiNfe)
         MeuLog.log("NFE.ValidarNfe(" & PathLogs & "\" & ws_chave & "-nfe.xml)", PathEntNfe)
+        Contador = 0
         While Dir(PathSaiNfe) = ""
             System.Threading.Thread.Sleep(1000)
+            Contador = Contador + 1
+            If Contador > 100 Then Exit While
         End While
         LerLog_NFCe.log(ws_Nota, PathSaiNfe)
         ' A validation failure is logged and shown, but the send step still runs.
@@ -189,8 +198,11 @@ Partial Public Class NFCe_Gerenciador
         Recibo = ""
         LimparLog2.logEvento(PathSaiNfe)
         MeuLog.log("NFE.EnviarNfe(" & PathLogs & "\" & ws_chave & "-nfe.xml,1,1,0,1,1)", PathEntNfe)
+        Contador = 0
         While Dir(PathSaiNfe) = ""
             System.Threading.Thread.Sleep(2000)
+            Contador = Contador + 1
+            If Contador > 100 Then Exit While
         End While
         ' For numbers starting with "65", the reader gets the six characters after that prefix.
         ' For example, "65123456" becomes "123456".

@@ -49,9 +49,12 @@ Partial Public Class NFCe_Gerenciador
         End If
 
         ' Blocks the UI thread in one-second steps until the fiscal component writes its response
-        ' file. The loop has no other exit, so a response that never arrives hangs the screen.
+        ' file, for at most about 100 tries, as ImprimirDanfeACBR does.
+        Contador = 0
         Do While Dir(PathSaiNfe) = ""
             Thread.Sleep(1000)
+            Contador += 1
+            If Contador > 100 Then Exit Do
         Loop
 
         ' Waits one more second after the file appears, so it is read only after the component has
@@ -104,6 +107,8 @@ Partial Public Class NFCe_Gerenciador
             Thread.Sleep(2000)
             Do While Dir(PathSaiNfe) = ""
                 Thread.Sleep(1000)
+                Contador += 1
+                If Contador > 100 Then Exit Do
             Loop
 
             Thread.Sleep(1000)

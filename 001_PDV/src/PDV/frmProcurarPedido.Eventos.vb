@@ -60,10 +60,12 @@ Partial Public Class frmProcurarPedido
                         Call MeuLog.log("NFE.ImprimirDanfe(" & NomeArquivoSat & ")", PathEntNfe)
                     End If
                     ' The monitor's answer is awaited by checking for the answer file once a
-                    ' second. There is no time limit, so this screen stays blocked until that file
-                    ' appears.
+                    ' second, for at most 100 tries, as ImprimirDanfeACBR does.
+                    Contador = 0
                     While Dir(PathSaiNfe) = ""
                         Threading.Thread.Sleep(1000)
+                        Contador = Contador + 1
+                        If Contador > 100 Then Exit While
                     End While
                     ' Ler Retorno 
                     LerLog.log(ws_nota, PathSaiNfe)
@@ -101,8 +103,11 @@ Partial Public Class frmProcurarPedido
                         ' Log Impresso 
                         Call MeuLog.log("SAT.ImprimirExtratoVenda(" & NomeArquivoSat & ")", PathEntNfe)
                         ' Esperar um segundo 
+                        Contador = 0
                         While Dir(PathSaiNfe) = ""
                             Threading.Thread.Sleep(1000)
+                            Contador = Contador + 1
+                            If Contador > 100 Then Exit While
                         End While
 
                         ' Ler Retorno 
