@@ -148,7 +148,7 @@ Public Class FrmAberturaDeCaixa
             If ModuloGeral.TipoBcoDados = "SQL" Then
                 Sql = " update status set Retiradat='" & PdvModulo.ConverteDataSQL(Today) & "'"
             Else
-                Sql = " update status set Retiradat=#" & Today & "#"
+                Sql = " update status set Retiradat=#" & Format(Today, "MM/dd/yyyy") & "#"
             End If
             Try
 
@@ -260,7 +260,7 @@ Public Class FrmAberturaDeCaixa
             ' set to '1'.
             Sql = " update caixa set movto='1' where recebimento ='Saldo Inicial' and data ='" & PdvModulo.ConverteDataSQL(Today) & "' and operador=? and movto='0' "
         Else
-            Sql = " update caixa set movto='1' where recebimento ='Saldo Inicial' and data =#" & Format(Today.ToShortDateString, "") & "# and operador=? and movto='0' "
+            Sql = " update caixa set movto='1' where recebimento ='Saldo Inicial' and data =#" & Format(Today, "MM/dd/yyyy") & "# and operador=? and movto='0' "
         End If
         Try
 
@@ -306,7 +306,7 @@ Public Class FrmAberturaDeCaixa
                 ' shows 400,00.
                 MySql = "select sum(valor) as soma from caixa where data ='" & PdvModulo.ConverteDataSQL(Today) & "' and (recebimento ='Saldo Inicial' or recebimento like '%Dinheiro%')"
             Else
-                MySql = "select sum(valor) as soma from caixa where data =#" & Today.ToShortDateString & "# and (recebimento ='Saldo Inicial' or recebimento like '%Dinheiro%')"
+                MySql = "select sum(valor) as soma from caixa where data =#" & Format(Today, "MM/dd/yyyy") & "# and (recebimento ='Saldo Inicial' or recebimento like '%Dinheiro%')"
             End If
 
             Try
@@ -343,7 +343,7 @@ Public Class FrmAberturaDeCaixa
                 ' first one's amount too.
                 MySql = "select sum(valor) as soma from caixa where data ='" & PdvModulo.ConverteDataSQL(Today) & "' and dc='D'"
             Else
-                MySql = "select sum(valor) as soma from caixa where data =#" & Today.ToShortDateString & "# and dc='D'"
+                MySql = "select sum(valor) as soma from caixa where data =#" & Format(Today, "MM/dd/yyyy") & "# and dc='D'"
             End If
             Try
                 Conexao = New OleDbConnection(ConnectionString)

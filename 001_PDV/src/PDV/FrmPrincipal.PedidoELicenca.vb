@@ -227,7 +227,7 @@ Partial Public Class FrmPrincipal
         End If
         '--- EXIBIR MENSAGEM DO RETIRAS DO AGRUPAMENTO DE PEDIDOS.
         Try
-            MySql = " Select count(*) as retiras From retirada Where Data >= #" & Today.ToShortDateString & "# And pedidoagrupado <> '' and flag <> 'P' "
+            MySql = " Select count(*) as retiras From retirada Where Data >= #" & Format(Today, "MM/dd/yyyy") & "# And pedidoagrupado <> '' and flag <> 'P' "
             If Conexao.State = ConnectionState.Closed Then Conexao.Open()
             cmd = New OleDbCommand(MySql, Conexao)
             MyDR = cmd.ExecuteReader(CommandBehavior.CloseConnection)

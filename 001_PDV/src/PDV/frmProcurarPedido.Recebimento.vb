@@ -114,7 +114,7 @@ Partial Public Class frmProcurarPedido
     Private Sub VerificarTotalVendido()
 
         Try
-            MySql = " select sum(valor) as Vendas,sum(vicms) as ValorIcms from pedidossat where data >= #" + dtDataInicialFiltro.Value.ToShortDateString + "# And data <= #" + dtDataFinalFiltro.Value.ToShortDateString + "#"
+            MySql = " select sum(valor) as Vendas,sum(vicms) as ValorIcms from pedidossat where data >= #" + Format(dtDataInicialFiltro.Value, "MM/dd/yyyy") + "# And data <= #" + Format(dtDataFinalFiltro.Value, "MM/dd/yyyy") + "#"
             ConexaoSAT = New OleDbConnection(ConnectionStringSAT)
 
             If ConexaoSAT.State = ConnectionState.Closed Then

@@ -64,11 +64,36 @@ Public Class CaixaTelasTests
         End Try
     End Sub
 
-    ' F4, Delete on an order of the day: its cash entry and its rows go, after the confirmation.
+    ' F7: the period's SAT sales are summed, on a date whose day could be read as its month (5 April).
+    <Fact>
+    Public Sub VendasSATDoPeríodo()
+        Dim dia = New Date(New Random().Next(2001, 2010), 4, 5)
+        Executar(ConnectionStringSAT, "delete from PedidosSAT where Data = ?", dia)
+        Executar(ConnectionStringSAT, "insert into PedidosSAT (Pedido, Data, Flag, Valor, vicms) values (1, ?, '0', 7.25, 0.5)", dia)
+        Dim tela = CType(Padrão("frmProcurarPedido"), frmProcurarPedido)
+        Try
+            tela.Show()
+            tela.dtDataInicialFiltro.Value = dia : tela.dtDataFinalFiltro.Value = dia
+            Using janelas As New Avisos
+                Tecla(tela, Keys.F7)
+                Assert.Equal({"Vendas do período R$ 7,25 Valor ICMS R$ 0,50"}, janelas.Textos)
+            End Using
+        Finally
+            tela.Close()
+        End Try
+    End Sub
+
+    ' F4, Delete on an order of the day: its cash entry and its rows go, after the confirmation. The
+    ' order of a cantina student with two credit rows (6,00 and 4,00) gives its 30,75 back: 40,75 in all.
     <Fact>
     Public Sub ExcluirPedidoComSeuCaixa()
-        Dim número = CaixaSATTests.NovoPedido()
+        Dim aluno = New Random().Next(100000, 999999)
+        Executar(ConnectionString, "insert into clientes (codigoCliente, RazaoSocial, Pessoa) values (?, 'ALUNO', 'F')", aluno)
+        Dim número = CaixaSATTests.NovoPedido(aluno)
         Executar(ConnectionString, "insert into caixa (lançamento, data, dc, recebimento, valor, documento) values (1, ?, 'C', 'Dinheiro', 30.75, ?)", Today, número)
+        Dim cantinaAntes = ConnectionStringSaldo, servidorCantina = "Provider=SQLOLEDB;Data Source=127.0.0.1;Initial Catalog=cantina"
+        ConnectionStringSaldo = servidorCantina : Cantina = True
+        Executar(servidorCantina, "insert into creditos (a_rgm, lançamento, saldo, credito) values (?, 1, 6, 10), (?, 2, 4, 4)", aluno, aluno)
         Dim tela = CType(Padrão("frmProcurarPedido"), frmProcurarPedido)
         Dim avisos As List(Of String)
         Try
@@ -81,7 +106,9 @@ Public Class CaixaTelasTests
             End Using
         Finally
             tela.Close()
+            Cantina = False : ConnectionStringSaldo = cantinaAntes : ws_codcli = 0
         End Try
+        Assert.Equal(40.75D, CDec(Executar(servidorCantina, "select sum(saldo) from creditos where a_rgm = ?", aluno)))
         Assert.Contains("Registro excluído.", avisos)
         Assert.Equal(0, CInt(Executar(ConnectionString, "select count(*) from pedidos where número = ?", CInt(número))))
         Assert.Equal(0, CInt(Executar(ConnectionString, "select count(*) from caixa where documento = ?", número)))

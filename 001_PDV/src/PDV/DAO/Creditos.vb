@@ -10,10 +10,10 @@ Public Class Creditos
         Return ConsultarSaldo(MySql)
     End Function
     Public Function AtualizarSaldoPorRGM(RGM As Double, Saldo As Decimal)
-        ' The same saldo goes to every row with this a_rgm, so with two such rows a later
-        ' consultarCreditoPorRGM returns twice Saldo. The comma becomes a dot so a
-        ' culture-formatted 12,50 is sent as '12.50'.
-        MySql = " update Creditos set saldo ='" & Saldo.ToString.Replace(",", ".") & "' where a_rgm= " & RGM
+        ' The balance is the sum of the rows: the row with the highest lançamento, the one the
+        ' sale debits, takes the difference, so consultarCreditoPorRGM then returns Saldo. The
+        ' comma becomes a dot so a culture-formatted 12,50 is sent as '12.50'.
+        MySql = " update Creditos set saldo = saldo + " & Saldo.ToString.Replace(",", ".") & " - (select sum(saldo) from creditos where a_rgm= " & RGM & ") where a_rgm= " & RGM & " and lançamento = (select max(lançamento) from creditos where a_rgm= " & RGM & ")"
         ' An UPDATE returns no rows, so this yields Nothing on success; an error is shown and
         ' then raised to the caller.
         Return Consultar(MySql)
