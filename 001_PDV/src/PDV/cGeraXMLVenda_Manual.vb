@@ -164,9 +164,6 @@ Public Class cGeraXMLVenda_Manual
         If Not PedidoItens.desconto = 0 Then
             XML = "<vDesc>" & Replace(Format(PedidoItens.desconto, "##0.00"), ",", ".") & "</vDesc>"
             objLogFile.WriteLine(XML)
-            ' The round trip through Format rounds the discount to two places, so TotalDesc adds
-            ' the same amount written in vDesc.
-            TotalDesc += Format(PedidoItens.desconto, "##,##0.00")
         End If
         XML = "</prod>"
         objLogFile.WriteLine(XML)

@@ -134,7 +134,8 @@ Public Class CaixaSATTests
     End Sub
 
     ' The CF-e button on two received orders of one customer: one CF-e holds the items of both, and its
-    ' extract, printed, lists them (it warns of each item it prints with no tax catalogued).
+    ' extract, printed, lists them (it warns of each item it prints with no tax catalogued). An item's own
+    ' discount (1,00) comes off its total once.
     <Fact>
     Public Sub DoisPedidosDoClienteNumCFe()
         Dim cliente = New Random().Next(100000, 999999)
@@ -142,6 +143,7 @@ Public Class CaixaSATTests
         Dim números = {NovoPedido(cliente), NovoPedido(cliente)}
         ' A description with "&" goes into the CF-e as text.
         Executar(ConnectionString, "update produtos set estoque_descrição = 'SUCO & CIA' where estoque_codigo = ?", "C" & números(0))
+        Executar(ConnectionString, "update pedidos set desconto = 1 where número = ? and produto = ?", CInt(números(1)), "L" & números(1))
         For Each n In números
             ' As receiving leaves the order (with the seller 0 of the shipped ResponsavelPedido=N).
             Executar(ConnectionString, "update pedidos set status = '1' where número = ?", CInt(n))
@@ -162,6 +164,6 @@ Public Class CaixaSATTests
         End Using
         SATEcfAtivo = "" : VisualizaCupomSAT = ""
         Assert.All(números, Sub(n) Assert.Contains(avisos, Function(a) a IsNot Nothing AndAlso a.Contains("Produto C" & n & " ")))
-        Assert.Equal(61.5, CDbl(Executar(ConnectionStringSAT, "select Valor from PedidosSAT where Pedido in (?, ?) and Flag = '0'", CInt(números(0)), CInt(números(1)))))
+        Assert.Equal(60.5, CDbl(Executar(ConnectionStringSAT, "select Valor from PedidosSAT where Pedido in (?, ?) and Flag = '0'", CInt(números(0)), CInt(números(1)))))
     End Sub
 End Class
