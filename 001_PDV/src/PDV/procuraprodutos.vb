@@ -77,16 +77,19 @@ Public Class procuraprodutos
         End If
         If Trim(txtProcurarPor.Text) <> "" Then
             ' A blank search text adds no description filter at all, rather than matching "%%".
-            WS_Opção = WS_Opção & " and estoque_descrição  like ? "
+            ' The notes, when checked, are searched as an alternative to the description, inside
+            ' the parentheses, so the filters above still hold.
+            WS_Opção = WS_Opção & " and (estoque_descrição  like ? "
             Parametros.Add("%" & Trim(txtProcurarPor.Text) & "%")
-        End If
-        If CheckProcurarOBS.Checked = True Then
-            WS_Opção = WS_Opção & "  or  estoque_memo like ? "
-            Parametros.Add("%" & Trim(txtProcurarPor.Text) & "%")
+            If CheckProcurarOBS.Checked = True Then
+                WS_Opção = WS_Opção & "  or  estoque_memo like ? "
+                Parametros.Add("%" & Trim(txtProcurarPor.Text) & "%")
+            End If
+            WS_Opção = WS_Opção & ") "
         End If
         If CheckProcurarREFCodBarras.Checked = True Then
             ' This clause has two ? marks, so two copies of the search text are added.
-            WS_Opção = WS_Opção & "  and estoque_codbarras like ? or estoque_referência like ?"
+            WS_Opção = WS_Opção & "  and (estoque_codbarras like ? or estoque_referência like ?)"
             Parametros.Add("%" & Trim(txtProcurarPor.Text) & "%")
             Parametros.Add("%" & Trim(txtProcurarPor.Text) & "%")
         End If

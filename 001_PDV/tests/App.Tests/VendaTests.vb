@@ -221,10 +221,13 @@ Public Class VendaTests
 
     ' The product search (F2) opens and finds a product by part of its description; a mouse
     ' click on the first row (the current one, which Mono's CellClick meets unselected) selects it,
-    ' and the list has no empty new row.
+    ' and the list has no empty new row. With "Obs" ticked, a text of its note finds it under its
+    ' brand, and not under another.
     <Fact>
     Public Sub ProcurarProduto()
         Dim código = NovoProduto(7.25D)
+        Executar(ConnectionString, "insert into marca (código, marca) values (?, ?), (?, ?)", código.Substring(1), "MARCA " & código, código.Substring(1) & "0", "OUTRA " & código)
+        Executar(ConnectionString, "update produtos set estoque_memo = ?, estoque_marca = ? where estoque_codigo = ?", "NOTA " & código, código.Substring(1), código)
         Using procura As New procuraprodutos
             procura.Show()
             procura.txtProcurarPor.Text = código
@@ -237,6 +240,12 @@ Public Class VendaTests
             GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grade, {New MouseEventArgs(MouseButtons.Left, 1, célula.X + 3, célula.Y + 3, 0)})
             Assert.Equal(código, CStr(grade.SelectedRows(0).Cells(0).Value))
             Assert.Equal(1, grade.Rows.Count)
+            procura.CheckProcurarOBS.Checked = True
+            For Each marca In {("MARCA " & código, 1), ("OUTRA " & código, 0)}
+                procura.txtmarca.Text = marca.Item1 : procura.txtProcurarPor.Text = "NOTA " & código
+                procura.btProcurar.PerformClick()
+                Assert.Equal(marca.Item2, procura.DataGridViewProcuraProduto.Rows.Count)
+            Next
         End Using
     End Sub
 
