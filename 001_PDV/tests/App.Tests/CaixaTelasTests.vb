@@ -43,7 +43,8 @@ Public Class CaixaTelasTests
         End Try
     End Sub
 
-    ' F4, the "Caixa" view: a day's opening, sale and sangria make the cash balance shown under the list.
+    ' F4, the "Caixa" view: a day's opening, sale and sangria make the cash balance shown under the list;
+    ' F7 sums the period's SAT sales.
     <Fact>
     Public Sub ResumoDoCaixaDoDia()
         Dim dia = New Date(2001, 2, 3).AddDays(New Random().Next(0, 3000))
@@ -58,27 +59,17 @@ Public Class CaixaTelasTests
             tela.RadioResumo.Checked = True
             Assert.Equal(3, tela.DataGridProcuraPed.Rows.Count)
             Assert.Equal("Sdo Caixa R$ 110,00", tela.LblSdoCaixa.Text)
-        Finally
-            tela.radioPedidos.Checked = True
-            tela.Close()
-        End Try
-    End Sub
-
-    ' F7: the period's SAT sales are summed, on a date whose day could be read as its month (5 April).
-    <Fact>
-    Public Sub VendasSATDoPeríodo()
-        Dim dia = New Date(New Random().Next(2001, 2010), 4, 5)
-        Executar(ConnectionStringSAT, "delete from PedidosSAT where Data = ?", dia)
-        Executar(ConnectionStringSAT, "insert into PedidosSAT (Pedido, Data, Flag, Valor, vicms) values (1, ?, '0', 7.25, 0.5)", dia)
-        Dim tela = CType(Padrão("frmProcurarPedido"), frmProcurarPedido)
-        Try
-            tela.Show()
-            tela.dtDataInicialFiltro.Value = dia : tela.dtDataFinalFiltro.Value = dia
+            ' F7: the period's SAT sales, on a date whose day could be read as its month (5 April).
+            Dim diaSAT = New Date(dia.Year, 4, 5)
+            Executar(ConnectionStringSAT, "delete from PedidosSAT where Data = ?", diaSAT)
+            Executar(ConnectionStringSAT, "insert into PedidosSAT (Pedido, Data, Flag, Valor, vicms) values (1, ?, '0', 7.25, 0.5)", diaSAT)
+            tela.dtDataInicialFiltro.Value = diaSAT : tela.dtDataFinalFiltro.Value = diaSAT
             Using janelas As New Avisos
                 Tecla(tela, Keys.F7)
                 Assert.Equal({"Vendas do período R$ 7,25 Valor ICMS R$ 0,50"}, janelas.Textos)
             End Using
         Finally
+            tela.radioPedidos.Checked = True
             tela.Close()
         End Try
     End Sub
