@@ -4,6 +4,9 @@ Imports System.Windows.Forms
 ' The sale screen's cash keys (F4, F5, F7, F8, F12) behind the licence check, as FrmPrincipal opens them.
 <SobAvisos>
 Public Class CaixaTelasTests
+    ' The cantina connection as the sale screen's start leaves it.
+    Private Const ServidorCantina = "Provider=SQLOLEDB;Data Source=127.0.0.1;Initial Catalog=cantina"
+
     Shared Sub New()
         AbrirBancos()
     End Sub
@@ -82,9 +85,9 @@ Public Class CaixaTelasTests
         Executar(ConnectionString, "insert into clientes (codigoCliente, RazaoSocial, Pessoa) values (?, 'ALUNO', 'F')", aluno)
         Dim número = CaixaSATTests.NovoPedido(aluno)
         Executar(ConnectionString, "insert into caixa (lançamento, data, dc, recebimento, valor, documento) values (1, ?, 'C', 'Dinheiro', 30.75, ?)", Today, número)
-        Dim cantinaAntes = ConnectionStringSaldo, servidorCantina = "Provider=SQLOLEDB;Data Source=127.0.0.1;Initial Catalog=cantina"
-        ConnectionStringSaldo = servidorCantina : Cantina = True
-        Executar(servidorCantina, "insert into creditos (a_rgm, lançamento, saldo, credito) values (?, 1, 6, 10), (?, 2, 4, 4)", aluno, aluno)
+        Dim cantinaAntes = ConnectionStringSaldo
+        ConnectionStringSaldo = ServidorCantina : Cantina = True
+        Executar(ServidorCantina, "insert into creditos (a_rgm, lançamento, saldo, credito) values (?, 1, 6, 10), (?, 2, 4, 4)", aluno, aluno)
         Dim tela = CType(Padrão("frmProcurarPedido"), frmProcurarPedido)
         Dim avisos As List(Of String)
         Try
@@ -99,7 +102,7 @@ Public Class CaixaTelasTests
             tela.Close()
             Cantina = False : ConnectionStringSaldo = cantinaAntes : ws_codcli = 0
         End Try
-        Assert.Equal(40.75D, CDec(Executar(servidorCantina, "select sum(saldo) from creditos where a_rgm = ?", aluno)))
+        Assert.Equal(40.75D, CDec(Executar(ServidorCantina, "select sum(saldo) from creditos where a_rgm = ?", aluno)))
         Assert.Contains("Registro excluído.", avisos)
         Assert.Equal(0, CInt(Executar(ConnectionString, "select count(*) from pedidos where número = ?", CInt(número))))
         Assert.Equal(0, CInt(Executar(ConnectionString, "select count(*) from caixa where documento = ?", número)))
@@ -143,8 +146,7 @@ Public Class CaixaTelasTests
             tela.Close()
         End Try
         Dim cantina = ConnectionStringSaldo
-        ' The cantina connection as the sale screen's start leaves it.
-        ConnectionStringSaldo = "Provider=SQLOLEDB;Data Source=127.0.0.1;Initial Catalog=cantina" : codcli = código
+        ConnectionStringSaldo = ServidorCantina : codcli = código
         conexaoCantina = Activator.CreateInstance(GetType(Caixa).Assembly.GetType("System.Data.OleDb.OleDbConnection"), {ConnectionStringSaldo})
         Executar(ConnectionStringSaldo, "insert into vendas (a_rgm, pedido, produto, descrição, qtde, valor, data, contador) values (?, 1, 'P1', 'SUCO', 2, 4.5, ?, 1)", código, Today)
         ' A sale later in the day than the time the end picker holds is still the end day's.
