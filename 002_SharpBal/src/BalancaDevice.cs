@@ -35,6 +35,8 @@ namespace SharpBal
 
         private bool processandoLeitura = false;
 
+        private volatile bool pesoRecebido = false;
+
         internal int decimais = 1000;
 
 
@@ -66,6 +68,8 @@ namespace SharpBal
             // Every reply from the scale arrives through this handler, and LerPeso depends on it
             // to fill UltimoPesoLido.
             _serial.DataReceived += OnDataReceived;
+            // The port's own default is an infinite wait; 2 s, as Device.LerSerial waits.
+            Timeout = 2000;
         }
 
         /// <summary>
@@ -197,9 +201,9 @@ namespace SharpBal
             // negative status codes from InterpretarRespostaPeso.
             try
             {
-                // Zero marks "no reply yet", so a real reading of exactly zero cannot end the wait
-                // and is reported as -9.
+                // pesoRecebido marks the reply, so a reading of exactly zero also ends the wait.
                 UltimoPesoLido = 0;
+                pesoRecebido = false;
 
                 SolicitarPeso();
 
@@ -207,9 +211,9 @@ namespace SharpBal
 
                 var task = Task.Run(() =>
                 {
-                    // Busy-waits with no sleep until OnReceberPeso stores a non-zero value on the
-                    // port's event thread.
-                    while (UltimoPesoLido == 0 && !source.Token.IsCancellationRequested)
+                    // Busy-waits with no sleep until OnReceberPeso stores a value on the port's
+                    // event thread.
+                    while (!pesoRecebido && !source.Token.IsCancellationRequested)
                     {
                         // aguarda processamento do evento para preencher UltimoPesoLido
                     }
@@ -285,6 +289,7 @@ namespace SharpBal
         internal void OnReceberPeso(decimal peso)
         {
             UltimoPesoLido = peso;
+            pesoRecebido = true;
             ReceberPeso?.Invoke(this, peso);
         }
 

@@ -31,14 +31,18 @@ public class ToledoTests
         {
             var toledo = new ToledoDevice { Porta = par.Porta, Timeout = 3000 };
             toledo.Ativar();
-            var leitura = Task.Run(() => toledo.LerPeso());
-            Assert.Equal(Const.ENQ, par.Escala.ReadByte());
-            par.Escala.Write("\u000201.500\u0003");
-            // The frame must have crossed the pty before the handler reads it (bounded wait).
-            for (int i = 0; i < 200 && toledo.GetSerialPort().BytesToRead < 8; i++) System.Threading.Thread.Sleep(10);
-            // Mono's SerialPort never raises DataReceived: call the handler it would run.
-            toledo.OnDataReceived(toledo.GetSerialPort(), null);
-            Assert.Equal(1.5m, await leitura);
+            // An empty scale's zero is a reading too, not a timeout.
+            foreach (var (quadro, peso) in new[] { ("\u000201.500\u0003", 1.5m), ("\u000200.000\u0003", 0m) })
+            {
+                var leitura = Task.Run(() => toledo.LerPeso());
+                Assert.Equal(Const.ENQ, par.Escala.ReadByte());
+                par.Escala.Write(quadro);
+                // The frame must have crossed the pty before the handler reads it (bounded wait).
+                for (int i = 0; i < 200 && toledo.GetSerialPort().BytesToRead < 8; i++) System.Threading.Thread.Sleep(10);
+                // Mono's SerialPort never raises DataReceived: call the handler it would run.
+                toledo.OnDataReceived(toledo.GetSerialPort(), null);
+                Assert.Equal(peso, await leitura);
+            }
             toledo.Desativar();
         }
     }
@@ -48,9 +52,12 @@ public class ToledoTests
     {
         using (var par = new ParDePty())
         {
-            var toledo = new ToledoDevice { Porta = par.Porta, Timeout = 300 };
+            // With the timeout left at its default.
+            var toledo = new ToledoDevice { Porta = par.Porta };
             toledo.Ativar();
-            Assert.Equal(-9m, toledo.LerPeso());
+            var leitura = Task.Run(() => toledo.LerPeso());
+            Assert.True(leitura.Wait(10000));
+            Assert.Equal(-9m, leitura.Result);
             toledo.Desativar();
         }
     }
