@@ -231,6 +231,29 @@ namespace NFe.Classes.Informacoes.Detalhe.Tributacao.Estadual
         public decimal vICMS { get; set; }
     }
 
+    public class ICMS20 : ICMSBasico
+    {
+        public OrigemMercadoria orig { get; set; }
+        public Csticms CST { get; set; }
+        public DeterminacaoBaseIcms modBC { get; set; }
+        public decimal pRedBC { get; set; }
+        public decimal vBC { get; set; }
+        public decimal pICMS { get; set; }
+        public decimal vICMS { get; set; }
+    }
+
+    public class ICMS40 : ICMSBasico
+    {
+        public OrigemMercadoria orig { get; set; }
+        public Csticms CST { get; set; }
+    }
+
+    public class ICMS90 : ICMSBasico
+    {
+        public OrigemMercadoria orig { get; set; }
+        public Csticms CST { get; set; }
+    }
+
     public class ICMSSN102 : ICMSBasico
     {
         public OrigemMercadoria orig { get; set; }
@@ -253,7 +276,7 @@ namespace NFe.Classes.Informacoes.Detalhe.Tributacao.Estadual
 namespace NFe.Classes.Informacoes.Detalhe.Tributacao.Estadual.Tipos
 {
     public enum Csosnicms { Csosn102 = 102, Csosn103 = 103, Csosn300 = 300, Csosn400 = 400, Csosn500 = 500, Csosn900 = 900 }
-    public enum Csticms { Cst00 = 0 }
+    public enum Csticms { Cst00 = 0, Cst20 = 20, Cst40 = 40, Cst41 = 41, Cst90 = 90 }
     public enum DeterminacaoBaseIcms { DbiMargemValorAgregado = 0, DbiPauta = 1, DbiPrecoTabelado = 2, DbiValorOperacao = 3 }
     public enum OrigemMercadoria { OmNacional = 0, OmEstrangeiraImportacaoDireta = 1, OmEstrangeiraAdquiridaBrasil = 2 }
 }

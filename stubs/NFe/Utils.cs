@@ -205,6 +205,13 @@ namespace NFe.Utils
                 case global::NFe.Classes.Informacoes.Detalhe.Tributacao.Estadual.ICMS00 i:
                     return new XElement(Ns + "ICMS00", E("orig", (int)i.orig), E("CST", ((int)i.CST).ToString("00")), E("modBC", (int)i.modBC),
                         E("vBC", V2(i.vBC)), E("pICMS", V4(i.pICMS)), E("vICMS", V2(i.vICMS)));
+                case global::NFe.Classes.Informacoes.Detalhe.Tributacao.Estadual.ICMS20 i:
+                    return new XElement(Ns + "ICMS20", E("orig", (int)i.orig), E("CST", ((int)i.CST).ToString("00")), E("modBC", (int)i.modBC),
+                        E("pRedBC", V4(i.pRedBC)), E("vBC", V2(i.vBC)), E("pICMS", V4(i.pICMS)), E("vICMS", V2(i.vICMS)));
+                case global::NFe.Classes.Informacoes.Detalhe.Tributacao.Estadual.ICMS40 i:
+                    return new XElement(Ns + "ICMS40", E("orig", (int)i.orig), E("CST", ((int)i.CST).ToString("00")));
+                case global::NFe.Classes.Informacoes.Detalhe.Tributacao.Estadual.ICMS90 i:
+                    return new XElement(Ns + "ICMS90", E("orig", (int)i.orig), E("CST", ((int)i.CST).ToString("00")));
                 case global::NFe.Classes.Informacoes.Detalhe.Tributacao.Estadual.ICMSSN102 i:
                     return new XElement(Ns + "ICMSSN102", E("orig", (int)i.orig), E("CSOSN", (int)i.CSOSN));
                 case global::NFe.Classes.Informacoes.Detalhe.Tributacao.Estadual.ICMSSN500 i:

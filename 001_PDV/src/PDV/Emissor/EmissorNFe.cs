@@ -90,6 +90,7 @@ namespace PDV.Emissor
                 throw new Exception("A configuração atual não possui o Numero do CSC configurada. Acesse o cadastro de configurações e preencha os dados da NFC-e em opções avançadas.");
 
             VendaAtual = venda;
+            pagamentos.Clear();
             return true;
         }
 
@@ -421,8 +422,9 @@ namespace PDV.Emissor
 
         private ICMSBasico RetornarICMSRegimeNormal(string cst, decimal aliquotaIVA = 0, decimal aliquotaICMS = 0, decimal valorICMS = 0)
         {
-            // Only CST "00" is built; every other code returns null. The aliquotaIVA argument goes
-            // into the base of calculation (vBC).
+            // Compared by the last two characters, as VenderItem accepted it. The aliquotaIVA
+            // argument goes into the base of calculation (vBC).
+            cst = cst.Substring(cst.Length - 2, 2);
             if (cst == "00")
                 return new ICMS00
                 {
@@ -433,6 +435,12 @@ namespace PDV.Emissor
                     vBC = aliquotaIVA,
                     vICMS = valorICMS
                 };
+            else if (cst == "20")
+                return new ICMS20 { CST = NFe.Classes.Informacoes.Detalhe.Tributacao.Estadual.Tipos.Csticms.Cst20, modBC = DeterminacaoBaseIcms.DbiValorOperacao, orig = OrigemMercadoria.OmNacional, pICMS = aliquotaICMS, vBC = aliquotaIVA, vICMS = valorICMS };
+            else if (cst == "40" || cst == "41")
+                return new ICMS40 { CST = cst == "40" ? NFe.Classes.Informacoes.Detalhe.Tributacao.Estadual.Tipos.Csticms.Cst40 : NFe.Classes.Informacoes.Detalhe.Tributacao.Estadual.Tipos.Csticms.Cst41, orig = OrigemMercadoria.OmNacional };
+            else if (cst == "90")
+                return new ICMS90 { CST = NFe.Classes.Informacoes.Detalhe.Tributacao.Estadual.Tipos.Csticms.Cst90, orig = OrigemMercadoria.OmNacional };
             else
                 return null;
         }
@@ -724,9 +732,14 @@ namespace PDV.Emissor
                     chaveNFe = nfeEnvio.infNFe.Id.Substring(3, 44);
             }
 
+            // A note the SEFAZ rejects (cStat 200 and above) is not valid in contingency either:
+            // the sale is not finished, and the operator sees the reason.
+            if (codigoStatus >= 200)
+                throw new Exception(statusRetorno);
+
             string statusNfce = "";
-            // Any code other than 100 counts as a failure and leads to offline contingency. This
-            // includes explicit rejections by SEFAZ, not just connection errors.
+            // Any other code than 100 (no answer, or the service not processing) leads to
+            // offline contingency.
             if (codigoStatus != 100)
             {
                 Util.ExecutarComSplash("Ocorreu algum erro em emitir a NFC-e, salvando em modo de contingencia...", () =>
