@@ -301,7 +301,8 @@ Public Class ExplorarClientes
 
     Private Sub DataGridViewClientes_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles DataGridViewClientes.KeyDown
 
-        If e.KeyCode = Keys.Enter Then
+        ' A filter that leaves no rows leaves nothing to choose.
+        If e.KeyCode = Keys.Enter AndAlso DataGridViewClientes.SelectedRows.Count > 0 Then
 
             ' The next line overwrites the label that VerificarCliente just set, including any
             ' limit or balance.

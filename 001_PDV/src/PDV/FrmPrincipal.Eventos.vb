@@ -175,13 +175,16 @@ Partial Public Class FrmPrincipal
         'Imprimir primeira via
         If Fu_le_Meuini("pedido", "imprimir", 3).Trim.ToUpper = "S" Then
 
-            ' Printing happens only when PerguntarImprimir is "S" and the operator answers Yes.
-            ' With any other value, nothing prints even if imprimir is "S".
+            ' When PerguntarImprimir is "S", printing waits for the operator's Yes; otherwise it
+            ' prints at once.
             If Fu_le_Meuini("pedido", "PerguntarImprimir", 3).Trim.ToUpper = "S" Then
                 If MsgBox("Confirma impressão do pedido?", vbQuestion + vbYesNo) = vbYes Then
                     Dim imp As New cImpressao_Cupom_Nao_Fiscal
                     imp.ImprimirSegundaVia()
                 End If
+            Else
+                Dim imp As New cImpressao_Cupom_Nao_Fiscal
+                imp.ImprimirSegundaVia()
             End If
         End If
 
@@ -194,6 +197,9 @@ Partial Public Class FrmPrincipal
                     imp.ImprimirSegundaVia()
 
                 End If
+            Else
+                Dim imp As New cImpressao_Cupom_Nao_Fiscal
+                imp.ImprimirSegundaVia()
             End If
         End If
 

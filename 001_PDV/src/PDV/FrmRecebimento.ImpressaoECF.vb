@@ -69,10 +69,13 @@ Partial Public Class FrmRecebimento
         ' previous command's reply is read as this one's.
         LimparLog.logEvento(PathSaiNfe)
         MeuLog.log("ECF.ativar", PathEntNfe)
-        ' Dir returns "" until the reply file exists. The loop has no time limit and sleeps on the
-        ' form's thread, so the window stays frozen until the printer side answers.
+        ' Dir returns "" until the reply file exists. Each wait sleeps on the form's thread and
+        ' ends after 100 tries; ws_ok then stays False.
+        Contador = 0
         Do While Dir(PathSaiNfe, FileAttribute.Normal) = ""
             Thread.Sleep(1000)
+            Contador = Contador + 1
+            If Contador > 100 Then Exit Do
         Loop
         LerLog.log(ws_nota, PathSaiNfe)
         If Not ws_ok Then
@@ -85,8 +88,11 @@ Partial Public Class FrmRecebimento
         ws_função = "TesteECF"
         LimparLog.logEvento(PathSaiNfe)
         MeuLog.log("ECF.TestaPodeAbrirCupom", PathEntNfe)
+        Contador = 0
         Do While Dir(PathSaiNfe, FileAttribute.Normal) = ""
             Thread.Sleep(1000)
+            Contador = Contador + 1
+            If Contador > 100 Then Exit Do
         Loop
         LerLog.log(ws_nota, PathSaiNfe)
         If Not ws_ok Then
@@ -103,8 +109,11 @@ Partial Public Class FrmRecebimento
         ws_função = "AbreCupom"
         LimparLog.logEvento(PathSaiNfe)
         MeuLog.log("ECF.AbreCupom(" & ws_cpf & ")", PathEntNfe)
+        Contador = 0
         Do While Dir(PathSaiNfe, FileAttribute.Normal) = ""
             Thread.Sleep(1000)
+            Contador = Contador + 1
+            If Contador > 100 Then Exit Do
 
         Loop
         LerLog.log(ws_nota, PathSaiNfe)
@@ -156,8 +165,11 @@ Partial Public Class FrmRecebimento
                 ' Quantity and price are converted to text with the local decimal comma, which is
                 ' replaced by a dot. Every item is sent with the fixed tax code T01.
                 MeuLog.log("ECF.VendeItem(" & ListadePedidos(k).produto & "," & ListadePedidos(k).Descrição & ",T01," & Replace(ListadePedidos(k).qte, ",", ".") & "," & Replace(ListadePedidos(k).valor, ",", ".") & ")", PathEntNfe)
+                Contador = 0
                 Do While Dir(PathSaiNfe, FileAttribute.Normal) = ""
                     Thread.Sleep(1000)
+                    Contador = Contador + 1
+                    If Contador > 100 Then Exit Do
                 Loop
                 LerLog.log(ws_nota, PathSaiNfe)
                 If Not ws_ok Then
@@ -183,8 +195,11 @@ Partial Public Class FrmRecebimento
         End If
 
 
+        Contador = 0
         Do While Dir(PathSaiNfe, FileAttribute.Normal) = ""
             Thread.Sleep(3000)
+            Contador = Contador + 1
+            If Contador > 100 Then Exit Do
         Loop
         LerLog.log(ws_nota, PathSaiNfe)
         If Not ws_ok Then
@@ -206,8 +221,11 @@ Partial Public Class FrmRecebimento
             ' turning "," into "." yields "1234.50". Swapping the two Replace calls would delete
             ' the decimal point.
             MeuLog.log("ECF.EfetuaPagamento(01," & FormatNumber(ListadePedidos(0).valor, 2).Replace(".", "").Replace(",", ".") & ")", PathEntNfe) 'funçao da DLL para fazer o pagamento
+            Contador = 0
             Do While Dir(PathSaiNfe, FileAttribute.Normal) = ""
                 Thread.Sleep(1000)
+                Contador = Contador + 1
+                If Contador > 100 Then Exit Do
             Loop
             LerLog.log(ws_nota, PathSaiNfe)
             If Not ws_ok Then
@@ -234,8 +252,11 @@ Partial Public Class FrmRecebimento
                             MeuLog.log("ECF.EfetuaPagamento(01," & FormatNumber(caixax(c).valor, 2).Replace(".", "").Replace(",", ".") & ")", PathEntNfe) 'funçao da DLL para fazer o pagamento
 
                         End If
+                        Contador = 0
                         Do While Dir(PathSaiNfe, FileAttribute.Normal) = ""
                             Thread.Sleep(1000)
+                            Contador = Contador + 1
+                            If Contador > 100 Then Exit Do
                         Loop
                         LerLog.log(ws_nota, PathSaiNfe)
                         If Not ws_ok Then
@@ -252,8 +273,11 @@ Partial Public Class FrmRecebimento
                         Else
                             MeuLog.log("ECF.EfetuaPagamento(02," & FormatNumber(caixax(c).valor, 2).Replace(".", "").Replace(",", ".") & ")", PathEntNfe) 'funçao da DLL para fazer o pagamento
                         End If
+                        Contador = 0
                         Do While Dir(PathSaiNfe, FileAttribute.Normal) = ""
                             Thread.Sleep(1000)
+                            Contador = Contador + 1
+                            If Contador > 100 Then Exit Do
                         Loop
                         LerLog.log(ws_nota, PathSaiNfe)
                         If Not ws_ok Then
@@ -270,8 +294,11 @@ Partial Public Class FrmRecebimento
                         Else
                             MeuLog.log("ECF.EfetuaPagamento(09," & FormatNumber(caixax(c).valor, 2).Replace(".", "").Replace(",", ".") & ")", PathEntNfe) 'funçao da DLL para fazer o pagamento
                         End If
+                        Contador = 0
                         Do While Dir(PathSaiNfe, FileAttribute.Normal) = ""
                             Thread.Sleep(1000)
+                            Contador = Contador + 1
+                            If Contador > 100 Then Exit Do
                         Loop
                         LerLog.log(ws_nota, PathSaiNfe)
                         If Not ws_ok Then
@@ -288,8 +315,11 @@ Partial Public Class FrmRecebimento
                         Else
                             MeuLog.log("ECF.EfetuaPagamento(08," & FormatNumber(caixax(c).valor, 2).Replace(".", "").Replace(",", ".") & ")", PathEntNfe) 'funçao da DLL para fazer o pagamento
                         End If
+                        Contador = 0
                         Do While Dir(PathSaiNfe, FileAttribute.Normal) = ""
                             Thread.Sleep(1000)
+                            Contador = Contador + 1
+                            If Contador > 100 Then Exit Do
                         Loop
                         LerLog.log(ws_nota, PathSaiNfe)
                         If Not ws_ok Then
@@ -306,8 +336,11 @@ Partial Public Class FrmRecebimento
                         Else
                             MeuLog.log("ECF.EfetuaPagamento(06," & FormatNumber(caixax(c).valor, 2).Replace(".", "").Replace(",", ".") & ")", PathEntNfe) 'funçao da DLL para fazer o pagamento
                         End If
+                        Contador = 0
                         Do While Dir(PathSaiNfe, FileAttribute.Normal) = ""
                             Thread.Sleep(1000)
+                            Contador = Contador + 1
+                            If Contador > 100 Then Exit Do
                         Loop
                         LerLog.log(ws_nota, PathSaiNfe)
                         If Not ws_ok Then
@@ -325,8 +358,11 @@ Partial Public Class FrmRecebimento
                         Else
                             MeuLog.log("ECF.EfetuaPagamento(06," & FormatNumber(caixax(c).valor, 2).Replace(".", "").Replace(",", ".") & ")", PathEntNfe) 'funçao da DLL para fazer o pagamento
                         End If
+                        Contador = 0
                         Do While Dir(PathSaiNfe, FileAttribute.Normal) = ""
                             Thread.Sleep(1000)
+                            Contador = Contador + 1
+                            If Contador > 100 Then Exit Do
                         Loop
                         LerLog.log(ws_nota, PathSaiNfe)
                         If Not ws_ok Then
@@ -343,8 +379,11 @@ Partial Public Class FrmRecebimento
         ' The estimated tax total is free text in the closing message, so it keeps the local
         ' number format instead of the dot format used for amounts.
         MeuLog.log("ECF.FechaCupom (Valor Aproximado dos Tributos Conforme Lei Nº 12.741/2012 R$ " & FormatNumber(ws_TotalImposto, 2) & " Fonte: IBPT.)", PathEntNfe)
+        Contador = 0
         Do While Dir(PathSaiNfe, FileAttribute.Normal) = ""
             Thread.Sleep(1000)
+            Contador = Contador + 1
+            If Contador > 100 Then Exit Do
         Loop
         LerLog.log(ws_nota, PathSaiNfe)
         If Not ws_ok Then
@@ -359,8 +398,11 @@ Partial Public Class FrmRecebimento
         ' A failure here does not abort, because the receipt is already closed by this point. Only
         ' the stored receipt number is missing.
         MeuLog.log("ECF.NumCOO", PathEntNfe)
+        Contador = 0
         Do While Dir(PathSaiNfe, FileAttribute.Normal) = ""
             Thread.Sleep(1000)
+            Contador = Contador + 1
+            If Contador > 100 Then Exit Do
         Loop
         LerLog.log(ws_nota, PathSaiNfe)
         If Not ws_ok Then

@@ -277,8 +277,11 @@ Partial Public Class FrmRecebimento
         ws_função = "CriarEnviarCFe"
         LimparLog.logEvento(PathSaiNfe)
         MeuLog.log("SAT.CriarEnviarCFe(" & arquivo & ")", PathEntNfe)
+        Contador = 0
         Do While Dir(PathSaiNfe, FileAttribute.Normal) = ""
             Threading.Thread.Sleep(1000)
+            Contador = Contador + 1
+            If Contador > 100 Then Exit Do
         Loop
         LerLog.log(ws_nota, PathSaiNfe)
         Cursor = Cursors.Default
@@ -324,8 +327,11 @@ Partial Public Class FrmRecebimento
         ws_função = "ImprimirExtratoVenda"
         LimparLog.logEvento(PathSaiNfe)
         MeuLog.log("SAT.ImprimirExtratoVenda(" & NomeArquivoSat & ")", PathEntNfe)
+        Contador = 0
         Do While Dir(PathSaiNfe, FileAttribute.Normal) = ""
             Threading.Thread.Sleep(1000)
+            Contador = Contador + 1
+            If Contador > 100 Then Exit Do
         Loop
         LerLog.log(ws_nota, PathSaiNfe)
         If Not ws_ok Then MsgBox(Xmotivo, vbCritical)

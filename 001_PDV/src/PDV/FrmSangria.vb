@@ -190,9 +190,12 @@ Public Class FrmSangria
                 ws_ok = False
                 ws_função = "Status"
                 LimparLog.logEvento(PathSaiNfe)
-                MeuLog.log("ECF.Sangria(" & FormatNumber(txtSaldoInicial.Text, 2).Replace(",", ".") & "," & txtDescrição.Text.Trim & ")", PathEntNfe)
+                MeuLog.log("ECF.Sangria(" & FormatNumber(txtSaldoInicial.Text, 2).Replace(".", "").Replace(",", ".") & "," & txtDescrição.Text.Trim & ")", PathEntNfe)
+                Contador = 0
                 Do While Dir(PathSaiNfe) = ""
                     System.Threading.Thread.Sleep(1000)
+                    Contador = Contador + 1
+                    If Contador > 100 Then Exit Do
                 Loop
                 LerLog.log(ws_nota, PathSaiNfe)
                 If Not ws_ok Then

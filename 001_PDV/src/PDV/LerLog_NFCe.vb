@@ -222,10 +222,18 @@ Public Class LerLog_NFCe
                     Exit Sub
                 End If
                 If ws_função = "Consultar" Then
-                    ' This loop has no end-of-stream check, so the file must contain [CONSULTA].
-                    ' Otherwise ReadLine returns Nothing and ToUpper throws.
+                    ' Lines are skipped until [CONSULTA]. An ERRO line seen on the way is recorded,
+                    ' and a reply without the section ends at its last line.
                     Do
                         line = objReader.ReadLine
+                        If line.ToUpper.Contains("ERRO") Then
+                            Xmotivo = line
+                            ws_ok = False
+                        End If
+                        If objReader.EndOfStream Then
+                            objReader.Close()
+                            Exit Sub
+                        End If
                     Loop Until InStr(line.ToUpper, "[CONSULTA]")
                     ' Success is assumed once the section is found. Only an ERRO line clears it.
                     ws_ok = True

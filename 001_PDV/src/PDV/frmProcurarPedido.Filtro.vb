@@ -179,10 +179,10 @@ Partial Public Class frmProcurarPedido
             For Each oRow As DataGridViewRow In DataGridProcuraPed.Rows
                 If DataGridProcuraPed.Rows(oRow.Index).Cells("obs").Value.ToString <> "Cancelado" Then
                     TotalizaCupomEmitido += DataGridProcuraPed.Rows(oRow.Index).Cells("valor").Value
-                    ' The folder is the four-digit year and two-digit month of today, not of the
-                    ' row. Issued receipts use the AD prefix and cancelled ones use ADC, both
-                    ' under PathCFe.
-                    NomeArquivoSat = PathCFe & "\Vendas\" & (Format(Year(Today), "0000") & Format(Month(Today), "00")) & "\AD" & DataGridProcuraPed.Rows(oRow.Index).Cells("chave").Value & ".xml"
+                    ' The folder is the four-digit year and two-digit month of the row's date; for
+                    ' cancelled receipts, of today. Issued receipts use the AD prefix and cancelled
+                    ' ones use ADC, both under PathCFe.
+                    NomeArquivoSat = PathCFe & "\Vendas\" & (Format(Year(DataGridProcuraPed.Rows(oRow.Index).Cells("Data").Value), "0000") & Format(Month(DataGridProcuraPed.Rows(oRow.Index).Cells("Data").Value), "00")) & "\AD" & DataGridProcuraPed.Rows(oRow.Index).Cells("chave").Value & ".xml"
                 Else
                     ' Cancelled rows count in both totals, so the net figure subtracts them. For
                     ' example, 50 issued plus 20 cancelled shows Emitidos 70, Cancelados 20 and

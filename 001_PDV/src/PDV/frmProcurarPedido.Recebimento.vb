@@ -62,9 +62,12 @@ Partial Public Class frmProcurarPedido
             LimparLog.logEvento(PathSaiNfe)
             MeuLog.log("SAT.CriarEnviarCFe(" + CaixaModulo.App_Path() + "\SAT\sat-complementar.ini)", PathEntNfe)
             ' This waits for the response file to appear on the UI thread, checking every 3
-            ' seconds. The form does not respond until the file shows up.
+            ' seconds, 100 times at most. The form does not respond meanwhile.
+            Contador = 0
             Do While Dir(PathSaiNfe, FileAttribute.Normal) = ""
                 Threading.Thread.Sleep(3000)
+                Contador = Contador + 1
+                If Contador > 100 Then Exit Do
             Loop
             LerLog.log(ws_nota, PathSaiNfe)
             If ws_ok = False Then
@@ -188,9 +191,8 @@ Partial Public Class frmProcurarPedido
             Exit Sub
         End If
 
-        ' The folder is named from today's year and month as yyyyMM, not from the order's date. An
-        ' XML for an order from an earlier month is reported as not found.
-        NomeArquivoSat = PathCFe + "\" + "Vendas\" + Format(Year(Today), "0000") + Format(Month(Today), "00") + "\" + "AD" + ListadePedidos(0).Chave + ".xml"
+        ' The folder is named yyyyMM from the order's date, the month its CF-e was issued in.
+        NomeArquivoSat = PathCFe + "\" + "Vendas\" + Format(Year(ListadePedidos(0).data), "0000") + Format(Month(ListadePedidos(0).data), "00") + "\" + "AD" + ListadePedidos(0).Chave + ".xml"
 
         If File.Exists(PdvModulo.NomeArquivoSat) Then
             Cursor = Cursors.WaitCursor
@@ -200,9 +202,12 @@ Partial Public Class frmProcurarPedido
             LimparLog.logEvento(PathSaiNfe)
             MeuLog.log("SAT.GerarPDFExtratoVenda(" + PdvModulo.NomeArquivoSat + ")", PathEntNfe)
             ' This is the same file handshake as the other fiscal commands: clear the response,
-            ' write the command, then poll every second until the response file exists.
+            ' write the command, then poll every second, 100 times at most, for the response file.
+            Contador = 0
             Do While Dir(PathSaiNfe, FileAttribute.Normal) = ""
                 Threading.Thread.Sleep(1000)
+                Contador = Contador + 1
+                If Contador > 100 Then Exit Do
             Loop
             LerLog.log(ws_nota, PathSaiNfe)
             If ws_ok = False Then
@@ -230,8 +235,11 @@ Partial Public Class frmProcurarPedido
             ws_função = "Status"
             LimparLog.logEvento(PathSaiNfe)
             MeuLog.log("ECF.Estado", PathEntNfe)
+            Contador = 0
             Do While Dir(PathSaiNfe, FileAttribute.Normal) = ""
                 Threading.Thread.Sleep(1000)
+                Contador = Contador + 1
+                If Contador > 100 Then Exit Do
             Loop
             LerLog.log(ws_nota, PathSaiNfe)
             MsgBox(Xmotivo, MsgBoxStyle.Information)
@@ -243,8 +251,11 @@ Partial Public Class frmProcurarPedido
         ws_função = "ExtrairLog"
         LimparLog.logEvento(PathSaiNfe)
         MeuLog.log("SAT.ExtrairLogs(" + CaixaModulo.App_Path() + "\" + "LogACBR.txt)", PathEntNfe)
+        Contador = 0
         Do While Dir(PathSaiNfe, FileAttribute.Normal) = ""
             Threading.Thread.Sleep(1000)
+            Contador = Contador + 1
+            If Contador > 100 Then Exit Do
         Loop
         LerLog.log(ws_nota, PathSaiNfe)
         If ws_ok = False Then

@@ -77,21 +77,21 @@ Public Class procuraprodutos
         End If
         If Trim(txtProcurarPor.Text) <> "" Then
             ' A blank search text adds no description filter at all, rather than matching "%%".
-            ' The notes, when checked, are searched as an alternative to the description, inside
-            ' the parentheses, so the filters above still hold.
+            ' The notes and the bar code/reference, when checked, are searched as alternatives to
+            ' the description, inside the parentheses, so the filters above still hold.
             WS_Opção = WS_Opção & " and (estoque_descrição  like ? "
             Parametros.Add("%" & Trim(txtProcurarPor.Text) & "%")
             If CheckProcurarOBS.Checked = True Then
                 WS_Opção = WS_Opção & "  or  estoque_memo like ? "
                 Parametros.Add("%" & Trim(txtProcurarPor.Text) & "%")
             End If
+            If CheckProcurarREFCodBarras.Checked = True Then
+                ' This clause has two ? marks, so two copies of the search text are added.
+                WS_Opção = WS_Opção & "  or estoque_codbarras like ? or estoque_referência like ?"
+                Parametros.Add("%" & Trim(txtProcurarPor.Text) & "%")
+                Parametros.Add("%" & Trim(txtProcurarPor.Text) & "%")
+            End If
             WS_Opção = WS_Opção & ") "
-        End If
-        If CheckProcurarREFCodBarras.Checked = True Then
-            ' This clause has two ? marks, so two copies of the search text are added.
-            WS_Opção = WS_Opção & "  and (estoque_codbarras like ? or estoque_referência like ?)"
-            Parametros.Add("%" & Trim(txtProcurarPor.Text) & "%")
-            Parametros.Add("%" & Trim(txtProcurarPor.Text) & "%")
         End If
         ' Only the value "N" in the ini hides inactive products. The Inativos box adds the same
         ' clause, and a repeated clause changes nothing.
@@ -101,18 +101,16 @@ Public Class procuraprodutos
         If Inativos.Checked = True Then
             WS_Opção = WS_Opção & "  and estoque_ativo = -1 "
         End If
-        ' The stock filters test estoque_anterior alone, while the Estoque column shows
-        ' estoque_anterior+entradas-saídas; with anterior 0, entradas 5 and saídas 0 a row passes
-        ' the zero/negative filter yet shows 5.
+        ' The stock filters test the stock the Estoque column shows, estoque_anterior+entradas-saídas.
         If CheckNaoListarZero.Checked Then
-            WS_Opção = WS_Opção & "  and estoque_anterior > 0 "
+            WS_Opção = WS_Opção & "  and estoque_anterior+entradas-saídas > 0 "
         End If
         If CheckListarZero.Checked Then
-            WS_Opção = WS_Opção & "  and estoque_anterior <= 0 "
+            WS_Opção = WS_Opção & "  and estoque_anterior+entradas-saídas <= 0 "
         End If
         If CheckEstMin.Checked Then
             ' Includes products whose stock equals the minimum.
-            WS_Opção = WS_Opção & "  and estoque_minimo >= estoque_anterior "
+            WS_Opção = WS_Opção & "  and estoque_minimo >= estoque_anterior+entradas-saídas "
         End If
 
         Conexao = New OleDbConnection(ConnectionString)

@@ -115,8 +115,9 @@ Public Class ACBrMonitorTests
         Assert.Equal({"Último Cupom Cancelado Com Sucesso!", "Erro de Comunicação, Verifique Sua Impressora!"}, avisos.Where(Function(a) Not a.StartsWith("Confirma")))
     End Sub
 
-    ' The explorer on a CF-e made on the PDV: the SAT view finds its XML, F3 and "SAT e-mail" attach its
-    ' PDF, and "Cancelar SAT" cancels it through the SAT module the PDV's start loads.
+    ' The explorer on a CF-e made on the PDV: the SAT view finds its XML (in its month's folder, also as
+    ' an order of last month), F3 and "SAT e-mail" attach its PDF, and "Cancelar SAT" cancels it
+    ' through the SAT module the PDV's start loads.
     <Fact>
     Public Sub CFeDoPDVNoExplorador()
         Dim número = NovoPedido()
@@ -130,14 +131,27 @@ Public Class ACBrMonitorTests
         Executar(ConnectionString, "update pedidos set valor = 0 where lançamento = 0 and valor is null")
         Dim explorador = CType(Padrão("frmProcurarPedido"), frmProcurarPedido)
         Dim avisos As List(Of String)
+        Dim mês = Today.AddMonths(-1), xml = Function(dia As Date) PathCFe & "\Vendas\" & dia.ToString("yyyyMM") & "\AD" & chave & ".xml"
         Try
             Using janelas As New Avisos("EnvioEmail", "PrintPreviewDialog")
                 Call New FrmPrincipal().IniciarVenda()
                 EscreveIni("PDV", "UtilizarNFCe", "N")
                 explorador.Show()
                 explorador.RadioSAT.Checked = True
-                explorador.BotãoFiltrar.PerformClick()
-                explorador.DataGridProcuraPed.CurrentCell = explorador.DataGridProcuraPed.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells(0).Value) = número).Cells(0)
+                Dim Listar = Sub(dia As Date)
+                                 Executar(ConnectionString, "update pedidos set data = ? where número = ? and lançamento = 0", dia, CInt(número))
+                                 explorador.dtDataInicialFiltro.Value = dia : explorador.dtDataFinalFiltro.Value = dia
+                                 explorador.BotãoFiltrar.PerformClick()
+                                 explorador.DataGridProcuraPed.CurrentCell = explorador.DataGridProcuraPed.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells(0).Value) = número).Cells(0)
+                             End Sub
+                ' As an order of last month, its CF-e in that month's folder: that month's view finds it, and F3 its PDF.
+                Directory.CreateDirectory(PathCFe & "\Vendas\" & mês.ToString("yyyyMM"))
+                File.Move(xml(Today), xml(mês))
+                Listar(mês)
+                Tecla(explorador, Keys.F3)
+                Assert.True(File.Exists(Path.Combine(PathPDF, "AD" & chave & ".pdf")))
+                File.Move(xml(mês), xml(Today))
+                Listar(Today)
                 ' "SAT e-mail" before F3 makes the PDF it attaches; F3 makes it again.
                 explorador.Button5.PerformClick()
                 Assert.True(File.Exists(nomearquivoPdf), nomearquivoPdf)
@@ -147,6 +161,7 @@ Public Class ACBrMonitorTests
                 avisos = janelas.Textos
             End Using
         Finally
+            If File.Exists(xml(mês)) Then File.Move(xml(mês), xml(Today))
             explorador.radioPedidos.Checked = True
             explorador.Close()
             EscreveIni("PDV", "UtilizarNFCe", "S")

@@ -5,7 +5,7 @@ Imports System.Windows.Forms
 <SobAvisos>
 Public Class CaixaTelasTests
     ' The cantina connection as the sale screen's start leaves it.
-    Private Const ServidorCantina = "Provider=SQLOLEDB;Data Source=127.0.0.1;Initial Catalog=cantina"
+    Friend Const ServidorCantina = "Provider=SQLOLEDB;Data Source=127.0.0.1;Initial Catalog=cantina"
 
     Shared Sub New()
         AbrirBancos()
@@ -108,7 +108,7 @@ Public Class CaixaTelasTests
         Assert.Equal(0, CInt(Executar(ConnectionString, "select count(*) from caixa where documento = ?", número)))
     End Sub
 
-    ' F5: typing part of a name leaves only the customers whose name holds it.
+    ' F5: typing part of a name leaves only the customers whose name holds it; Enter with none left keeps the list.
     <Fact>
     Public Sub ClientesFiltradosPeloNome()
         Dim código = New Random().Next(100000, 999999)
@@ -119,6 +119,11 @@ Public Class CaixaTelasTests
             tela.Palavra.Text = "ZULEICA " & código
             Assert.Equal(1, tela.DataGridViewClientes.Rows.Count)
             Assert.Equal(código, CInt(tela.DataGridViewClientes.Rows(0).Cells("Código").Value))
+            ' Enter on a name that leaves no rows keeps the list open.
+            tela.Palavra.Text = "NINGUEM " & código
+            Assert.Equal(0, tela.DataGridViewClientes.Rows.Count)
+            Tecla(tela.DataGridViewClientes, Keys.Enter)
+            Assert.True(tela.Visible)
         Finally
             tela.Close()
         End Try
@@ -162,7 +167,7 @@ Public Class CaixaTelasTests
         End Try
     End Sub
 
-    ' F6: a sangria above the day's cash (opening + cash sales - sangrias) is refused; one within it is written.
+    ' F6: a sangria above the day's cash (opening + cash sales - sangrias) is refused; one within it is written, and printed on the fiscal printer.
     <Fact>
     Public Sub SangriaLimitadaAoSaldoDoDia()
         Dim dia = New Date(2001, 2, 3).AddDays(New Random().Next(0, 3000))
@@ -186,6 +191,25 @@ Public Class CaixaTelasTests
         End Using
         Assert.Contains(avisos, Function(a) a IsNot Nothing AndAlso a.Contains("insuficiente para Sangria de 500"))
         Assert.Equal(30D, CDec(Executar(ConnectionString, "select sum(valor) from caixa where data = ? and dc = 'D' and recebimento = 'Sangria CAFE'", dia)))
+        ' On the fiscal printer (ACBrMonitor, started as its tests start it), a sangria of 1.000,00 prints.
+        Runtime.CompilerServices.RuntimeHelpers.RunClassConstructor(GetType(ACBrMonitorTests).TypeHandle)
+        Executar(ConnectionString, "insert into caixa (lançamento, data, dc, recebimento, valor, documento) values (1, ?, 'C', 'Dinheiro', 1000, '0')", dia)
+        EscreveIni("PDV", "imprimirecfacbr", "S")
+        Try
+            Using janelas As New Avisos
+                Using tela As New FrmSangria
+                    tela.Show()
+                    tela.txtData.Value = dia
+                    tela.txtDescrição.Text = "Cafe" : tela.txtSaldoInicial.Text = "1000"
+                    tela.Button1.PerformClick()
+                End Using
+                avisos = janelas.Textos
+            End Using
+        Finally
+            EscreveIni("PDV", "imprimirecfacbr", "N")
+        End Try
+        Assert.DoesNotContain(avisos, Function(a) a IsNot Nothing AndAlso a.StartsWith("erro na impressão"))
+        Assert.Equal(1030D, CDec(Executar(ConnectionString, "select sum(valor) from caixa where data = ? and dc = 'D' and recebimento = 'Sangria CAFE'", dia)))
     End Sub
 
     ' Opening with no amount asks first and writes nothing when not confirmed; 100,00 writes the opening entry.

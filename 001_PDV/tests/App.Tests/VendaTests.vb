@@ -197,6 +197,39 @@ Public Class VendaTests
         tela.Hide()
     End Sub
 
+    ' A cantina student's sale ends from his balance: 50,00 less 6,00 in his newest credit row. With
+    ' [pedido] imprimir=S and no question asked, the receipt prints (here, to its preview) at once.
+    <Fact>
+    Public Sub FinalizarVendaPeloSaldoDaCantina()
+        UtilizarDescrição = False
+        UtilizarComanda = False
+        TipoTerminal = "CAIXA"
+        Dim aluno = New Random().Next(100000, 999999)
+        Executar(CaixaTelasTests.ServidorCantina, "insert into clientes (a_rgm, nome, saldo) values (?, 'ALUNO', 50)", aluno)
+        Executar(CaixaTelasTests.ServidorCantina, "insert into creditos (a_rgm, lançamento, saldo, credito) values (?, 1, 50, 50)", aluno)
+        Dim cantinaAntes = ConnectionStringSaldo
+        ConnectionStringSaldo = CaixaTelasTests.ServidorCantina : Cantina = True
+        conexaoCantina = Activator.CreateInstance(GetType(Caixa).Assembly.GetType("System.Data.OleDb.OleDbConnection"), {ConnectionStringSaldo})
+        For Each ajuste In {("pedido", "imprimir", "S"), ("pedido", "PerguntarImprimir", "N"), ("Caixa", "VisualizarPedido", "S")}
+            EscreveIni(ajuste.Item1, ajuste.Item2, ajuste.Item3)
+        Next
+        Dim tela = NovaTela(), impresso = ""
+        Try
+            Digitar(tela, NovoProduto(6D))
+            ws_codcli = aluno : Saldo = 50
+            Responder(Sub() Digitar(tela, ""), DialogResult.Yes, Sub(f)
+                                                                     impresso = f.Text
+                                                                     f.Close()
+                                                                 End Sub)
+        Finally
+            Cantina = False : ConnectionStringSaldo = cantinaAntes : ws_codcli = 0
+            EscreveIni("pedido", "imprimir", "N") : EscreveIni("Caixa", "VisualizarPedido", "N")
+            tela.Hide()
+        End Try
+        Assert.Equal(44D, CDec(Executar(CaixaTelasTests.ServidorCantina, "select saldo from creditos where a_rgm = ?", aluno)))
+        Assert.Equal("Cupom 2° Via", impresso)
+    End Sub
+
     ' On a terminal: the sale gets the next comanda number; Enter on an empty code closes it and
     ' FrmNúmeroComanda shows the number.
     <Fact>
@@ -246,6 +279,12 @@ Public Class VendaTests
                 procura.btProcurar.PerformClick()
                 Assert.Equal(marca.Item2, procura.DataGridViewProcuraProduto.Rows.Count)
             Next
+            ' With "Ref" ticked its reference finds it too, and "not zero" reads the stock shown (0 + 5 in).
+            Executar(ConnectionString, "update produtos set Estoque_Anterior = 0, entradas = 5 where estoque_codigo = ?", código)
+            procura.CheckProcurarOBS.Checked = False : procura.CheckProcurarREFCodBarras.Checked = True : procura.CheckNaoListarZero.Checked = True
+            procura.txtmarca.Text = "MARCA " & código : procura.txtProcurarPor.Text = "R" & código
+            procura.btProcurar.PerformClick()
+            Assert.Equal(1, procura.DataGridViewProcuraProduto.Rows.Count)
         End Using
     End Sub
 
