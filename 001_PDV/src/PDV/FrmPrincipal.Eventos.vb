@@ -177,12 +177,7 @@ Partial Public Class FrmPrincipal
 
             ' When PerguntarImprimir is "S", printing waits for the operator's Yes; otherwise it
             ' prints at once.
-            If Fu_le_Meuini("pedido", "PerguntarImprimir", 3).Trim.ToUpper = "S" Then
-                If MsgBox("Confirma impressão do pedido?", vbQuestion + vbYesNo) = vbYes Then
-                    Dim imp As New cImpressao_Cupom_Nao_Fiscal
-                    imp.ImprimirSegundaVia()
-                End If
-            Else
+            If Fu_le_Meuini("pedido", "PerguntarImprimir", 3).Trim.ToUpper <> "S" OrElse MsgBox("Confirma impressão do pedido?", vbQuestion + vbYesNo) = vbYes Then
                 Dim imp As New cImpressao_Cupom_Nao_Fiscal
                 imp.ImprimirSegundaVia()
             End If
@@ -191,15 +186,10 @@ Partial Public Class FrmPrincipal
         'Imprimir segunda via
         If Fu_le_Meuini("PDV", "imprimirSegundaVia", 3).Trim.ToUpper = "S" Then
 
-            If Fu_le_Meuini("pedido", "PerguntarImprimir", 3).Trim.ToUpper = "S" Then
-                If MsgBox("Confirma impressão do pedido?", vbQuestion + vbYesNo) = vbYes Then
-                    Dim imp As New cImpressao_Cupom_Nao_Fiscal
-                    imp.ImprimirSegundaVia()
-
-                End If
-            Else
+            If Fu_le_Meuini("pedido", "PerguntarImprimir", 3).Trim.ToUpper <> "S" OrElse MsgBox("Confirma impressão do pedido?", vbQuestion + vbYesNo) = vbYes Then
                 Dim imp As New cImpressao_Cupom_Nao_Fiscal
                 imp.ImprimirSegundaVia()
+
             End If
         End If
 
