@@ -171,7 +171,8 @@ Partial Public Class frmProcurarPedido
     Private Sub GerarPdfSat()
 
 
-        If DataGridProcuraPed.SelectedRows.Count = 0 Then
+        ' A summary has a line per product (Qtde), not per order.
+        If DataGridProcuraPed.SelectedRows.Count = 0 OrElse DataGridProcuraPed.Columns("Qtde") IsNot Nothing Then
             MsgBox("Selecionar pedido.", MsgBoxStyle.Critical)
             Exit Sub
         End If

@@ -253,10 +253,10 @@ Public Class procuraprodutos
     Private Sub DataGridViewProcuraProduto_CausesValidationChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DataGridViewProcuraProduto.CausesValidationChanged
     End Sub
     Private Sub DataGridViewProcuraProduto_CellClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridViewProcuraProduto.CellClick
-        ' SelectedRows(0) is the clicked row because the grid uses full-row selection. The preview
-        ' changes only when the file exists under App_Path\imagens; otherwise the previous image
-        ' stays.
-        If Not IsDBNull(DataGridViewProcuraProduto.SelectedRows(0).Cells("figura").Value) Then
+        ' SelectedRows(0) is the clicked row because the grid uses full-row selection; a header click
+        ' on an empty result has none. The preview changes only when the file exists under
+        ' App_Path\imagens; otherwise the previous image stays.
+        If DataGridViewProcuraProduto.SelectedRows.Count > 0 AndAlso Not IsDBNull(DataGridViewProcuraProduto.SelectedRows(0).Cells("figura").Value) Then
             If Trim(DataGridViewProcuraProduto.SelectedRows(0).Cells("figura").Value.ToString) <> "" Then
                 If File.Exists(App_Path() & "\imagens\" & DataGridViewProcuraProduto.SelectedRows(0).Cells("figura").Value.ToString) Then
                     ' The file stays open until the image is disposed (read as a stream, which also takes the Windows path under Mono).
@@ -283,7 +283,7 @@ Public Class procuraprodutos
     Private Sub DataGridViewProcuraProduto_CellDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridViewProcuraProduto.CellDoubleClick
         ' The code goes into the sale screen's product field, which gets focus before the ENTER
         ' keystroke so it lands there as if typed. The search form then hides instead of closing.
-        If Not IsDBNull(DataGridViewProcuraProduto.SelectedRows(0).Cells(0).Value) Then
+        If DataGridViewProcuraProduto.SelectedRows.Count > 0 AndAlso Not IsDBNull(DataGridViewProcuraProduto.SelectedRows(0).Cells(0).Value) Then
             FrmPrincipal.TxtCódigoProduto.Text = DataGridViewProcuraProduto.SelectedRows(0).Cells(0).Value
             FrmPrincipal.TxtCódigoProduto.Focus()
             SendKeys.Send("{ENTER}")

@@ -35,7 +35,12 @@ namespace PDV.Tests
                 cn.Connection.Execute("INSERT INTO usuario (ID) VALUES (7)");
             Sincronizacao.SincronizarUsuarios(false);
             Assert.Equal(7, Sincronizacao.CarregarSincronizacao("usuario").Sequencia);
+            // The configuration pull keeps the ID of the row it copied, so a later start does not copy it again.
+            long primeira;
+            using (var cn = Conexao.Inicializar(""))
+                primeira = cn.Connection.ExecuteScalar<long>("DELETE FROM sincronizacao WHERE Tabela = 'conf_ecf'; INSERT INTO conf_ecf (SiglaUF) VALUES ('SP'); SELECT MIN(ID) FROM conf_ecf");
             Sincronizacao.SincronizarConfiguracao(false);
+            Assert.Equal(primeira, Sincronizacao.CarregarSincronizacao("conf_ecf").Sequencia);
             Sincronizacao.SincronizarProdutos(false);
             Sincronizacao.SincronizarClientes(false);
         }

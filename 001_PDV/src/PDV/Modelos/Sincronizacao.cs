@@ -329,8 +329,8 @@ namespace PDV.Modelos
         /// <summary>
         /// Copies a single conf_ecf row from the server, the first one with ID above the stored
         /// sequence. This runs on its own, not through SincronizarTabela, and with no transaction.
-        /// The local sincronizacao row for 'conf_ecf' is only read here, never written. So
-        /// Sequencia does not advance from this path.
+        /// The local sincronizacao row for 'conf_ecf' then takes that row's ID, so the next call
+        /// asks for a later one.
         /// </summary>
         public static void SincronizarConfiguracao(bool dispararException = true)
         {
@@ -441,6 +441,7 @@ namespace PDV.Modelos
                                         LocalConf.Parameters.AddWithValue("@Limite_Influencia_Desconto", Atualizar["Limite_Influencia_Desconto"]); 
                                         LocalConf.Parameters.AddWithValue("@AcreDescEmRealPercen", Atualizar["AcreDescEmRealPercen"]); 
                                         var nConfEcf = LocalConf.ExecuteNonQuery();
+                                        new Sincronizacao { ID = nID, Tabela = "conf_ecf", Sequencia = Convert.ToInt64(Atualizar["ID"]) }.Salvar(AppInfo.Local);
                                     }
                                 }
                             }
